@@ -1,0 +1,4 @@
+Partial Class AnalyzerWindowfrm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class WebSites
+    Inherits System.Windows.Forms.Form
+
+End Class
