@@ -6,7 +6,7 @@ Imports ARK_Data_Management.ReportStorageInfo
 Imports System.ComponentModel
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
     Implements ARK_Data_Management.IProcessingDialog, ARK_Data_Management.DirectComparison
 
 #Region "Filter"

@@ -5,7 +5,7 @@ Imports System.IO
 Imports ARK_Data_Management.DatamoduleClass.ComparisonVariable
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
 
     Implements ARK_Data_Management.IProcessingDialog, ARK_Data_Management.DirectComparison
 

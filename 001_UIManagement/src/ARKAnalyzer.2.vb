@@ -7,7 +7,7 @@ Imports ARK_Data_Management
 Imports System.Security.Permissions
 
 Partial Public Class ARKAnalyzer
-    Inherits TrackFilterClass
+    Implements TrackFilterClass
     Implements IProcessingDialog, DirectComparison
 
 #Region "String Decleration"

@@ -6,7 +6,7 @@ Imports Pelvera.Office.Application.UI
 Imports Pelvera.ReportViewer.Manager
 
 Partial Public Class ARKAnalyzer
-    Inherits TrackFilterClass
+    Implements TrackFilterClass
     Implements IProcessingDialog
     Implements DirectComparison
 

@@ -19,7 +19,7 @@ Imports ARK_Data_Management.Export
 
 
 Partial Public Class ARKAnalyzer
-    Inherits TrackFilterClass
+    Implements TrackFilterClass
     Implements IProcessingDialog
     Implements DirectComparison
 

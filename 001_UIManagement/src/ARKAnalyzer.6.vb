@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Win32 = Pelvera.ReportAnalyzer.MultiformatAnalyzer.UI.Win32
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
     Implements ARK_Data_Management.IProcessingDialog
     Implements ARK_Data_Management.DirectComparison
 

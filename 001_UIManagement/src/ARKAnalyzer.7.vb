@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.UI
 Imports Pelvera.Office.Application.Logging
 
 Partial Public Class ARKAnalyzer
-    Inherits TrackFilterClass
+    Implements TrackFilterClass
     Implements IProcessingDialog
     Implements DirectComparison
 #Region "Variables"

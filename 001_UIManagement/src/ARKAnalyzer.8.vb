@@ -6,7 +6,7 @@ Imports Pelvera.Office.Application.UI
 
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
     Implements ARK_Data_Management.IProcessingDialog
     Implements ARK_Data_Management.DirectComparison
 
@@ -45,6 +45,7 @@ Partial Public Class ARKAnalyzer
                 If Not objreportStorageInfo.ReferenceFolder.Contains(Tocomparereferencefolder) Then
                     objreportStorageInfo.ReferenceFolder.Add(Tocomparereferencefolder)
                 End If
+                objreportStorageInfo.AbsoluteReport = Tocomparereferencefolder
 
                 objreportSelectionInfo.CompareResource = ToComparedResource
                 objreportSelectionInfo.IsHorizontalView = Horizontalview

@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Imports Pelvera.Office.Application.Logging
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
     Implements ARK_Data_Management.IProcessingDialog
     Implements ARK_Data_Management.DirectComparison
 

@@ -13,7 +13,7 @@ Imports System.Xml
 
 
 Partial Public Class ARKAnalyzer
-    Inherits TrackFilterClass
+    Implements TrackFilterClass
     Implements IProcessingDialog
 
     Implements DirectComparison

@@ -359,7 +359,7 @@ Partial Public Class AnalyzerWindowfrm
                 ' The reference file is moved to the newly selected report in the same reference
                 ' folder.
                 Dim referenceFilePath As String = IO.Path.GetDirectoryName(Me.objReportSelectionInfo.AbsoluteReferenceFile)
-                Me.objReportSelectionInfo.AbsoluteReferenceFile = IO.Path.Combine(referenceFilePath, objReportSelectionInfo.AbsoluteReport & ".CSV")
+                Me.objReportSelectionInfo.AbsoluteReferenceFile = IO.Path.Combine(referenceFilePath, objReportSelectionInfo.AbsoluteReport & ".csv")
             End If
 
             If TargetFileListComboBox.SelectedItem <> "Compare All" Then

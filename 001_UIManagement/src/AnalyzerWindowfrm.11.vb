@@ -152,7 +152,7 @@ Partial Public Class AnalyzerWindowfrm
 
                                 Next
                             Else
-                                _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".CSV")
+                                _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".csv")
                             End If
 
 
@@ -213,7 +213,7 @@ Partial Public Class AnalyzerWindowfrm
                         ' combo lists the folders in GetTargetFolder order. If no index matches,
                         ' _targetFile keeps its earlier value.
                         If TargetFileListComboBox.SelectedIndex = _numberOfTargetFileCount Then
-                            _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".CSV")
+                            _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".csv")
                             objReportSelectionInfo.AbsoluteTargetFile = _targetFile
                         End If
                     Next
@@ -405,7 +405,7 @@ Partial Public Class AnalyzerWindowfrm
 
                                 Next
                             Else
-                                _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".CSV")
+                                _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".csv")
                             End If
 
 
@@ -452,7 +452,7 @@ Partial Public Class AnalyzerWindowfrm
                     _targetFolders = objReportSelectionInfo.GetTargetFolder()
                     For _numberOfTargetFileCount = 0 To _targetFolders.Count - 1
                         If TargetFileListComboBox.SelectedIndex = _numberOfTargetFileCount Then
-                            _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".CSV")
+                            _targetFile = Path.Combine(_targetFolders(_numberOfTargetFileCount), reportSelInfo.AbsoluteReport & ".csv")
                             objReportSelectionInfo.AbsoluteTargetFile = _targetFile
                         End If
                     Next

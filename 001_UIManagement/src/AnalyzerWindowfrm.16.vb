@@ -580,5 +580,7 @@ Partial Public Class AnalyzerWindowfrm
         Modified = 2
         Summary = 3
         AllTypes = 4
+        TARGET_SUMMARY = Added
+        COMPARED_REFERENCE_SUMMARY = Deleted
     End Enum
 End Class

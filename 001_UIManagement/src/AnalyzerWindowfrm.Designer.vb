@@ -107,10 +107,6 @@ Partial Class AnalyzerWindowfrm
     Private Const _TABLE_NAME_COLUMN_ALIAS As String = "Compared Folder Name"
     Private Const _FILE_PATH_COLUMN_ALIAS As String = "Compared Folder Name"
     Private Const _FOLDER_NAME_COLUMN_ALIAS As String = "Report Date and Time"
-    Private Const _ADDED_TAB_DESCRIPTION_LABEL As String = "(Following records were found in Compared report but not in Reference report.)"
-    Private Const _DELETED_TAB_DESCRIPTION_LABEL As String = "(Following records were found in Reference report but not in Compared report.)"
-    Private Const _MODIFIED_TAB_DESCRIPTION_LABEL As String = "(Following records were Modified in Reference and/or Compared report.)"
-    Private Const _SUMMARY_TAB_DESCRIPTION_LABEL As String = "(Summary on results of comparison.)"
     Private Const _ALLCHANGES_TAB_DESCRIPTION_LABEL As String = "(Results found in Added, Deleted, Modified Records.)"
     Private _errorLogFilePath As String
     Friend AddedFilesCount As Long

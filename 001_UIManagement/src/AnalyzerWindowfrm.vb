@@ -59,7 +59,7 @@ Partial Public Class AnalyzerWindowfrm
     ''' </summary>
     ''' <param name="resultInfo"></param>
     ''' <remarks></remarks>
-    Public Sub New(ByVal resultInfo As ReportSelectionInfo)
+    Public Sub New(Optional ByVal resultInfo As ReportSelectionInfo = Nothing)
 
         InitializeComponent()
 

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports System.Drawing
 
 Partial Public Class ARKAnalyzer
-    Inherits ARK_Data_Management.TrackFilterClass
+    Implements ARK_Data_Management.TrackFilterClass
 
 #Region "Functions"
     ''' <summary>

@@ -2189,7 +2189,7 @@ Err.Number, ex.Message)
 
     End Sub
 
-    Public Sub SelectionProcessStart(ByVal objsource As Object) Implements IProcessingDialog.ProcessStart
+    Public Sub SelectionProcessStart(ByVal objsource As Object) Implements IProcessingDialog.SelectionProcessStart
 
     End Sub
 

@@ -167,11 +167,13 @@ Module ModFunction
         Dim filterSelInfo As String = Nothing
 
         Try
+            If _logFileName = String.Empty Then _logFileName = ErrorLog.ActiveErrorLogWriter.ErrorLogFile
             ' This only logs. The comparison goes on even when the log file does not exist.
             If (Not File.Exists(_logFileName)) Then
                 ErrorLog.ActiveErrorLogWriter.WriteToLog(MethodBase.GetCurrentMethod().ReflectedType.FullName, MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
             End If
             compareManager = New Pelvera.ReportAnalyzer.Manager(_logFileName)
+            compareManager.CurrentAppDataPath = ApplicationUACPath
             If (compareManager.DoComparison(referenceFile, targetFile, product, reportSelInfo, False)) Then
                 If (compareManager.GetPrimaryKeysList(product, System.IO.Path.GetFileNameWithoutExtension(referenceFile), reportSelInfo)) Then
                     If (GetTotalLinesOfRecordsProcessed(referenceFile, targetFile)) Then
@@ -754,6 +756,7 @@ Module ModFunction
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" + MethodBase.GetCurrentMethod().ReflectedType.FullName, MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
             End If
             compareManager = New Pelvera.ReportAnalyzer.Manager(_logFileName)
+            compareManager.CurrentAppDataPath = ApplicationUACPath
             reportName = Path.GetFileNameWithoutExtension(referenceFilePath)
             If (compareManager.GetPrimaryKeysList(Product, reportName, outputFilePath)) Then
                 _primaryKeysList = compareManager._listOfPrimaryKeys
