@@ -68,7 +68,6 @@ Module mGlobal
                     ' The stream is closed here on every path so the saved-state file is not left
                     ' locked for the next call. This method is called several times per run.
                     If objStream IsNot Nothing Then
-                        objStream.Flush()
                         objStream.Close()
                         objStream = Nothing
                     End If
