@@ -12,6 +12,8 @@ Partial Public Class DataBase
 
 #Region " Constants and Variables "
 
+    Private Const adStateOpen As Integer = 1
+
 #End Region
 
     Public Function GetFieldNameForBuiltinReports(ByVal selectedReport As String) As String

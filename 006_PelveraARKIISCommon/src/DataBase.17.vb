@@ -334,7 +334,7 @@ Partial Public Class DataBase
         Dim objDataBase As New DataBase
         Dim dbCommand As OleDbDataAdapter = Nothing
         Dim objDataSet As DataSet = Nothing
-        Dim strDBpath, strQuery, strFieldName, strTableName, replacedstr, filtercolumn, filterstr As String
+        Dim strDBpath, strQuery, strFieldName, strTableName, replacedstr, filtercolumn, filterstr, strInputValue As String
         Dim intPos, startpos, replacedstridx As Integer
         Dim connBase As OleDbConnection = Nothing
         Dim nodeName As String

@@ -174,6 +174,29 @@ Partial Public Class DataBase
         End Try
     End Function
 
+    ' Overloads for callers in other projects: each project compiles the OleDb stand-in
+    ' (stubs/Jet/OleDb.vb) in, so its OleDbConnection is its own type, which these make and clear.
+    Public Function OpenConnection(Of T As {Jet.JetConnection, New})(ByRef dbConnection As T, ByVal dataSource As String) As Boolean
+        Try
+            dbConnection = New T With {.ConnectionString = "Provider = Microsoft.jet.oledb.4.0; data source = " & dataSource}
+            dbConnection.Open()
+            Return True
+        Catch ex As Exception
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+            Return False
+        End Try
+    End Function
+
+    Public Sub CloseConnection(Of T As Jet.JetConnection)(ByRef Connection As T)
+        Try
+            Connection.Close()
+            Connection.Dispose()
+            Connection = Nothing
+        Catch ex As Exception
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A non-Nothing objCn is reused. If it is already open, setting Provider raises, and the
     ''' function logs the error and returns False.
