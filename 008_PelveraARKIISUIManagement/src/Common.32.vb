@@ -11,7 +11,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Pelvera.ARKIIS.Common
 Imports Pelvera.ARKIIS.Reporting
 
-Partial Public Class Common : Inherits ISchedule
+Partial Public Class Common : Implements ISchedule
     Implements IDisposable, ICustomReports
 
 #Region " Definitions "

@@ -10,8 +10,6 @@ Partial Public Class Common
 #Region "Variables"
 #End Region
 
-	Public Overridable Property processStatusUpdater As ProcessStatusUpdater
-
 #Region "Collcting VirDir Trust Data"
 	''' <summary>
 	''' Collects the system.web/trust section for one website and writes it to the reporting
