@@ -18,11 +18,6 @@ Partial Public Class WebSites
 
 #Region "Variable Declarations Starts"
 
-    ''' <summary>
-    ''' Process status updater variable initialization
-    ''' </summary>
-    ''' <remarks></remarks>
-    Private Property processStatusUpdater() As ProcessStatusUpdater
 
 #End Region 'Variable Declarations Ends
 

@@ -28,11 +28,6 @@ Partial Public Class WebSites
 
 #Region "Property Declarations"
 
-    ''' <summary>
-    ''' Receives progress text and percentages, and is polled for cancel requests during
-    ''' collection.
-    ''' </summary>
-    Private Property processStatusUpdater() As ProcessStatusUpdater
 #End Region
 
     ''' <summary>

@@ -14,7 +14,6 @@ Partial Public Class WebSites
     Implements IToolBarUpdate, IFavoriteGroupsInfo, IWebSitesInfo
 
     '----------------------------------------------Declarations--------------------------------------------------------
-    Private Property processStatusUpdater As ProcessStatusUpdater
 #Region "Collecting Local VirDir Provider Information"
 
     ''' <summary>

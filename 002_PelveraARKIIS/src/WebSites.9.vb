@@ -21,24 +21,6 @@ Partial Public Class [WebSites]
 
 #Region "Declarations"
 
-    ''' <summary>
-    ''' _serverName names the machine every collector opens with ServerManager.OpenRemote, and
-    ''' _mdbPath is the reporting database each one writes to.
-    ''' </summary>
-    Public _serverName As String
-    Private _mdbPath As String
-    Private WithEvents processStatusUpdater As ProcessStatusUpdater
-    ''' <summary>
-    ''' Set to True when a collection stops because the user cancelled, so the caller can tell
-    ''' an interrupted run from a finished one.
-    ''' </summary>
-    Public IscancelVirCollection As Boolean
-
-    ''' <summary>
-    ''' Checked right after CancelProcess; only when it reads True does a collection stop.
-    ''' Otherwise the loop carries on.
-    ''' </summary>
-    Private isCanceled As Boolean
 
 #End Region
 
