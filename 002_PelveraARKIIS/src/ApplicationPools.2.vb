@@ -63,7 +63,7 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
-    Private Sub ApplicationPools_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ApplicationPools_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Try
             DirectCast(Me.MdiParent, IToolBarUpdate2).SendRequestInvalidateToolBar()
             DirectCast(Me.MdiParent, ITreeViewToolBarUpdate).SendRequestCheckedToolBar()
@@ -82,7 +82,7 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
-    Private Sub ApplicationPools_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub ApplicationPools_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Try
             _serverLevel = False
             ' The filter status is reset so the shared label does not keep this form's filter
@@ -94,7 +94,7 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
-    Private Sub ApplicationPools_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ApplicationPools_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim DB As New DataBase
         Dim listOfServers As String = String.Empty
         Dim serverList() As String = Nothing

@@ -144,7 +144,7 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
-    Private Sub ApplicationPools_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ApplicationPools_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim objTabPageMDIChildArr As Object
         Dim DBase As Pelvera.ARKIIS.Common.DataBase
         Dim IsAdvancedFilterApplied As Boolean

@@ -41,7 +41,7 @@ Partial Public Class ApplicationPools
     Dim _reportNameForBuiltinReports As String
     Public _webSiteSetting As Boolean
     Public _dotNetSetting As Boolean
-    Public _treeviewVisible As Boolean
+    Public _treeviewVisible As Boolean = True
     Public _treeviewSize As Integer
     Dim isAppliedFilter As Boolean
     Dim isAppliedCustimize As Boolean

@@ -17,7 +17,7 @@ Partial Public Class WebSites
 
 #Region "Private sub Web_Sites_Activated   "
 
-    Private Sub WebSites_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub WebSites_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
 
         ' MdiParent must implement both toolbar interfaces, or these casts throw.
         DirectCast(Me.MdiParent, IToolBarUpdate2).SendRequestInvalidateToolBar()
@@ -36,7 +36,7 @@ Partial Public Class WebSites
 
 #Region "Private sub Web_Sites_FormClosed  "
 
-    Private Sub WebSites_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub WebSites_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' This resets the server-level state and the filter label so a new window starts
         ' unfiltered.
         _serverLevel = False
@@ -48,7 +48,7 @@ Partial Public Class WebSites
 
 #Region "Private sub Web_Sites_Load  "
 
-    Private Sub WebSites_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub WebSites_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim theData As New DataBase
         Dim tmpKID As String = String.Empty
         Dim servers As String()

@@ -46,7 +46,7 @@ Partial Public Class WebSites
 
     Private _reportNameForBuiltinReports As String
 
-    Public _treeviewVisible As Boolean
+    Public _treeviewVisible As Boolean = True
     Public _treeviewSize As Integer
     Public BuiltinReportsTabName As String
     Public IsBuiltinReportsSelected As Boolean

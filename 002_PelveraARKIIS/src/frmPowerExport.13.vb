@@ -130,7 +130,7 @@ Partial Public Class frmPowerExport
     ''' Builds the same filter info as CreateAdvancedFilterforPowerExport but with EditFilter True,
     ''' then loads the saved filter named selectedFilterName.
     ''' </summary>
-    Private Sub EditAdvancedFilterforPowerExport(ByVal selectedFilterName As String, ByVal selectedReportID As String, ByVal selectedReportType As String)
+    Friend Sub EditAdvancedFilterforPowerExport(ByVal selectedFilterName As String, ByVal selectedReportID As String, ByVal selectedReportType As String)
         Dim I As Integer
         Dim AllFields As Object = Nothing
         Dim dataBase As DataBase
