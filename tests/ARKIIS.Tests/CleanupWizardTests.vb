@@ -1,0 +1,77 @@
+Imports System.Collections
+Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Soap
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Pelvera.ARKIIS
+Imports Pelvera.ARKIIS.Wizards
+Imports Pelvera.ARKIIS.Wizards.Navigators
+Imports Pelvera.ARKIIS.Wizards.Views
+Imports Pelvera.Office.Application.Logging
+Imports Xunit
+
+Public Class CleanupWizardTests
+    Implements IWizardClose
+
+    Private ReadOnly finished As New ManualResetEvent(False)
+
+    Private Sub Finish() Implements IWizardClose.Finish
+        finished.Set()
+    End Sub
+
+    <Fact>
+    Public Sub CleanupDeletesTheScheduledTasksAndTheDataFolder()
+        Dim dataFolder As String = Path.Combine(Path.GetTempPath(), "arkiis-cleanup-" & Guid.NewGuid().ToString("N"))
+        Dim installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+        Dim tasksFile As String = dataFolder & "-tasks.xml"
+        Dim writer As IErrorLogWriter = Nothing
+        Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", tasksFile)
+        Try
+            ' The data folder comes from the installer's saved state beside the program.
+            Dim saved As New Hashtable()
+            saved("ProgramData") = dataFolder
+            Using stream As FileStream = File.Create(installState)
+                Dim state As New Hashtable()
+                state("_reserved_nestedSavedStates") = New IDictionary() {saved}
+                Call New SoapFormatter().Serialize(stream, state)
+            End Using
+            Directory.CreateDirectory(dataFolder)
+            Dim connect As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(dataFolder, "IISGlobalDatabase.mdb")
+            Call New ADOX.Catalog().Create(connect)
+            Using connection As New Jet.JetConnection(connect)
+                connection.Open()
+                Dim command As Data.Common.DbCommand = connection.CreateCommand()
+                command.CommandText = "CREATE TABLE tblSchedule ([Task Name] text(255))"
+                command.ExecuteNonQuery()
+                command.CommandText = "INSERT INTO tblSchedule ([Task Name]) VALUES ('Nightly WebSites')"
+                command.ExecuteNonQuery()
+            End Using
+            Dim scheduler As New VSSSCHEDULEMGR.JobScheduler()
+            scheduler.Addtask("Nightly WebSites")
+            scheduler.Addtask("Other program task")
+            scheduler.SaveTask()
+            writer = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
+
+            ' Welcome, Cleanup Options with the cleanup option, Cleanup Process, Finish.
+            Dim container As New Panel()
+            Dim navigator As New DefaultNavigator(container, New CleanupSettings(), Me)
+            navigator.StartNavigation()
+            Assert.True(navigator.Navigate("next"))
+            DirectCast(container.Controls(0), CleanupOptionsView).CleanupWorkerFilesOption.Checked = True
+            Assert.True(navigator.Navigate("next"))
+            Assert.IsType(Of CleanupProcessView)(container.Controls(0))
+            navigator.DoCleanup()
+            Assert.True(finished.WaitOne(30000))
+
+            Dim names As Object = Nothing
+            Assert.Equal({"Other program task.job"}, DirectCast(New VSSSCHEDULEMGR.JobScheduler().GetTasks(names), String()))
+            Assert.False(Directory.Exists(dataFolder))
+        Finally
+            ErrorLog.CloseErrorLogWriter(writer)
+            File.Delete(installState)
+            File.Delete(tasksFile)
+            Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", Nothing)
+        End Try
+    End Sub
+
+End Class
