@@ -173,7 +173,6 @@ Public Class frmSchedule
                     installDir = Path.Combine(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
                 Finally
                     If Not (input Is Nothing) Then
-                        input.Flush()
                         input.Close()
                         input = Nothing
                     End If

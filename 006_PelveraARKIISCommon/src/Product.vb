@@ -104,7 +104,6 @@ Public Class Product
                     sInstallPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
                 Finally
                     If Not fs Is Nothing Then
-                        fs.Flush()
                         fs.Close()
                         fs = Nothing
                     End If
