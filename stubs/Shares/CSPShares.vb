@@ -1,7 +1,7 @@
 ' Stand-in for the SHARES_SP COM component (ProgId SHARES_SP.CSPShares, interop SHARES_SPLib) that
 ' lists the network's domains, servers and shares. Here the network is the IIS stand-in's root
-' folder (ARKIIS_IIS_ROOT, default: the stubs/iis folder beside the build): one domain, each
-' folder in it a server, each folder in a server's folder one of its shares.
+' folder (IISRoot.vb, as the IIS and Scripting stand-ins find it): one domain, each folder in it
+' a server, each folder in a server's folder one of its shares (C$, D$, ...).
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -11,14 +11,8 @@ End Enum
 
 <ProgId("SHARES_SP.CSPShares")>
 Public Class CSPShares
-    Private Shared Function NetworkRoot() As String
-        Dim root As String = Environment.GetEnvironmentVariable("ARKIIS_IIS_ROOT")
-        If String.IsNullOrEmpty(root) Then root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "stubs", "iis")
-        Return root
-    End Function
-
     Private Shared Function FolderNames(ByVal folder As String) As String()
-        If Not Directory.Exists(folder) Then Return New String() {}
+        If folder Is Nothing OrElse Not Directory.Exists(folder) Then Return New String() {}
         Return Directory.GetDirectories(folder).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(n) n).ToArray()
     End Function
 
@@ -28,12 +22,12 @@ Public Class CSPShares
     End Function
 
     Public Function GetServers(ByVal domain As String, ByVal type As ServerType, ByRef serverInfo As Object, ByRef servers As Object) As Object
-        servers = FolderNames(NetworkRoot())
+        servers = FolderNames(IISRoot.RootFolder())
         Return servers
     End Function
 
     Public Function GetShares(ByVal server As String, ByVal level As Integer, ByRef shares As Object) As Object
-        shares = FolderNames(Path.Combine(NetworkRoot(), server))
+        shares = FolderNames(IISRoot.ServerFolder(server))
         Return shares
     End Function
 End Class
