@@ -103,6 +103,8 @@ Partial Public Class ARKAnalyzer
         Cursor.Current = Cursors.WaitCursor
 
         mainFormObject = parentForm
+        analyzerStripButton.Text = "Comparison" : HistoryButton.Text = "History"
+        analyzerStrip.Items.AddRange(New ToolStripItem() {analyzerStripButton, newseperatorone, HistoryButton})
 
         Cursor.Current = Cursors.Default
     End Sub

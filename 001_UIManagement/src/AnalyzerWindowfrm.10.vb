@@ -27,7 +27,7 @@ Partial Public Class AnalyzerWindowfrm
                 ' 0-based index of the next character, so only the last folder name is kept. For
                 ' example, "C:\Reports\Snap1" gives position 11 and "Snap1". With no backslash the
                 ' position is 0 and the whole string is kept.
-                targetFilePath = targetFilePath.Substring(InStrRev(targetFilePath, "\"))
+                targetFilePath = targetFilePath.Substring(InStrRev(targetFilePath, IO.Path.DirectorySeparatorChar))
                 ReferenceFileTextBox.Text = targetFilePath
 
             End If
@@ -36,7 +36,7 @@ Partial Public Class AnalyzerWindowfrm
                 Dim targetFile As String = f
                 ' Combo items must stay as the bare folder name. SelectionProcessStart finds the
                 ' full path by stripping each GetTargetFolder entry the same way and comparing.
-                targetFile = targetFile.Substring(InStrRev(targetFile, "\"))
+                targetFile = targetFile.Substring(InStrRev(targetFile, IO.Path.DirectorySeparatorChar))
                 TargetFileListComboBox.Items.Add(targetFile)
             Next
             ' "Compare All" is offered only when there is more than one target folder. The
@@ -369,7 +369,7 @@ Partial Public Class AnalyzerWindowfrm
                 ' runs.
                 For Each f In objReportSelectionInfo.GetTargetFolder
                     Dim strTargetFile As String = f
-                    strTargetFile = strTargetFile.Substring(InStrRev(strTargetFile, "\"))
+                    strTargetFile = strTargetFile.Substring(InStrRev(strTargetFile, IO.Path.DirectorySeparatorChar))
 
                     If strTargetFile = TargetFileListComboBox.SelectedItem Then
                         targetFilePath = f

@@ -31,6 +31,7 @@ Partial Class HistoryWindow
         'dgHistory
         '
         Me.dgHistory.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCells
+        Me.dgHistory.AllowUserToAddRows = False
         Me.dgHistory.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.AllCells
         Me.dgHistory.Location = New System.Drawing.Point(1, 1)
         Me.dgHistory.Name = "dgHistory"

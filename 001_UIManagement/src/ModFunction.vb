@@ -26,7 +26,7 @@ Module ModFunction
     ''' The history file of past comparisons. It is trimmed to the newest 50 rows by
     ''' Copyselecteditems.
     ''' </summary>
-    Public comparedfilepath = My.Application.Info.DirectoryPath & "\" & "comparedfileslist.xml"
+    Public comparedfilepath = My.Application.Info.DirectoryPath & "\" & "ComparedFilesList.xml"
     Private toretainfilelist As List(Of String) = New List(Of String)
     Public Const _productLongName As String = "ARK Analyzer Tool"
     Public _logFileName As String = String.Empty
@@ -474,8 +474,8 @@ Module ModFunction
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" + MethodBase.GetCurrentMethod().ReflectedType.FullName, MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
             End If
             'Display the History Dialog
-            If (File.Exists((Path.Combine(My.Application.Info.DirectoryPath, "comparedfileslist.xml")))) Then
-                historyDataSet.ReadXml(Path.Combine(My.Application.Info.DirectoryPath, "comparedfileslist.xml"))
+            If (File.Exists((Path.Combine(My.Application.Info.DirectoryPath, "ComparedFilesList.xml")))) Then
+                historyDataSet.ReadXml(Path.Combine(My.Application.Info.DirectoryPath, "ComparedFilesList.xml"))
 
                 If (nshwindow.ShowHistory(historyDataSet, Product)) Then
                     ' parent must be a Form or Nothing. Any other type makes the cast throw, which
@@ -537,7 +537,7 @@ Module ModFunction
                                 ' Column 5 (Compared_Results) holds the result file path. Only
                                 ' files listed here survive SpaceCleanup, so this must be filled
                                 ' before SpaceCleanup runs.
-                                toretainfilelist.Add(row(5).ToString)
+                                toretainfilelist.Add(row(5).ToString.Replace("\", IO.Path.DirectorySeparatorChar))
                                 sourceTable1.Rows(Index)(6) = row(6).ToString
 
                                 If Index = 50 Then
@@ -590,7 +590,7 @@ Module ModFunction
                 For Each resultFilePath In My.Computer.FileSystem.GetFiles(Resultfile_folder_Path)
                     ' The match is an exact, case-sensitive comparison of the full path string. A
                     ' path stored in a different form than GetFiles returns is deleted.
-                    If Not (toretainfilelist.Contains(resultFilePath)) Then
+                    If Not (toretainfilelist.Contains(resultFilePath.Replace("\", IO.Path.DirectorySeparatorChar))) Then
                         ' Deletion is permanent and skips the Recycle Bin.
                         My.Computer.FileSystem.DeleteFile(resultFilePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                     End If

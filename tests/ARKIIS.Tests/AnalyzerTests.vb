@@ -1,0 +1,155 @@
+Imports System.IO
+Imports Pelvera.Office.Application.Logging
+Imports Xunit
+
+' The analyzer keeps its settings, history and results beside its own assembly, so these tests
+' work in the test output folder and start by clearing what an earlier test left there.
+Public Class AnalyzerTests
+
+    Private Shared ReadOnly AppFolder As String = My.Application.Info.DirectoryPath
+
+    ''' <summary>Two report folders, the WebSites report registered for the product.</summary>
+    Private Shared Function Prepare(ByVal product As String) As String
+        For Each name In {"ComparisonSettings.xml", "applicationsettings.xml", "ComparedFilesList.xml"}
+            File.Delete(Path.Combine(AppFolder, name))
+        Next
+        If Directory.Exists(Path.Combine(AppFolder, "Results")) Then Directory.Delete(Path.Combine(AppFolder, "Results"), True)
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "arkiis-analyzer-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "Reference"))
+        Directory.CreateDirectory(Path.Combine(folder, "Compared"))
+        File.WriteAllLines(Path.Combine(folder, "Reference", "WebSites.csv"), {"Web Sites,WEB01,12/14/2026", "Site Name,Port,Physical Path",
+            "Default Web Site,80,C:\inetpub\wwwroot", "Intranet,8080,C:\sites\intranet", "Shop,443,C:\sites\shop"})
+        File.WriteAllLines(Path.Combine(folder, "Compared", "WebSites.csv"), {"Web Sites,WEB02,12/14/2026", "Site Name,Port,Physical Path",
+            "Default Web Site,80,C:\inetpub\wwwroot", "Intranet,8081,C:\sites\intranet", "Blog,80,C:\sites\blog"})
+        ErrorLog.CreateErrorLogWriter(LogFileType.Normal).ErrorLogPath = Path.Combine(folder, "Log")
+        Dim analyzer As New UI_Management.ARKAnalyzer(Nothing)
+        analyzer.InitializeComparisonSettingsFile(AppFolder)
+        analyzer.SetReportInfo(1, "WebSites", New List(Of String) From {"Site Name"}, AppFolder, product, "Web Server", "Web Sites")
+        Return folder
+    End Function
+
+    Private Shared Function Rows(ByVal grid As DataGridView) As String()
+        Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Skip(2).Select(Function(c) Convert.ToString(c.Value)))).ToArray()
+    End Function
+
+    ''' <summary>Compares the folders as StartDirectcomparision does and selects the report.</summary>
+    Private Shared Function CompareDirectly(ByVal folder As String, ByVal product As String) As UI_Management.AnalyzerWindowfrm
+        Dim host As New Form With {.IsMdiContainer = True}
+        host.Show()
+        Dim analyzer As New UI_Management.ARKAnalyzer(host)
+        analyzer.StartDirectcomparision(host, New List(Of String) From {"WebSites"}, Path.Combine(folder, "Reference"),
+            New List(Of String) From {Path.Combine(folder, "Compared")}, product)
+        Dim window = DirectCast(host.MdiChildren.Single(), UI_Management.AnalyzerWindowfrm)
+        window.tvwreports.SelectedNode = window.tvwreports.Nodes(0).Nodes(0).Nodes(0)
+        Application.DoEvents()
+        Return window
+    End Function
+
+    <Fact>
+    Public Sub CompareReportsOnlyReturnsTheAddedDeletedAndModifiedRecords()
+        Dim folder As String = Prepare("CUSTOM")
+        Dim result As DataSet = Nothing
+        Call New UI_Management.ARKAnalyzer(Nothing).CompareReportsOnly("WebSites", Path.Combine(folder, "Reference", "WebSites.csv"),
+            Path.Combine(folder, "Compared", "WebSites.csv"), "CUSTOM", "Server", True, False, False, result, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, AppFolder)
+
+        Assert.Equal("Blog", result.Tables("Added").Rows.Cast(Of DataRow)().Single()("Site Name"))
+        Assert.Equal("Shop", result.Tables("Deleted").Rows.Cast(Of DataRow)().Single()("Site Name"))
+        Assert.Equal({"8080", "8081"}, result.Tables("Modified").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Port"))).OrderBy(Function(p) p))
+        Assert.Contains(result.Tables("ModifiedVertical").Rows.Cast(Of DataRow)(), Function(r) r.ItemArray.SequenceEqual({"Port", "8080", "8081"}))
+    End Sub
+
+    <Fact>
+    Public Sub DirectComparisonShowsTheModifiedValuesInTheAnalyzerWindowAndKeepsTheResult()
+        Dim folder As String = Prepare("CUSTOM")
+        Dim window = CompareDirectly(folder, "CUSTOM")
+
+        Assert.Contains("Port|8080|8081", window.dgReportData.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))))
+        Assert.Single(Directory.GetFiles(Path.Combine(AppFolder, "Results")))
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzerWindowShowsEachKindOfChangeOnItsTab()
+        Dim window = CompareDirectly(Prepare("ARKIIS"), "ARKIIS")
+        window.ShowAllToolStripMenuItem.PerformClick()
+
+        Assert.Equal({"Added Records", "Deleted Records", "Modified Records", "Summary", "All Changes"}, window.tabFilters.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text))
+        Assert.Equal({"Blog|80|C:\sites\blog"}, Rows(window.dgReportData))
+        window.tabFilters.SelectedIndex = 1
+        Assert.Equal({"Shop|443|C:\sites\shop"}, Rows(window.dgReportData))
+        window.tabFilters.SelectedIndex = 2
+        Assert.Equal({"Intranet|8080|C:\sites\intranet", "Intranet|8081|C:\sites\intranet"}, Rows(window.dgReportData))
+    End Sub
+
+    <Fact>
+    Public Sub ClearingTheHistoryKeepsTheLast50RunsAndTheirResults()
+        Prepare("ARKIIS")
+        Dim results As String = Path.Combine(AppFolder, "Results")
+        Directory.CreateDirectory(results)
+        Dim list As New DataTable("List")
+        For Each column In {"Report_Name", "Reference_Folder", "Reference_Report_Date", "Compared_Folder", "Compared_Report_Date", "Compared_Results", "Compared_Results_Generated_On"}
+            list.Columns.Add(column)
+        Next
+        For run As Integer = 1 To 60
+            File.WriteAllText(Path.Combine(results, "run" & run & ".csv"), "")
+            list.Rows.Add("WebSites.csv", "r", "12/14/2026", "c", "12/14/2026", AppFolder & "\Results\run" & run & ".csv", "12/14/2026")
+        Next
+        Dim history As New DataSet("ComparedFilesList")
+        history.Tables.Add(list)
+        history.WriteXml(Path.Combine(AppFolder, "ComparedFilesList.xml"))
+
+        UI_Management.ModFunction.Copyselecteditems()
+
+        Dim kept As New DataSet
+        kept.ReadXml(Path.Combine(AppFolder, "ComparedFilesList.xml"))
+        Assert.Equal(50, kept.Tables(0).Rows.Count)
+        Assert.EndsWith("run11.csv", CStr(kept.Tables(0).Rows(0)("Compared_Results")))
+        Assert.Equal(Enumerable.Range(11, 50).Select(Function(run) "run" & run & ".csv").OrderBy(Function(n) n),
+                     Directory.GetFiles(results).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n))
+    End Sub
+
+    <Fact>
+    Public Sub BrowserDialogListsTheNetworkServersAndTheirShares()
+        Dim browser As New ARK_Analyzer_Library.BrowserDialog()
+        browser.Show()
+        Application.DoEvents()
+        Dim tree As TreeView = browser.FolderTreeView
+        Dim network As TreeNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Entire Network")
+        tree.SelectedNode = network
+        Application.DoEvents()
+        network.Expand()
+        tree.SelectedNode = network.Nodes(0)
+        Application.DoEvents()
+        Assert.Equal({"WEB01", "WEB02"}, network.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Dim server As TreeNode = network.Nodes(0).Nodes(0)
+        network.Nodes(0).Expand()
+        tree.SelectedNode = server
+        Application.DoEvents()
+        Assert.Equal({"C$", "D$"}, server.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+        Assert.Equal("\\WEB01\C$", server.Nodes(0).Tag)
+        browser.Close()
+    End Sub
+
+    <Fact>
+    Public Sub RemovetableDropsTheCustomReportsAndTheResultFiles()
+        Dim data As String = Path.Combine(Path.GetTempPath(), "arkiis-data-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(data, "Results"))
+        Prepare("ARKIIS")
+        Dim analyzer As New UI_Management.ARKAnalyzer(Nothing)
+        analyzer.InitializeComparisonSettingsFile(data)
+        analyzer.SetReportInfo(1, "WebSites", New List(Of String) From {"Site Name"}, data, "ARKIIS")
+        analyzer.SetReportInfo(1, "MyReport", New List(Of String) From {"Name"}, data)
+        File.WriteAllText(Path.Combine(data, "ComparedFilesList.xml"), "<ComparedFilesList />")
+        File.WriteAllText(Path.Combine(data, "Results", "run1.csv"), "")
+
+        analyzer.Removetable(data)
+
+        For Each settings In {"ComparisonSettings.xml", "applicationsettings.xml"}
+            Dim tables As New DataSet
+            tables.ReadXml(Path.Combine(data, settings))
+            Assert.False(tables.Tables.Contains("CUSTOM"))
+            Assert.True(tables.Tables.Contains("ARKIIS"))
+        Next
+        Assert.False(File.Exists(Path.Combine(data, "ComparedFilesList.xml")))
+        Assert.Empty(Directory.GetFiles(Path.Combine(data, "Results")))
+    End Sub
+End Class
