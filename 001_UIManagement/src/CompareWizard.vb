@@ -402,11 +402,11 @@ Err.Number, ex.Message)
                             For Each lvi As ListViewItem In TargetFileListView.Items
                                 Dim targetfolderpath As String = String.Empty
                                 ' Rebuilds the full path from the list item as parent column,
-                                ' backslash, name. Under a drive root the parent is "C:\", giving
+                                ' separator, name. Under a drive root the parent is "C:\", giving
                                 ' "C:\\Data", which the Replace turns into "C:\Data". A drive root
                                 ' entry has an empty parent column and comes back with a leading
                                 ' backslash, as "\C:\".
-                                targetfolderpath = lvi.SubItems(1).Text & "\" & lvi.Text
+                                targetfolderpath = lvi.SubItems(1).Text & IO.Path.DirectorySeparatorChar & lvi.Text
                                 If targetfolderpath.Contains("\\") Then
                                     targetfolderpath = targetfolderpath.Replace("\\", "\")
                                 End If
@@ -2072,8 +2072,8 @@ Reflection.MethodBase.GetCurrentMethod().Name, _
                     index = listItem.Index
                     ' Stored paths are looked up as parent, backslash, name; the bare-name Remove
                     ' covers entries stored as the name only.
-                    If objReportSelectionInfo.GetTargetFolder.Contains(listItem.SubItems(1).Text & "\" & listItem.Text) Then
-                        objReportSelectionInfo.GetTargetFolder.Remove(listItem.SubItems(1).Text & "\" & listItem.Text)
+                    If objReportSelectionInfo.GetTargetFolder.Contains(listItem.SubItems(1).Text & IO.Path.DirectorySeparatorChar & listItem.Text) Then
+                        objReportSelectionInfo.GetTargetFolder.Remove(listItem.SubItems(1).Text & IO.Path.DirectorySeparatorChar & listItem.Text)
                         objReportSelectionInfo.GetTargetFolder.Remove(listItem.Text)
                     End If
                     TargetFileListView.Items.Remove(listItem)
