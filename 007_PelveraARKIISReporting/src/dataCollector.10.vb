@@ -55,7 +55,7 @@ Partial Public Class dataCollector
                         ' the rows go to the virtual directory table.
                         da.InsertCommand = New OleDbCommand("INSERT INTO [tblVirFailedRequestTracing] ([Server name],[Directory Path],[Directory Name] " & _
                                                          ",[Site Index],[Path],[Provider],[Areas],[Verbosity],[Time Taken (hh:mm:ss)]," + _
-                                                         "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                                                         "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                         ' OLE DB binds the question-mark placeholders by position, not by
                         ' parameter name, so the Add calls must follow the column order in the
                         ' INSERT text; the names are only labels.
@@ -69,7 +69,7 @@ Partial Public Class dataCollector
                     ElseIf _isApplicationCollection Then
                         da.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationFailedRequestTracing] ([Server name],[Directory Path],[Application Name] " & _
                                                         ",[Site Index],[Path],[Provider],[Areas],[Verbosity],[Time Taken (hh:mm:ss)]," + _
-                                                        "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                                                        "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                         da.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                         da.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                         da.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
@@ -82,7 +82,7 @@ Partial Public Class dataCollector
 
                         da.InsertCommand = New OleDbCommand("INSERT INTO [tblFailedRequestTracing] ([Server name],[Web Site Name] " & _
                                                         ",[Site Index],[Path],[Provider],[Areas],[Verbosity],[Time Taken (hh:mm:ss)]," + _
-                                                        "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                                                        "[Status Codes],[Event Severity]) VALUES (?,?,?,?,?,?,?,?,?,?)", objCn)
                         ' The site-level statement has ten placeholders and no directory columns,
                         ' so only three parameters are added before Path.
                         da.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -221,7 +221,7 @@ Partial Public Class dataCollector
                 'Command for inserting collected value into the Virtual Directory
                 '*************************************************************************************
                 If _isVirDirCollection Then
-                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblVirMIMETypePropeties] ([Server name],[Directory Path],[Directory Name],[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblVirMIMETypePropeties] ([Server name],[Directory Path],[Directory Name],[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?,?)", objCn)
                     da.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                     da.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                     da.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
@@ -231,7 +231,7 @@ Partial Public Class dataCollector
                     'Command for inserting collected value into the Application Table
                     '************************************************************************
                 ElseIf _isApplicationCollection Then
-                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationMIMETypePropeties] ([Server name],[Directory Path],[Application Name],[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationMIMETypePropeties] ([Server name],[Directory Path],[Application Name],[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?,?)", objCn)
                     da.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                     da.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                     da.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
@@ -242,7 +242,7 @@ Partial Public Class dataCollector
                     '*************************************************************************************
                     'Command for inserting collected value into the Default WebSite
                     '*************************************************************************************
-                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblMIMETypePropeties] ([Server name],[Web Site Name] ,[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    da.InsertCommand = New OleDbCommand("INSERT INTO [tblMIMETypePropeties] ([Server name],[Web Site Name] ,[Site Index],[File Extension],[MIME Type]) VALUES (?,?,?,?,?)", objCn)
                     da.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                     da.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                     da.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId

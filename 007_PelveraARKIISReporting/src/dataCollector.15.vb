@@ -158,7 +158,7 @@ Partial Public Class dataCollector
                 "[Cookie Regenerate expired session ID]," & _
                 "[Use hosting identity for impersonation]" & _
                 ")" & _
-                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
 
                 'To add value Server Name against Server name column in tblVirSessionStateProperties table.'
                 objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -192,7 +192,7 @@ Partial Public Class dataCollector
                 "[Cookie Regenerate expired session ID]," & _
                 "[Use hosting identity for impersonation]" & _
                 ")" & _
-                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
 
                 'To add value Server Name against Server name column in tblApplicationSessionStateProperties table.'
                 objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -223,7 +223,7 @@ Partial Public Class dataCollector
                 "[Cookie Regenerate expired session ID]," & _
                 "[Use hosting identity for impersonation]" & _
                 ")" & _
-                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                " VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
 
                 'To add value Server Name against Server name column in tblSessionStateProperties table.'
                 objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -348,7 +348,7 @@ Partial Public Class dataCollector
                     "[Application Name]," & _
                     "[Value]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?,?)", objCn)
 
 
                     'To add the Server Name to tblVirApplicationSetting column.'
@@ -377,7 +377,7 @@ Partial Public Class dataCollector
                     "[Applications Name]," & _
                     "[Value]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?,?)", objCn)
 
 
                     'To add the Server Name to tblApplicationSetting column.'
@@ -404,7 +404,7 @@ Partial Public Class dataCollector
                     "[Application Name]," & _
                     "[Value]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?)", objCn)
 
                     'To add the Server Name to tblApplicationSetting column.'
                     objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -507,7 +507,7 @@ Partial Public Class dataCollector
                     "[Connection Strings]," & _
                     "[Provider Name]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?,?,?)", objCn)
 
                     'For adding the Server Name against Server name column in tblVirConnectionStrings.'
                     objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
@@ -532,7 +532,7 @@ Partial Public Class dataCollector
                     "[Connection Strings]," & _
                     "[Provider Name]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?,?,?)", objCn)
 
 
                     'For adding the Server Name against Server name column in tblApplicationConnectionStrings.'
@@ -555,7 +555,7 @@ Partial Public Class dataCollector
                     "[Connection Strings]," & _
                     "[Provider Name]" & _
                     ")" & _
-                    " VALUES (?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                    " VALUES (?,?,?,?,?,?)", objCn)
 
                     'For adding the Server Name against Server name column in tblConnectionStrings.'
                     objDataAdapter.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername

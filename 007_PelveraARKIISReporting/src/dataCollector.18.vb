@@ -76,7 +76,7 @@ Partial Public Class dataCollector
 
                 insertAdapter.InsertCommand = New System.Data.OleDb.OleDbCommand("INSERT INTO [tblVirtualDirectorySize] ([Server name],[Directory Path],[Directory Name],[Site Index],[Physical Path],[Size (KB)] ) " & _
                                                                                     " VALUES (?,?,?,?,?,?)", _
-                                                                                     DirectCast(objcn, System.Data.OleDb.OleDbConnection))
+                                                                                     objcn)
                 
 
                 With insertAdapter
@@ -129,7 +129,7 @@ Partial Public Class dataCollector
 
                 insertAdapter.InsertCommand = New System.Data.OleDb.OleDbCommand("INSERT INTO [tblWebSiteSize] ([Server name],[Web Site Name],[Site Index],[Physical Path],[Size (KB)]) " & _
                                                                                      " VALUES (?,?,?,?,?)", _
-                                                                                     DirectCast(objcn, System.Data.OleDb.OleDbConnection))
+                                                                                     objcn)
 
                 With insertAdapter
                     .InsertCommand.Parameters.Add("@Server name", System.Data.OleDb.OleDbType.VarChar, 1024, "Server name").Value = _servername

@@ -13,7 +13,7 @@ Partial Public Class dataCollector
     Public Function getASPSettings(ByVal objCn As Object) As Boolean
         ' Each of the six groups (behaviour, debugging, session, limits, cache, COM+) gets its own
         ' adapter, used only to hold its InsertCommand; no DataSet is filled or updated. objCn
-        ' must be an already open OleDbConnection, because CType throws on any other type and
+        ' must be an already open OleDbConnection, because its conversion throws on any other type and
         ' ExecuteNonQuery needs an open connection. Either failure is logged and turns into a
         ' False result. The method never opens, closes or disposes objCn, so the caller keeps
         ' ownership of it.
@@ -59,7 +59,7 @@ Partial Public Class dataCollector
                 ' staying in step. The virtual-directory and application forms of this statement
                 ' take twelve markers with four key columns. The site form takes eleven with
                 ' three.
-                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPBehaviorSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPBehaviorSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
@@ -67,13 +67,13 @@ Partial Public Class dataCollector
             ElseIf _isApplicationCollection Then
                 ' The application table stores _virDirectoryName in its [Application Name] column;
                 ' the virtual-directory form puts the same field in [Directory Name].
-                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPBehaviorSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPBehaviorSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             Else
-                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPBehaviorSettings] ([Server name],[Web Site Name] ,[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPBehaviorSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPBehaviorSettings] ([Server name],[Web Site Name] ,[Site Index],[Code Page],[Enable Buffering],[Enable Chunked Encoding],[Enable HTML Fallback],[Enable Parent Paths],[Locale ID],[Restart On Config Change],[Script Language]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPBehaviorSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
@@ -103,14 +103,14 @@ Partial Public Class dataCollector
 
             If _isVirDirCollection Then
 
-                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPDebuggingSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPDebuggingSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             ElseIf _isApplicationCollection Then
 
-                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPDebuggingSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPDebuggingSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
@@ -120,7 +120,7 @@ Partial Public Class dataCollector
                 ' The site-level forms have one column and one marker fewer than the directory
                 ' forms, because [Web Site Name] takes the place of both [Directory Path] and the
                 ' name column.
-                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPDebuggingSettings] ([Server name],[Web Site Name] ,[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPDebuggingSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPDebuggingSettings] ([Server name],[Web Site Name] ,[Site Index],[Calculate Line Numbers], [Catch COM Component Exceptions],[Enable Client-side Debugging],[Enable Log Error Requests],[Enable Server-side Debugging],[Log Errors to NT Log],[Run On End Functions Anonymously],[Script Error Message],[Send Errors To Browser]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPDebuggingSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
@@ -150,21 +150,21 @@ Partial Public Class dataCollector
 
             If _isVirDirCollection Then
 
-                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPSessionSettings] ([Server name],[Directory Path],[Directory Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPSessionSettings] ([Server name],[Directory Path],[Directory Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             ElseIf _isApplicationCollection Then
 
-                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPSessionSettings] ([Server name],[Directory Path],[Application Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPSessionSettings] ([Server name],[Directory Path],[Application Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             Else
 
-                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPSessionSettings] ([Server name],[Web Site Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPSessionSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPSessionSettings] ([Server name],[Web Site Name] ,[Site Index],[New ID On Secure Connection],[Enable Session State],[Maximum Sessions],[Time-out]) VALUES (?,?,?,?,?,?,?)", objCn)
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPSessionSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
@@ -186,19 +186,19 @@ Partial Public Class dataCollector
             dbcmdASPSessionSettings.InsertCommand.ExecuteNonQuery()
 
             If _isVirDirCollection Then
-                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPLimitsSettings] ([Server name],[Directory Path],[Directory Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPLimitsSettings] ([Server name],[Directory Path],[Directory Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             ElseIf _isApplicationCollection Then
-                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPLimitsSettings] ([Server name],[Directory Path],[Application Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPLimitsSettings] ([Server name],[Directory Path],[Application Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             Else
-                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPLimitsSettings] ([Server name],[Web Site Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPLimitsSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPLimitsSettings] ([Server name],[Web Site Name] ,[Site Index],[Client Connection Test Interval],[Maximum Requesting Entity Body Limit],[Queue Length],[Request Queue Time-out],[Response Buffering Limit],[Script Time-out],[Threads Per Processor Limit]) VALUES (?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPLimitsSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
@@ -225,19 +225,19 @@ Partial Public Class dataCollector
             dbcmdASPLimitsSettings.InsertCommand.ExecuteNonQuery()
 
             If _isVirDirCollection Then
-                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPCacheSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPCacheSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             ElseIf _isApplicationCollection Then
-                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPCacheSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPCacheSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             Else
-                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPCacheSettings] ([Server name],[Web Site Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPCacheSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPCacheSettings] ([Server name],[Web Site Name],[Site Index],[Cache Directory Path],[Enable Type Library Caching],[Maximum Disk Cached Files],[Maximum Memory Cached Files],[Maximum Script Engines Cached]) VALUES (?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPCacheSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
@@ -259,19 +259,19 @@ Partial Public Class dataCollector
             dbcmdASPCacheSettings.InsertCommand.ExecuteNonQuery()
 
             If _isVirDirCollection Then
-                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPComPlusSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblVirASPComPlusSettings] ([Server name],[Directory Path],[Directory Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Directory  Name", OleDbType.VarChar, 1024, "Directory  Name").Value = _virDirectoryName
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             ElseIf _isApplicationCollection Then
-                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPComPlusSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblApplicationASPComPlusSettings] ([Server name],[Directory Path],[Application Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Directory Path", OleDbType.VarChar, 1024, "Directory Path").Value = _virDirectoryPath
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = _virDirectoryName
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             Else
-                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPComPlusSettings] ([Server name],[Web Site Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?)", CType(objCn, OleDbConnection))
+                dbcmdASPComPlusSettings.InsertCommand = New OleDbCommand("INSERT INTO [tblASPComPlusSettings] ([Server name],[Web Site Name],[Site Index],[Enable Side by Side Component],[Enable Tracker],[Execute In MTA],[Honor Component Threading Model], [Partition ID],[Side by side Component],[Use Partition]) VALUES (?,?,?,?,?,?,?,?,?,?)", objCn)
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Server name", OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = _webSiteName
                 dbcmdASPComPlusSettings.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
