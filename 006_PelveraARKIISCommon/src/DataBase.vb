@@ -158,7 +158,8 @@ Partial Public Class DataBase
                     ' Repainting of the grid is suspended while it is rebound; the release below
                     ' and the one in the catch must both stay so the window is not left frozen.
                     UIManagement.LockWindowUpdate(DataGrid.Handle)
-                    DataGrid.DataSource = ""
+                    ' Nothing unbinds the grid; Mono's DataGridView refuses a string ("") as a data source.
+                    DataGrid.DataSource = Nothing
                     DataGrid.DataSource = dsResult.Tables(0)
 
                     ' Set only once the table is bound. It is reset to False on an error and left
@@ -167,11 +168,11 @@ Partial Public Class DataBase
                     DataGrid.AllowUserToAddRows = False
 
                     If dsResult.Tables(0).Rows.Count = 0 Then
-                        ' An empty table leaves the grid with no rows, so turning the new-row
-                        ' placeholder back on is what makes Rows(0) exist for the "No data
-                        ' available" marker; without it the next line throws and the catch reports
-                        ' the query as failed.
-                        DataGrid.AllowUserToAddRows = True
+                        ' An empty table leaves the grid with no rows, so the "No data available"
+                        ' marker gets a row of the (text) first column to itself: Mono's grid shows
+                        ' no value in a new-row placeholder.
+                        dsResult.Tables(0).Columns(0).DataType = GetType(String)
+                        dsResult.Tables(0).Rows.Add("No data available")
                         DataGrid.Rows(0).DefaultCellStyle.BackColor = Color.Wheat
                         DataGrid.Rows(0).DefaultCellStyle.SelectionForeColor = Color.Wheat
                         DataGrid.Rows(0).Cells(0).Value = "No data available"
