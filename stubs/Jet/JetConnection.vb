@@ -89,6 +89,10 @@ Namespace Global.Jet
             _state = ConnectionState.Open
         End Sub
 
+        Shared Sub New()
+            SqliteFunction.RegisterFunction(GetType(JetFormat))
+        End Sub
+
         Friend Shared Function OpenSqlite(path As String) As SqliteConnection
             Dim cn As New SqliteConnection("Data Source=" & path & ";Version=3")
             cn.Open()

@@ -3,6 +3,7 @@
 Imports System.Globalization
 Imports System.Text
 Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
 
 Namespace Global.Jet
 
@@ -99,5 +100,32 @@ Namespace Global.Jet
             Return "'" & body & "' ESCAPE '\'"
         End Function
     End Module
+
+    ''' <summary>Jet's Format(date, pattern) in SQL, e.g. format([Col], 'yyyymmddhhMMss') (VBA patterns:
+    ''' case-insensitive, m after h is minutes); a value that is no date comes back as text.</summary>
+    <SqliteFunction(Name:="format", Arguments:=2, FuncType:=FunctionType.Scalar)>
+    Public Class JetFormat
+        Inherits SqliteFunction
+
+        Public Overrides Function Invoke(args() As Object) As Object
+            Dim d As Date
+            If args(0) Is Nothing OrElse TypeOf args(0) Is DBNull Then Return DBNull.Value
+            If Not Date.TryParse(Convert.ToString(args(0), CultureInfo.InvariantCulture), CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return Convert.ToString(args(0))
+            Dim pattern As New StringBuilder
+            Dim afterHour As Boolean = False
+            For Each m As Match In Regex.Matches(Convert.ToString(args(1)), "(?i)yyyy|yy|mm|m|dd|d|hh|h|nn|n|ss|s|.")
+                Dim token As String = m.Value.ToLowerInvariant()
+                Select Case token(0)
+                    Case "y"c, "d"c, "s"c : pattern.Append(token)
+                    Case "h"c : pattern.Append(token.ToUpperInvariant())
+                    Case "n"c : pattern.Append(token.Replace("n", "m"))
+                    Case "m"c : pattern.Append(If(afterHour, token, token.ToUpperInvariant()))
+                    Case Else : pattern.Append("\" & m.Value)
+                End Select
+                afterHour = token(0) = "h"c
+            Next
+            Return d.ToString(pattern.ToString(), CultureInfo.InvariantCulture)
+        End Function
+    End Class
 
 End Namespace
