@@ -1,6 +1,7 @@
 ' Stand-in for the System.Data.OleDb classes that the program uses with the Jet 4.0 provider
 ' (Mono's System.Data.OleDb throws "not implemented"). They hand on to the Jet stand-in engine
-' (stubs/Jet, assembly Jet: SQLite files through Mono.Data.Sqlite; OleDbType is the framework's).
+' (stubs/Jet, assembly Jet: SQLite files through Mono.Data.Sqlite). OleDbType and OleDbException
+' stay the framework's: the code only names them.
 '
 ' How a project joins it: this file is compiled into the project, where VB takes its types over the
 ' framework's ones of the same name; the engine is referenced. Add to the project's .vbproj:
