@@ -1,28 +1,38 @@
+Imports System.Collections
 Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.Windows.Forms
 Imports Pelvera.ARKIIS.Common
+Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
-' The program keeps process-wide state that the tests of every area touch (the active error log
-' writer, the data folder's databases), so test classes run one after another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
-' The data folder is Product.GetApplicationStartupPath: under the test host, which has no installer
-' state beside it, the common application data folder's ARKIIS7. Each test works in a folder of its
-' own inside it, named through the relative database names the methods accept, except the saved
-' filter one, whose methods use the data folder itself.
 Public Class CommonDatabaseTests
+    Implements IDisposable
 
     Private Shared ReadOnly DataDatabases As String() = {"WebSiteData.mdb", "WebSiteDotNetData.mdb", "WebSiteVirDirData.mdb", "AppPoolDataDB.mdb", "ApplicationWebSiteData.mdb", "ApplicationDotNetData.mdb"}
+    Private ReadOnly installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "arkiis-db-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly writer As IErrorLogWriter
 
-    ' A new folder inside the data folder (its name is returned); errors are logged into it.
-    Private Shared Function NewFolder(ByRef folder As String) As String
-        Dim name As String = "test-" & Guid.NewGuid().ToString("N")
-        folder = Path.Combine(Product.GetApplicationStartupPath(), name)
+    ' Each test has a data folder of its own, which the installer's saved state beside the program
+    ' names; errors are logged into it.
+    Public Sub New()
+        Dim saved As New Hashtable()
+        saved("ProgramData") = folder
+        Using stream As FileStream = File.Create(installState)
+            Dim state As New Hashtable()
+            state("_reserved_nestedSavedStates") = New IDictionary() {saved}
+            Call New SoapFormatter().Serialize(stream, state)
+        End Using
         Directory.CreateDirectory(folder)
-        Pelvera.Office.Application.Logging.ErrorLog.CreateErrorLogWriter(Pelvera.Office.Application.Logging.LogFileType.TextFile).ErrorLogPath = folder
-        Return name
-    End Function
+        writer = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
+        writer.ErrorLogPath = folder
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ErrorLog.CloseErrorLogWriter(writer)
+        File.Delete(installState)
+    End Sub
 
     Private Shared Function TableNames(file As String) As List(Of String)
         Dim catalog As Object = CreateObject("ADOX.Catalog")
@@ -36,8 +46,6 @@ Public Class CommonDatabaseTests
 
     <Fact>
     Public Sub CheckandCreateDBCreatesEveryDatabaseThenEmptiesOnlyTheDataOnes()
-        Dim folder As String = Nothing
-        Dim name As String = NewFolder(folder)
         Dim db As New DataBase()
 
         Assert.True(db.CheckandCreateDB(folder, False))
@@ -47,18 +55,15 @@ Public Class CommonDatabaseTests
 
         Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblServerList ([Server Name]) VALUES ('WEB01')", folder & "\IISGlobalDatabase.mdb"))
         Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblAppPoolGeneral ([Server name]) VALUES ('WEB01')", folder & "\AppPoolDataDB.mdb"))
-        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", name & "\AppPoolDataDB.mdb"))
+        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", "AppPoolDataDB.mdb"))
 
         Assert.True(db.CheckandCreateDB(folder, False))
-        Assert.Equal(0, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", name & "\AppPoolDataDB.mdb"))
-        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblServerList where [Server Name] = 'web01'", name & "\IISGlobalDatabase.mdb"))
-        Directory.Delete(folder, True)
+        Assert.Equal(0, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", "AppPoolDataDB.mdb"))
+        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblServerList where [Server Name] = 'web01'", "IISGlobalDatabase.mdb"))
     End Sub
 
     <Fact>
     Public Sub ReadRecordFillsTheGridOrShowsNoDataAvailable()
-        Dim folder As String = Nothing
-        Dim name As String = NewFolder(folder)
         Dim db As New DataBase()
         Assert.True(db.CheckandCreateDB(folder, False))
         For Each row As String In {"'WEB01','Default Web Site','1'", "'WEB02','Intranet','2'"}
@@ -68,33 +73,29 @@ Public Class CommonDatabaseTests
         Using form As New Form(), grid As New DataGridView()
             form.Controls.Add(grid)
             Dim executed As Boolean
-            db.ReadRecord("Select [Server name],[Web Site Name] from tblGeneral where [Site Index] = '2'", grid, name & "\WebSiteData.mdb", False, executed)
+            db.ReadRecord("Select [Server name],[Web Site Name] from tblGeneral where [Site Index] = '2'", grid, "WebSiteData.mdb", False, executed)
             Assert.True(executed)
             Assert.Equal(1, grid.Rows.Count)
             Assert.Equal("Intranet", grid.Rows(0).Cells("Web Site Name").Value)
 
-            db.ReadRecord("Select [Server name] from tblGeneral where [Server name] = 'WEB03'", grid, name & "\WebSiteData.mdb", False, executed)
+            db.ReadRecord("Select [Server name] from tblGeneral where [Server name] = 'WEB03'", grid, "WebSiteData.mdb", False, executed)
             Assert.True(executed)
             Assert.Equal("No data available", grid.Rows(0).Cells(0).Value)
         End Using
-        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
     Public Sub SavedFilterWrittenThroughAdoNarrowsTheReportQueryUntilDeleted()
-        Dim folder As String = Nothing
-        NewFolder(folder)
-        Dim dataFolder As String = Product.GetApplicationStartupPath()
         Dim db As New DataBase()
-        Assert.True(db.CheckandCreateDB(dataFolder, False))
-        Dim reportID As String = Path.GetFileName(folder)
+        Assert.True(db.CheckandCreateDB(folder, False))
+        Dim reportID As String = "R1"
         For Each row As String In {"'WEB01','Default Web Site'", "'WEB02','Intranet'"}
-            Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblGeneral ([Server name],[Web Site Name],[Site Index]) VALUES (" & row & ",'" & reportID & "')", dataFolder & "\WebSiteData.mdb"))
+            Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblGeneral ([Server name],[Web Site Name],[Site Index]) VALUES (" & row & ",'" & reportID & "')", folder & "\WebSiteData.mdb"))
         Next
 
         ' The filter is saved as the saved-filter dialog does it, through ADO recordsets.
         Dim connection As Object = Nothing
-        Assert.True(db.OpenADOConnection(connection, dataFolder & "\SavedFilters.src"))
+        Assert.True(db.OpenADOConnection(connection, folder & "\SavedFilters.src"))
         Dim columns As Object = db.OpenADORecordSet("Select * from tblSavedFilterColumnsList Where 1=2", connection)
         columns.AddNew()
         columns("Filter Name") = "Intranet sites"
@@ -130,7 +131,6 @@ Public Class CommonDatabaseTests
         query = reportQuery
         Assert.True(db.GetFilterConditionforQuickFilterORAdvancedfilter(reportID, "0", reportQuery, query, False))
         Assert.Equal(reportQuery, query)
-        Directory.Delete(folder, True)
     End Sub
 
 End Class
