@@ -32,6 +32,7 @@ Public Class CommonDatabaseTests
     Public Sub Dispose() Implements IDisposable.Dispose
         ErrorLog.CloseErrorLogWriter(writer)
         File.Delete(installState)
+        Directory.Delete(folder, True)
     End Sub
 
     Private Shared Function TableNames(file As String) As List(Of String)
