@@ -204,7 +204,7 @@ Partial Public Class MainForm
             appPoolsForm = Nothing
         End Try
     End Sub
-    Public Sub SendRequestCheckedToolBar() Implements IToolBarUpdate2.SendRequestCheckedToolBar
+    Public Sub SendRequestCheckedToolBar() Implements ITreeViewToolBarUpdate.SendRequestCheckedToolBar
         Try
             TreeViewToolbarChecked()
         Catch ex As Exception
@@ -489,7 +489,7 @@ Partial Public Class MainForm
     ''' and IsBuiltinPowerExport False. frmPowerExport is constructed before these flags change, so
     ''' only code that runs once the dialog is shown sees the new values.
     ''' </summary>
-    Private Sub WebSiteSettingsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WebSiteSettingsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WebSiteSettingsToolStripMenuItem.Click
         Dim database As New Common.DataBase
         Dim _objPowerExport As New frmPowerExport(False)
         Try
@@ -528,7 +528,7 @@ Partial Public Class MainForm
     ''' This is the same flow as the web site command, with IsVirtualDirectoryReports set. Here the
     ''' flags are assigned before the Try block.
     ''' </summary>
-    Private Sub VirtualDirectoriesReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub VirtualDirectoriesReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VirtualDirectoriesReports.Click
         Dim database As New Common.DataBase
         Dim _objPowerExport As New frmPowerExport(False)
         IsVirtualDirectoryReports = True
@@ -566,7 +566,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' This is the same flow as the web site command, with IsApplicationPoolReports set.
     ''' </summary>
-    Private Sub ApplicationPoolReportsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ApplicationPoolReportsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplicationPoolReportsToolStripMenuItem.Click
         Dim database As New Common.DataBase
         Dim _objPowerExport As New frmPowerExport(False)
         Try
@@ -606,7 +606,7 @@ Partial Public Class MainForm
     ''' tblReports and seeds it through InsertValues when the table is empty, whether or not the
     ''' export dialog was shown.
     ''' </summary>
-    Private Sub BuiltinReportsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BuiltinReportsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BuiltinReportsToolStripMenuItem1.Click
         Dim database As New Common.DataBase
         Dim _objPowerExport As New frmPowerExport(False)
         Dim _objBuiltinReportData As New frmBuiltinReport()
@@ -657,7 +657,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' for implementing scheduling reports
     ''' </summary>
-    Private Sub mnutaskManager_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnutaskManager_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnutaskManager.Click
         ' The scheduled task form is shown as a non-modal MDI child only when GetTaskExists
         ' returns True; otherwise the new form is never shown. Show returns at once, so clearing
         ' the local in Finally does not close the window.

@@ -117,7 +117,7 @@ Partial Public Class MainForm
     Return IsTaskExists
   End Function
 
-  Private Sub comparisonReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub comparisonReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles comparisonReports.Click
     Dim ObjfrmComparisonReports As New frmComparisonReports
     Try
       Me.IsComparisonReports = True
@@ -129,7 +129,7 @@ Partial Public Class MainForm
       ObjfrmComparisonReports = Nothing
     End Try
   End Sub
-  Private Sub mnuApplicationsReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub mnuApplicationsReports_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuApplicationsReports.Click
     Dim ObjDataBase As New DataBase
     Dim ObjfrmPowerExport As New frmPowerExport(False)
     ' All mode flags are reset together so only the Applications power export mode is active when
@@ -166,7 +166,7 @@ Partial Public Class MainForm
     End Try
   End Sub
 
-  Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tvrCancel.Click
     pnlReportsbyGroup.Visible = False
     ShowActionPaneToolStripMenuItem.Checked = False
   End Sub
@@ -182,7 +182,7 @@ Partial Public Class MainForm
                                 System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
     End Try
   End Sub
-  Private Sub tvrHide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub tvrHide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tvrHide.Click
     Dim iSplitter As Long
     Try
       ' _blnautoHide guards against adding a second side strip while the pane is already hidden.
@@ -215,7 +215,7 @@ Partial Public Class MainForm
     End Try
   End Sub
 
-  Private Sub toolStripReportButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub toolStripReportButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolStripReportButton.Click
     Try
       pnlReportsbyGroup.Visible = True
       Dim iSplitter As Long
@@ -232,7 +232,7 @@ Partial Public Class MainForm
 
   End Sub
 
-  Private Sub toolReportsbyGroup_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub toolReportsbyGroup_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles toolReportsbyGroup.Resize
     ' 120 pixels are left for the other toolbar items. For example, a width of 300 gives the combo
     ' 180. At or below 120 the combo is not resized.
     If toolReportsbyGroup.Width <= 120 Then
@@ -242,7 +242,7 @@ Partial Public Class MainForm
     cmbGroup.Visible = True
   End Sub
 
-  Private Sub cmbGroup_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub cmbGroup_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbGroup.SelectedIndexChanged
     Dim objDBSupport As New DBSupport
     Try
       ' LockWindowUpdate stops redraw of the form while the tree is refilled, and passing zero
@@ -258,7 +258,7 @@ Partial Public Class MainForm
     End Try
   End Sub
 
-  Private Sub tvwReportsbyGroup_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+  Private Sub tvwReportsbyGroup_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwReportsbyGroup.AfterSelect
     Dim Parentname As String = String.Empty
     Dim childName As String = String.Empty
     Dim htRepName As String = String.Empty
@@ -472,7 +472,7 @@ Partial Public Class MainForm
     Return IsASPdotNETSettings
   End Function
 
-  Private Sub ShowActionPaneToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub ShowActionPaneToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowActionPaneToolStripMenuItem.Click
     Try
       ' This toggles the pane and keeps the menu check mark in step with its visibility.
       If ShowActionPaneToolStripMenuItem.Checked = True Then
@@ -493,7 +493,7 @@ Partial Public Class MainForm
   ''' This flag is set only by the Open button and double-click, and is consumed by AfterSelect.
   ''' </summary>
   Private _isCmdOpenSelected As Boolean = False
-  Private Sub cmdOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub cmdOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOpen.Click
     Dim objSelNode As TreeNode
     objSelNode = tvwReportsbyGroup.SelectedNode
     ' ByMouse is needed here, because an Unknown action would make AfterSelect return at once.
@@ -515,7 +515,7 @@ Partial Public Class MainForm
   ''' The selected node is used, not the clicked node in e, so this path opens whatever AfterSelect
   ''' last left selected.
   ''' </summary>
-  Private Sub tvwReportsbyGroup_NodeMouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs)
+  Private Sub tvwReportsbyGroup_NodeMouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwReportsbyGroup.NodeMouseDoubleClick
     Dim objSelNode As TreeNode
     objSelNode = tvwReportsbyGroup.SelectedNode
     Dim TVEvent As New TreeViewEventArgs(objSelNode, TreeViewAction.ByMouse)
@@ -530,7 +530,7 @@ Partial Public Class MainForm
     End Try
   End Sub
 
-  Private Sub ComparisonReportsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub ComparisonReportsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComparisonReportsToolStripMenuItem1.Click
     Dim ObjfrmComparisonReports As New frmComparisonReports
     Try
       Me.IsComparisonReports = True

@@ -13,7 +13,7 @@ Partial Public Class MainForm
     Implements IToolBarUpdate2
     Implements ITreeViewToolBarUpdate
 
-    Private Sub ComparisonReportsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ComparisonReportsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComparisonReportsToolStripMenuItem.Click
 
         Dim objfrmComparisonReports As New frmComparisonReports()
         Try
@@ -29,7 +29,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub CutomReportsmenuitem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CutomReportsmenuitem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CutomReportsmenuitem.Click
         Dim strCustomreportsname As List(Of String) = Nothing
         strCustomreportsname = GetCustomReportNameCurrentUse()
         ' The names of custom reports already open in MDI children go to the editor as its last
@@ -55,7 +55,7 @@ Partial Public Class MainForm
         End Try
 
     End Sub
-    Private Sub CustomReportstoolStripMenuitem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CustomReportstoolStripMenuitem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CustomReportstoolStripMenuitem.Click
         Dim strCustomreportsname As List(Of String) = Nothing
         strCustomreportsname = GetCustomReportNameCurrentUse()
         Dim objeditcustomreport As New frmEditCustomReports(Nothing, False, "", False, strCustomreportsname)
@@ -72,7 +72,7 @@ Partial Public Class MainForm
             objeditcustomreport = Nothing
         End Try
     End Sub
-    Private Sub CustomReports_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CustomReports_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CustomReports.Click
 
         Dim strCustomreportsname As List(Of String) = Nothing
         strCustomreportsname = GetCustomReportNameCurrentUse()
@@ -121,7 +121,7 @@ Partial Public Class MainForm
         End Try
     End Function
 
-    Private Sub CustomReportsmnuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CustomReportsmnuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CustomReportsmnuItem.Click
         Dim objReportManagement As New DataBase
         Dim objPowerExport As New frmPowerExport(True)
 

@@ -65,7 +65,7 @@ Partial Public Class frmBuiltinReportsData
         End Try
     End Sub
 
-    Private Sub cmdCreateNewFilter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdCreateNewFilter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateNewFilter.Click
         Dim obj As New DataBase
         Dim actChild As Object = Nothing
         Dim ifExists As Boolean
@@ -242,7 +242,7 @@ Partial Public Class frmBuiltinReportsData
     End Sub
 
     'Gets the Advanced Filter Name of the selected Server Name and populates in the cboAdvancedfilter combobox
-    Public Sub GetAdvancedFilterName() Implements Pelvera.ARKIIS.Common.IBuiltinReports.GetAdvancedFilterName
+    Public Sub GetAdvancedFilterName()
         Dim obj As New DataBase
         Dim actChild As Object
         Try

@@ -547,7 +547,7 @@ Public Class frmCustomReports
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property CustomCurrentQuery() As String Implements IReportPaneInfo.CustomCurrentQuery
+    Public ReadOnly Property CustomCurrentQuery() As String Implements ICustomReportInfo.CustomCurrentQuery
         Get
             Return ""
         End Get
@@ -559,7 +559,7 @@ Public Class frmCustomReports
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property CustomResultQuery() As String Implements IReportPaneInfo.CustomResultQuery
+    Public ReadOnly Property CustomResultQuery() As String Implements ICustomReportInfo.CustomResultQuery
         Get
             Return ""
         End Get
