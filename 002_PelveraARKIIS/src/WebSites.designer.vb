@@ -704,7 +704,7 @@ Partial Class WebSites
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents pnlFilterOptions As System.Windows.Forms.Panel
     Friend WithEvents txtEnteredValue As System.Windows.Forms.TextBox
-    Private WithEvents cboAdvancedFilters As System.Windows.Forms.ComboBox
+    Friend WithEvents cboAdvancedFilters As System.Windows.Forms.ComboBox
     Friend WithEvents cmdDeleteFilter As System.Windows.Forms.Button
     Friend WithEvents cmdGoAdvancedfilter As System.Windows.Forms.Button
     Friend WithEvents lblAdvancedFilterName As System.Windows.Forms.Label

@@ -74,7 +74,7 @@ Partial Public Class frmComparisonReports
                 If blnRecordExists = 0 Then
                     ' Pending messages run first so the wait cursor and the opened node paint
                     ' before redrawing is frozen. Other queued UI events can also run here.
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     ' Redrawing of the tree is frozen while nodes are added, and released by
                     ' passing zero below.
                     mVariables.LockWindowUpdate(CLng(tvwCompare.Handle))
@@ -91,7 +91,7 @@ Partial Public Class frmComparisonReports
 
                 Dim strFlag As String
 
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
 
                 mVariables.LockWindowUpdate(CLng(tvwCompare.Handle))
 
@@ -315,7 +315,7 @@ Partial Public Class frmComparisonReports
                 blnRecordExists = objDatabase.NumberOfRecords(query, _webSiteVirDirMDBName)
 
                 If blnRecordExists = 0 Then
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     mVariables.LockWindowUpdate(CLng(tvwBaseline.Handle))
                     ' Unlike the compare tree, the result is ignored and Select All is never
                     ' enabled from this tree.
@@ -327,7 +327,7 @@ Partial Public Class frmComparisonReports
             ElseIf tvwBaseline.SelectedNode.ImageKey = "Server" And tvwBaseline.SelectedNode.LastNode.Text = "Loading" Then
 
                 Dim strFlag As String
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
 
                 mVariables.LockWindowUpdate(CLng(tvwBaseline.Handle))
                 ' If Web sitePage is Loaded first this code will enumerate

@@ -514,7 +514,7 @@ Partial Public Class frmPowerExport
         Try
             If MainForm.IsBuiltinPowerExport Then
                 If IsBuiltinWebSite Then
-                    Filterdatagrid.Columns.Item("Web Site Name").HeaderText = WEBSITES
+                    Filterdatagrid.Columns.Item("Web Site Name").HeaderText = mVariables.WEBSITES
                 ElseIf IsBuiltinVirtualDirectory Then
                     Filterdatagrid.Columns.Item("Web Site Name").HeaderText = VIRDIR
                 ElseIf IsBuiltinApplicationPool Then
@@ -523,7 +523,7 @@ Partial Public Class frmPowerExport
                 End If
             Else
                 If MainForm.IsWebSiteReports Then
-                    Filterdatagrid.Columns.Item("Web Site Name").HeaderText = WEBSITES
+                    Filterdatagrid.Columns.Item("Web Site Name").HeaderText = mVariables.WEBSITES
 
                 ElseIf MainForm.IsVirtualDirectoryReports Then
                     Filterdatagrid.Columns.Item("Virtual Directory Name").HeaderText = VIRDIR

@@ -277,7 +277,7 @@ Partial Public Class frmPowerExport
             If e.RowIndex < 0 Then
                 Return
             End If
-            If Filterdatagrid.Columns(e.ColumnIndex).HeaderText = FILTER Then
+            If Filterdatagrid.Columns(e.ColumnIndex).HeaderText = mVariables.FILTER Then
                 ' AllFields is cleared on every Filter click, so the dialog never receives fields
                 ' left over from a previous row unless they are set again after this point.
                 AllFields = CType(Nothing, String())
@@ -480,7 +480,7 @@ Partial Public Class frmPowerExport
                     UpdateFilter(CustReportType, custRepName, serverName, "Edit", "[Filter]")
                     UpdateFilter(CustReportType, custRepName, serverName, frmpowerexportfilter.FilterSelected, "[Filter Name]")
                 End If
-            ElseIf Filterdatagrid.Columns(e.ColumnIndex).HeaderText = WEBSITES Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = VIRDIR Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = APPPOOL Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = APP Then
+            ElseIf Filterdatagrid.Columns(e.ColumnIndex).HeaderText = mVariables.WEBSITES Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = VIRDIR Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = APPPOOL Or Filterdatagrid.Columns(e.ColumnIndex).HeaderText = APP Then
                 'Opens frmAddServer to show the Tree view of the selected server(s) with its websites
                 objAddserver = New frmAddServer
                 'Change label and its discription for web sites reports

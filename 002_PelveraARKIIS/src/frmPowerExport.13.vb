@@ -18,7 +18,7 @@ Partial Public Class frmPowerExport
                 Value = Filterdatagrid.Columns.Item(e.ColumnIndex).HeaderText.Trim
                 ' The trimmed header text must equal one of these constants exactly; a renamed or
                 ' re-cased header turns the hand cursor off.
-                If Value = FILTER Or Value = WEBSITES Or Value = VIRDIR Or Value = APPPOOL Or Value = APP Then
+                If Value = mVariables.FILTER Or Value = mVariables.WEBSITES Or Value = VIRDIR Or Value = APPPOOL Or Value = APP Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 End If
             End If
@@ -36,7 +36,7 @@ Partial Public Class frmPowerExport
             Dim Value As String = String.Empty
             If (e.ColumnIndex.ToString() = "3" Or e.ColumnIndex.ToString() = "4") AndAlso e.RowIndex >= 0 Then
                 Value = Filterdatagrid.Columns.Item(e.ColumnIndex).HeaderText.Trim
-                If Value = FILTER Or Value = WEBSITES Or Value = VIRDIR Or Value = APPPOOL Or Value = APP Then
+                If Value = mVariables.FILTER Or Value = mVariables.WEBSITES Or Value = VIRDIR Or Value = APPPOOL Or Value = APP Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Hand
                 End If
             End If

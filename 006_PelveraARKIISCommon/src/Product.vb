@@ -15,6 +15,11 @@ Public Enum EvalTypeEnum
     Full = 2
     NFRLicense = 3
     MultiServer = 4
+    EnterpriseSBSTechPreview = 5
+    EnterpriseTrial = 6
+    TerminalServer = 7
+    EvaluationEdition = 8
+    corporate = 9
 End Enum
 
 ''' <summary>
