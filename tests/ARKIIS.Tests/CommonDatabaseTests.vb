@@ -1,0 +1,137 @@
+Imports System.Collections
+Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Soap
+Imports System.Windows.Forms
+Imports Pelvera.ARKIIS.Common
+Imports Pelvera.Office.Application.Logging
+Imports Xunit
+
+Public Class CommonDatabaseTests
+    Implements IDisposable
+
+    Private Shared ReadOnly DataDatabases As String() = {"WebSiteData.mdb", "WebSiteDotNetData.mdb", "WebSiteVirDirData.mdb", "AppPoolDataDB.mdb", "ApplicationWebSiteData.mdb", "ApplicationDotNetData.mdb"}
+    Private ReadOnly installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "arkiis-db-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly writer As IErrorLogWriter
+
+    ' Each test has a data folder of its own, which the installer's saved state beside the program
+    ' names; errors are logged into it.
+    Public Sub New()
+        Dim saved As New Hashtable()
+        saved("ProgramData") = folder
+        Using stream As FileStream = File.Create(installState)
+            Dim state As New Hashtable()
+            state("_reserved_nestedSavedStates") = New IDictionary() {saved}
+            Call New SoapFormatter().Serialize(stream, state)
+        End Using
+        Directory.CreateDirectory(folder)
+        writer = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
+        writer.ErrorLogPath = folder
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ErrorLog.CloseErrorLogWriter(writer)
+        File.Delete(installState)
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Shared Function TableNames(file As String) As List(Of String)
+        Dim catalog As Object = CreateObject("ADOX.Catalog")
+        catalog.ActiveConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & file
+        Dim names As New List(Of String)
+        For Each table As Object In catalog.Tables
+            If table.Type = "TABLE" Then names.Add(table.Name)
+        Next
+        Return names
+    End Function
+
+    <Fact>
+    Public Sub CheckandCreateDBCreatesEveryDatabaseThenEmptiesOnlyTheDataOnes()
+        Dim db As New DataBase()
+
+        Assert.True(db.CheckandCreateDB(folder, False))
+        Assert.Equal(37, TableNames(Path.Combine(folder, "IISGlobalDatabase.mdb")).Count)
+        Assert.Equal({"tblSavedFilterColumnsList", "tblSavedFilterConditions", "tblSavedFilters"}, TableNames(Path.Combine(folder, "SavedFilters.src")).OrderBy(Function(n) n))
+        Assert.Equal({30, 28, 32, 8, 29, 14}, DataDatabases.Select(Function(n) TableNames(Path.Combine(folder, n)).Count))
+
+        Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblServerList ([Server Name]) VALUES ('WEB01')", folder & "\IISGlobalDatabase.mdb"))
+        Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblAppPoolGeneral ([Server name]) VALUES ('WEB01')", folder & "\AppPoolDataDB.mdb"))
+        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", "AppPoolDataDB.mdb"))
+
+        Assert.True(db.CheckandCreateDB(folder, False))
+        Assert.Equal(0, db.NumberOfRecords("Select Count(*) from tblAppPoolGeneral", "AppPoolDataDB.mdb"))
+        Assert.Equal(1, db.NumberOfRecords("Select Count(*) from tblServerList where [Server Name] = 'web01'", "IISGlobalDatabase.mdb"))
+    End Sub
+
+    <Fact>
+    Public Sub ReadRecordFillsTheGridOrShowsNoDataAvailable()
+        Dim db As New DataBase()
+        Assert.True(db.CheckandCreateDB(folder, False))
+        For Each row As String In {"'WEB01','Default Web Site','1'", "'WEB02','Intranet','2'"}
+            Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblGeneral ([Server name],[Web Site Name],[Site Index]) VALUES (" & row & ")", folder & "\WebSiteData.mdb"))
+        Next
+
+        Using form As New Form(), grid As New DataGridView()
+            form.Controls.Add(grid)
+            Dim executed As Boolean
+            db.ReadRecord("Select [Server name],[Web Site Name] from tblGeneral where [Site Index] = '2'", grid, "WebSiteData.mdb", False, executed)
+            Assert.True(executed)
+            Assert.Equal(1, grid.Rows.Count)
+            Assert.Equal("Intranet", grid.Rows(0).Cells("Web Site Name").Value)
+
+            db.ReadRecord("Select [Server name] from tblGeneral where [Server name] = 'WEB03'", grid, "WebSiteData.mdb", False, executed)
+            Assert.True(executed)
+            Assert.Equal("No data available", grid.Rows(0).Cells(0).Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavedFilterWrittenThroughAdoNarrowsTheReportQueryUntilDeleted()
+        Dim db As New DataBase()
+        Assert.True(db.CheckandCreateDB(folder, False))
+        Dim reportID As String = "R1"
+        For Each row As String In {"'WEB01','Default Web Site'", "'WEB02','Intranet'"}
+            Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblGeneral ([Server name],[Web Site Name],[Site Index]) VALUES (" & row & ",'" & reportID & "')", folder & "\WebSiteData.mdb"))
+        Next
+
+        ' The filter is saved as the saved-filter dialog does it, through ADO recordsets.
+        Dim connection As Object = Nothing
+        Assert.True(db.OpenADOConnection(connection, folder & "\SavedFilters.src"))
+        Dim columns As Object = db.OpenADORecordSet("Select * from tblSavedFilterColumnsList Where 1=2", connection)
+        columns.AddNew()
+        columns("Filter Name") = "Intranet sites"
+        columns("Report ID") = reportID
+        columns("Report Type") = 0
+        columns("Table Name") = "tblGeneral"
+        columns("Field") = "[Server name], [Web Site Name]"
+        columns.Update()
+        db.CloseADORecordSet(columns)
+        Dim conditions As Object = db.OpenADORecordSet("Select * from [tblSavedFilterConditions] where 1=2", connection)
+        conditions.AddNew()
+        conditions("Filter Name") = "Intranet sites"
+        conditions("Report ID") = reportID
+        conditions("Report Type") = 0
+        conditions("Sno") = 1
+        conditions("Condition") = "[Web Site Name] contains 'tran'"
+        conditions.Update()
+        db.CloseADORecordSet(conditions)
+        db.CloseADOConnection(connection)
+        Assert.True(db.InsertFilterCondition(reportID, "0", False, True, "", "Intranet sites"))
+
+        Dim reportQuery As String = "Select * from tblGeneral where [Site Index] = '" & reportID & "'"
+        Dim query As String = reportQuery
+        Assert.True(db.GetFilterConditionforQuickFilterORAdvancedfilter(reportID, "0", reportQuery, query, False))
+        Using form As New Form(), grid As New DataGridView()
+            form.Controls.Add(grid)
+            db.ReadRecord(query, grid, "WebSiteData.mdb")
+            Assert.Equal(1, grid.Rows.Count)
+            Assert.Equal("WEB02", grid.Rows(0).Cells("Server name").Value)
+        End Using
+
+        db.DeleteFilterCriteria("0", reportID)
+        query = reportQuery
+        Assert.True(db.GetFilterConditionforQuickFilterORAdvancedfilter(reportID, "0", reportQuery, query, False))
+        Assert.Equal(reportQuery, query)
+    End Sub
+
+End Class
