@@ -225,7 +225,7 @@ Public Class frmSchedule
                 IsRunbyScheduler = False
                 ' This turns off the cross-thread access check for every control in the process,
                 ' not just this form.
-                Control.CheckForIllegalCrossThreadCalls = False
+                System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
                 ' The stamp is used for the run folder, the log folder and time-stamped exports,
                 ' so all three share it. Day, hour, minute and second are not zero-padded, and two
                 ' runs of one task in the same second get the same folder.
