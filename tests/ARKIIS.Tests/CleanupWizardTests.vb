@@ -1,6 +1,4 @@
-Imports System.Collections
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Pelvera.ARKIIS
@@ -21,21 +19,12 @@ Public Class CleanupWizardTests
 
     <Fact>
     Public Sub CleanupDeletesTheScheduledTasksAndTheDataFolder()
-        Dim dataFolder As String = Path.Combine(Path.GetTempPath(), "arkiis-cleanup-" & Guid.NewGuid().ToString("N"))
-        Dim installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+        Dim dataFolder As String = NewDataFolder("cleanup")
         Dim tasksFile As String = dataFolder & "-tasks.xml"
         Dim writer As IErrorLogWriter = Nothing
         Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", tasksFile)
         Try
             ' The data folder comes from the installer's saved state beside the program.
-            Dim saved As New Hashtable()
-            saved("ProgramData") = dataFolder
-            Using stream As FileStream = File.Create(installState)
-                Dim state As New Hashtable()
-                state("_reserved_nestedSavedStates") = New IDictionary() {saved}
-                Call New SoapFormatter().Serialize(stream, state)
-            End Using
-            Directory.CreateDirectory(dataFolder)
             Dim connect As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Path.Combine(dataFolder, "IISGlobalDatabase.mdb")
             Call New ADOX.Catalog().Create(connect)
             Using connection As New Jet.JetConnection(connect)
@@ -68,7 +57,7 @@ Public Class CleanupWizardTests
             Assert.False(Directory.Exists(dataFolder))
         Finally
             ErrorLog.CloseErrorLogWriter(writer)
-            File.Delete(installState)
+            File.Delete(InstallStateFile)
             File.Delete(tasksFile)
             Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", Nothing)
         End Try

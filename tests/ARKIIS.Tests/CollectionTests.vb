@@ -1,6 +1,4 @@
-Imports System.Collections
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.Windows.Forms
 Imports Pelvera.ARKIIS.Common
 Imports Pelvera.ARKIIS.UIManagement
@@ -14,22 +12,13 @@ Imports Xunit
 Public Class CollectionTests
     Implements IDisposable
 
-    Private ReadOnly dataFolder As String = Path.Combine(Path.GetTempPath(), "arkiis-collect-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+    Private ReadOnly dataFolder As String = NewDataFolder("collect")
     Private ReadOnly writer As IErrorLogWriter
     Private ReadOnly form As New Form()
     Private ReadOnly grid As New DataGridView()
     Private currentQuery, resultQuery, field, dbName, reportID, refreshServer, whereClause As String
 
     Public Sub New()
-        Dim saved As New Hashtable()
-        saved("ProgramData") = dataFolder
-        Using stream As FileStream = File.Create(installState)
-            Dim state As New Hashtable()
-            state("_reserved_nestedSavedStates") = New IDictionary() {saved}
-            Call New SoapFormatter().Serialize(stream, state)
-        End Using
-        Directory.CreateDirectory(dataFolder)
         writer = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
         writer.ErrorLogPath = dataFolder
         Assert.True(New DataBase().CheckandCreateDB(dataFolder, False))
@@ -40,7 +29,7 @@ Public Class CollectionTests
         grid.Dispose()
         form.Dispose()
         ErrorLog.CloseErrorLogWriter(writer)
-        File.Delete(installState)
+        File.Delete(InstallStateFile)
         Directory.Delete(dataFolder, True)
     End Sub
 

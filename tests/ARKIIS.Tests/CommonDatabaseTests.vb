@@ -1,6 +1,4 @@
-Imports System.Collections
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.Windows.Forms
 Imports Pelvera.ARKIIS.Common
 Imports Pelvera.Office.Application.Logging
@@ -10,28 +8,19 @@ Public Class CommonDatabaseTests
     Implements IDisposable
 
     Private Shared ReadOnly DataDatabases As String() = {"WebSiteData.mdb", "WebSiteDotNetData.mdb", "WebSiteVirDirData.mdb", "AppPoolDataDB.mdb", "ApplicationWebSiteData.mdb", "ApplicationDotNetData.mdb"}
-    Private ReadOnly installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
-    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "arkiis-db-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly folder As String = NewDataFolder("db")
     Private ReadOnly writer As IErrorLogWriter
 
     ' Each test has a data folder of its own, which the installer's saved state beside the program
     ' names; errors are logged into it.
     Public Sub New()
-        Dim saved As New Hashtable()
-        saved("ProgramData") = folder
-        Using stream As FileStream = File.Create(installState)
-            Dim state As New Hashtable()
-            state("_reserved_nestedSavedStates") = New IDictionary() {saved}
-            Call New SoapFormatter().Serialize(stream, state)
-        End Using
-        Directory.CreateDirectory(folder)
         writer = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
         writer.ErrorLogPath = folder
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ErrorLog.CloseErrorLogWriter(writer)
-        File.Delete(installState)
+        File.Delete(InstallStateFile)
         Directory.Delete(folder, True)
     End Sub
 
