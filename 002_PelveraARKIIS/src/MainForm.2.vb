@@ -1,3 +1,4 @@
+Imports UI_Management
 Imports Pelvera.Office.Application.Logging
 Imports Pelvera.ARKIIS.Common
 Imports Pelvera.ARKIIS.UIManagement

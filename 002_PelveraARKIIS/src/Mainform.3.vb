@@ -244,6 +244,9 @@ Partial Public Class MainForm
 
   Private Sub cmbGroup_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbGroup.SelectedIndexChanged
     Dim objDBSupport As New DBSupport
+    ' Mono clears the combo's items while the closing form is disposed, which raises this event
+    ' on a form whose handle is gone; there is no tree left to fill then.
+    If Me.Disposing OrElse Me.IsDisposed Then Return
     Try
       ' LockWindowUpdate stops redraw of the form while the tree is refilled, and passing zero
       ' releases it. Windows allows only one locked window at a time.

@@ -25,6 +25,8 @@ Namespace My
             End If
 
             Dim sql As String
+            ' The installer makes the data folder; a first start without one makes it here.
+            Directory.CreateDirectory(logpath)
             Environment.CurrentDirectory = Common.Product.GetApplicationStartupPath()
             System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
             InitializeProductInfo()
