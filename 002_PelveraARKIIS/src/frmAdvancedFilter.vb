@@ -960,6 +960,12 @@ Public Class frmAdvancedFilter
             mydb = Nothing
         End Try
     End Function
+  Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+      ' Mono raises Activated only through a window manager, and xvfb-run has none: a dialog that
+      ' is not the active form when it is shown gets its Activated here, before Shown as on Windows.
+      If Not Object.ReferenceEquals(Form.ActiveForm, Me) Then OnActivated(System.EventArgs.Empty)
+      MyBase.OnShown(e)
+  End Sub
   Private Sub frmAdvancedFilter_Shown(sender As System.Object, e As System.EventArgs) Handles MyBase.Shown
     cboValue.Text = ""
   End Sub

@@ -35,6 +35,13 @@ Public Class LicenseViewerDialog
         End Try
     End Sub
 
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        ' Mono raises Activated only through a window manager, and xvfb-run has none: a dialog that
+        ' is not the active form when it is shown gets its Activated here, before Shown as on Windows.
+        If Not Object.ReferenceEquals(Form.ActiveForm, Me) Then OnActivated(System.EventArgs.Empty)
+        MyBase.OnShown(e)
+    End Sub
+
     Friend Sub LoadLicense()
         Text = "License Agreement"
 

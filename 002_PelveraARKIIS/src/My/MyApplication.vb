@@ -32,6 +32,9 @@ Namespace My
             InitializeProductInfo()
             Me.splash.Show()
             splash.Refresh()
+            ' Mono paints a form only from the message queue (Refresh alone leaves it black), and
+            ' no message loop runs yet during startup: DoEvents lets the splash paint.
+            System.Windows.Forms.Application.DoEvents()
             ' Cancelling here ends startup before the main form is created. The log writer must
             ' exist first because the shutdown and unhandled-exception handlers write through it.
             If Not InitializeProductErrorLogWriter() Then e.Cancel = True : Exit Sub
@@ -39,9 +42,11 @@ Namespace My
                 splash.LoadDetails()
                 splash.Show()
                 splash.Refresh()
+                System.Windows.Forms.Application.DoEvents()
                 If CheckSupportingFiles() Then
                     splash.Refresh()
                     splash.StartInfo.Text = "Launching application..."
+                    System.Windows.Forms.Application.DoEvents()
                 Else
                     e.Cancel = True : Exit Sub
                 End If
