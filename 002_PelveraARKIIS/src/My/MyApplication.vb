@@ -25,11 +25,16 @@ Namespace My
             End If
 
             Dim sql As String
+            ' The installer makes the data folder; a first start without one makes it here.
+            Directory.CreateDirectory(logpath)
             Environment.CurrentDirectory = Common.Product.GetApplicationStartupPath()
             System.Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
             InitializeProductInfo()
             Me.splash.Show()
             splash.Refresh()
+            ' Mono paints a form only from the message queue (Refresh alone leaves it black), and
+            ' no message loop runs yet during startup: DoEvents lets the splash paint.
+            System.Windows.Forms.Application.DoEvents()
             ' Cancelling here ends startup before the main form is created. The log writer must
             ' exist first because the shutdown and unhandled-exception handlers write through it.
             If Not InitializeProductErrorLogWriter() Then e.Cancel = True : Exit Sub
@@ -37,9 +42,11 @@ Namespace My
                 splash.LoadDetails()
                 splash.Show()
                 splash.Refresh()
+                System.Windows.Forms.Application.DoEvents()
                 If CheckSupportingFiles() Then
                     splash.Refresh()
                     splash.StartInfo.Text = "Launching application..."
+                    System.Windows.Forms.Application.DoEvents()
                 Else
                     e.Cancel = True : Exit Sub
                 End If
