@@ -177,9 +177,9 @@ Public Class DBSupport
     End Function
 
     ''' <summary>
-    ''' The field list of each report: the bracketed columns of its table, read from the data
-    ''' database. Built-in reports of several tables join them with "/" per table, the columns they
-    ''' share listed once.
+    ''' The field list of each report: the columns of its table, read from the data database,
+    ''' without brackets (Power Export brackets each name itself). Built-in reports of several
+    ''' tables join them with "/" per table, the columns they share listed once.
     ''' </summary>
     Public ReadOnly Property WebSiteFieldName() As String()
         Get
@@ -190,6 +190,7 @@ Public Class DBSupport
                 Else
                     fields(index) = TableFields(_mdbNames(index), TableName(index), False)
                 End If
+                fields(index) = fields(index).Replace("[", "").Replace("]", "")
             Next
             Return fields
         End Get

@@ -95,11 +95,11 @@ Partial Public Class frmPowerExport
                 LockWindowUpdate(IntPtr.Zero)
             End If
 
-            ' After expansion, the next visible node is the first child. The "Loading" placeholder
-            ' was added before any real child, so it is still first after the enumerators append
-            ' nodes, and it is removed once below. On a later expand the first child is a real
-            ' node and this block is skipped.
-            If tvwWebSiteCollection.SelectedNode.NextVisibleNode.Text = "Loading" Then
+            ' After expansion, the first child is the "Loading" placeholder (Mono lays out the next
+            ' visible node only after this event). It was added before any real child, so it is
+            ' still first after the enumerators append nodes, and it is removed once below. On a
+            ' later expand the first child is a real node and this block is skipped.
+            If tvwWebSiteCollection.SelectedNode.FirstNode.Text = "Loading" Then
                 ' For a server node the enumerators above have already added the children, so only
                 ' the placeholder removal below is needed.
                 If Not tvwWebSiteCollection.SelectedNode.ImageKey = "Server" Then
@@ -178,7 +178,7 @@ Partial Public Class frmPowerExport
                         Next
                     End If
                 End If
-                tvwWebSiteCollection.Nodes.Remove(tvwWebSiteCollection.SelectedNode.NextVisibleNode)
+                tvwWebSiteCollection.SelectedNode.FirstNode.Remove()
             End If
 
         Catch ex As Exception

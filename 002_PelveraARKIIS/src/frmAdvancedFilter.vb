@@ -896,6 +896,8 @@ Public Class frmAdvancedFilter
                 strSelectCriteria = 0
                 gAdvFilterInfo.ReportType = ReportTypeEnum.ReportTypeWebSiteStandardReport
             End If
+            ' The filter is saved under this report type, the one the wizard and the task runner look up.
+            mobjFilterInfo.SetInfo(SavedFilter.FilterPropertyEnum.FilterPropertyReportType, gAdvFilterInfo.ReportType)
 
             If Len(txtFilterName.Text) = 0 Then
                 MsgBox("Filter name cannot be empty", MsgBoxStyle.Information, "ARKIIS")

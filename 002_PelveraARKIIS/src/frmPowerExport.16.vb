@@ -169,22 +169,22 @@ Partial Public Class frmPowerExport
             ' table it was read from.
             If (MainForm.IsWebSiteReports = True) Then
                 V_TableName = "tblSelectedWebSitePowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             ElseIf (MainForm.IsVirtualDirectoryReports = True) Then
                 V_TableName = "tblSelectedVirtualDirPowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             ElseIf (MainForm.IsApplicationsReports = True) Then
                 V_TableName = "tblSelectedApplicationsPowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             ElseIf (MainForm.IsApplicationPoolReports) Then
                 V_TableName = "tblSelectedApplicationPoolPowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             ElseIf (MainForm.IsBuiltinPowerExport = True) Then
                 V_TableName = "tblSelectedBuiltinPowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             ElseIf MainForm.IsCustomReports = True Then
                 V_TableName = "tblSelectedCustomPowerReports"
-                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, objDatabase.Quotes(filterType), filterColumn, V_WhereClause)
+                objDatabase.UpdateTableWithDefaultFieldValue(V_MDBName, V_TableName, filterColumn, filterType, filterColumn, V_WhereClause)
             End If
 
         Catch ex As Exception

@@ -88,7 +88,7 @@ Partial Public Class frmPowerExport
                     If LoopChoice(1).ToString() = CheckTopTabAdded.ToString() Then
                         Exit For
                     Else
-                        tvwReports.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes.Add(LoopChoice(1), LoopChoice(1), LoopChoice(0) - 1, LoopChoice(0) - 1).Tag = LoopChoice(0)
+                        tvwReports.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes.Add(LoopChoice(1), LoopChoice(1), CInt(LoopChoice(0) - 1), CInt(LoopChoice(0) - 1)).Tag = LoopChoice(0)
                         ' A top tab with no bottom tab stays a leaf and does not update
                         ' CheckTopTabAdded.
                         If LoopChoice(2) = String.Empty Then
@@ -150,7 +150,7 @@ Partial Public Class frmPowerExport
                     If LoopChoice(1).ToString() = CheckTopTabAdded.ToString() Then
                         Exit For
                     Else
-                        tvwReports.Nodes("WebSiteReports").Nodes("ASPdotNetSettings").Nodes.Add(LoopChoice(1), LoopChoice(1), LoopChoice(0) - 1, LoopChoice(0) - 1).Tag = LoopChoice(0)
+                        tvwReports.Nodes("WebSiteReports").Nodes("ASPdotNetSettings").Nodes.Add(LoopChoice(1), LoopChoice(1), CInt(LoopChoice(0) - 1), CInt(LoopChoice(0) - 1)).Tag = LoopChoice(0)
                         If LoopChoice(2) = String.Empty Then
                             Exit For
                         Else

@@ -74,7 +74,7 @@ Partial Public Class frmPowerExport
                         ' The image index is the Report ID minus the first Report ID read, so
                         ' icons must sit in the image list in Report ID order; first ID 40 and row
                         ' ID 43 give image 3.
-                        tvwReports.Nodes("ApplicationPoolReports").Nodes.Add(varRows(1), varRows(1), varRows(0) - CInt(strExpandedText), varRows(0) - CInt(strExpandedText)).Tag = varRows(0)
+                        tvwReports.Nodes("ApplicationPoolReports").Nodes.Add(varRows(1), varRows(1), CInt(varRows(0) - CInt(strExpandedText)), CInt(varRows(0) - CInt(strExpandedText))).Tag = varRows(0)
                         If varRows(2) = String.Empty Then
                             ' A top tab without a bottom tab gets no child query, and the jump
                             ' also skips recording it in CheckTopTabAdded.

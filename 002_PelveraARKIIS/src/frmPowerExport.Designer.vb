@@ -116,7 +116,7 @@ Partial Class frmPowerExport
         '
         Place(Me.picPowerExport, Me, 0, 0, 640, 62, "") : Me.picPowerExport.BackColor = System.Drawing.Color.White
         Place(Me.lblSteps, Me, 12, 8, 480, 18, "") : Me.lblSteps.Font = New System.Drawing.Font(Me.Font, System.Drawing.FontStyle.Bold)
-        Place(Me.lblStepDescription, Me, 24, 28, 540, 32, "")
+        Place(Me.lblStepDescription, Me, 24, 22, 552, 40, "")
         Place(Me.lblCount, Me, 500, 8, 60, 18, "Step 1") : Me.lblCount.Visible = False
         Place(Me.picDescription, Me, 580, 6, 48, 48, "")
         For Each headerLabel As System.Windows.Forms.Label In New System.Windows.Forms.Label() {Me.lblSteps, Me.lblStepDescription, Me.lblCount}
@@ -139,7 +139,7 @@ Partial Class frmPowerExport
         Place(Me.pnlSelectServer, Me, 12, 70, 616, 330, "")
         Place(Me.Label1, Me.pnlSelectServer, 0, 0, 500, 18, "Select the items of each server to report on:")
         Place(Me.tvwWebSiteCollection, Me.pnlSelectServer, 0, 22, 500, 300, "") : Me.tvwWebSiteCollection.CheckBoxes = True : Me.tvwWebSiteCollection.HideSelection = False
-        Place(Me.cmdAddSiteorDirectory, Me.pnlSelectServer, 510, 22, 100, 23, "&Add Server...")
+        Place(Me.cmdAddSiteorDirectory, Me.pnlSelectServer, 510, 22, 100, 23, "+ &Servers...")
         '
         'Step 3: filters
         '
@@ -187,19 +187,20 @@ Partial Class frmPowerExport
         Place(Me.cmdAdvanced, Me.pnlTask1, 416, 55, 100, 23, "Ad&vanced...")
         Place(Me.lblExample, Me.pnlTask1, 0, 310, 616, 18, "")
         Place(Me.pnlGroupBox, Me.pnlTask1, 0, 88, 616, 218, "")
-        ' Each schedule kind lies over the one it adds to: Daily < Once < Idle < Weekly < Monthly.
+        ' Each schedule kind lies over the one it adds to, covering it whole (its title too):
+        ' Daily < Once < Idle < Weekly < Monthly.
         Place(Me.grpDaily, Me.pnlGroupBox, 0, 0, 616, 218, "Schedule Task Daily") : Me.grpDaily.Dock = System.Windows.Forms.DockStyle.Fill
         Place(Me.lblEvery, Me.grpDaily, 12, 28, 40, 18, "Every")
         Place(Me.numDaily, Me.grpDaily, 56, 25, 60, 20, "") : Me.numDaily.Minimum = 1 : Me.numDaily.Maximum = 365
         Place(Me.lblDailydays, Me.grpDaily, 122, 28, 60, 18, "day(s)")
-        Place(Me.grpOnce, Me.grpDaily, 0, 0, 616, 218, "Schedule Task Once") : Me.grpOnce.Dock = System.Windows.Forms.DockStyle.Fill
+        Place(Me.grpOnce, Me.grpDaily, 0, 0, 616, 218, "Schedule Task Once")
         Place(Me.lblOnce, Me.grpOnce, 12, 28, 60, 18, "Run on:")
         Place(Me.dtpOnce, Me.grpOnce, 76, 25, 200, 20, "")
-        Place(Me.grpIdle, Me.grpOnce, 0, 0, 616, 218, "If the computer is idle") : Me.grpIdle.Dock = System.Windows.Forms.DockStyle.Fill
+        Place(Me.grpIdle, Me.grpOnce, 0, 0, 616, 218, "If the computer is idle")
         Place(Me.Label9, Me.grpIdle, 12, 28, 210, 18, "When the computer has been idle for")
         Place(Me.NumericUpDown2, Me.grpIdle, 226, 25, 60, 20, "") : Me.NumericUpDown2.Minimum = 1 : Me.NumericUpDown2.Maximum = 999
         Place(Me.Label10, Me.grpIdle, 292, 28, 60, 18, "minutes")
-        Place(Me.grpWeekly, Me.grpIdle, 0, 0, 616, 218, "Schedule Task Weekly") : Me.grpWeekly.Dock = System.Windows.Forms.DockStyle.Fill
+        Place(Me.grpWeekly, Me.grpIdle, 0, 0, 616, 218, "Schedule Task Weekly")
         Place(Me.lblEveryWeekly, Me.grpWeekly, 12, 28, 40, 18, "Every")
         Place(Me.numWeekly, Me.grpWeekly, 56, 25, 60, 20, "") : Me.numWeekly.Minimum = 1 : Me.numWeekly.Maximum = 52
         Place(Me.lblWeeks, Me.grpWeekly, 122, 28, 80, 18, "week(s) on:")
@@ -210,7 +211,7 @@ Partial Class frmPowerExport
         Next
         Me.chkMon.Text = "Monday" : Me.chkTue.Text = "Tuesday" : Me.chkWed.Text = "Wednesday" : Me.chkThu.Text = "Thursday"
         Me.chkFri.Text = "Friday" : Me.chkSat.Text = "Saturday" : Me.chkSun.Text = "Sunday"
-        Place(Me.grpMonthly, Me.grpWeekly, 0, 0, 616, 218, "Schedule Task Monthly") : Me.grpMonthly.Dock = System.Windows.Forms.DockStyle.Fill
+        Place(Me.grpMonthly, Me.grpWeekly, 0, 0, 616, 218, "Schedule Task Monthly")
         Place(Me.rdoDay, Me.grpMonthly, 12, 26, 50, 20, "Day")
         Place(Me.numMonths, Me.grpMonthly, 66, 25, 60, 20, "") : Me.numMonths.Minimum = 1 : Me.numMonths.Maximum = 31
         Place(Me.lblMonths1, Me.grpMonthly, 132, 28, 110, 18, "of the month(s)")
@@ -240,6 +241,7 @@ Partial Class frmPowerExport
         Me.Summarygrid.AllowUserToAddRows = False : Me.Summarygrid.AllowUserToDeleteRows = False : Me.Summarygrid.ReadOnly = True : Me.Summarygrid.RowHeadersVisible = False
         For Each stepPanel As System.Windows.Forms.Panel In New System.Windows.Forms.Panel() {Me.pnlSelectServer, Me.pnlFilter, Me.pnlExport, Me.pnlTask1, Me.pnlSummary}
             stepPanel.Visible = False
+            stepPanel.BringToFront()
         Next
         '
         'Buttons
