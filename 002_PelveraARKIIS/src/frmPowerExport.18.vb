@@ -413,10 +413,9 @@ Partial Public Class frmPowerExport
         End If
         Err.Clear()
         objTasks = objJobScheduler.GetTasks(dummyObj)
-        ' With no tasks at all, the form is closed and False is returned.
+        ' With no tasks at all, False is returned (the wizard stays open on its summary).
         If UBound(objTasks) < 0 Then
             GetTaskExistsinTaskManager = False
-            Me.Close()
             Exit Function
         End If
         ' Task list entries carry the ".job" extension, so the name is compared in that form.
