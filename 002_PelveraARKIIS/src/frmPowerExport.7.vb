@@ -161,7 +161,7 @@ Partial Public Class frmPowerExport
                     With tvwReports.Nodes("Applications Reports").Nodes("WebSiteSettings").Nodes
                         ' The top tab name is both the node key and the text, and the key is used
                         ' to find the node again below.
-                        .Add(row(1), row(1), (row(0) - CInt(TagValue)), row(0) - CInt(TagValue)).Tag = row(0)
+                        .Add(row(1), row(1), CInt(row(0) - CInt(TagValue)), CInt(row(0) - CInt(TagValue))).Tag = row(0)
 
                     End With
 
@@ -273,7 +273,7 @@ Partial Public Class frmPowerExport
                     With tvwReports.Nodes("Applications Reports").Nodes("ASPdotNetSettings").Nodes
                         ' TagValue was set in the Web Site Settings pass, so these image indexes
                         ' are measured from that first ID.
-                        .Add(row(1), row(1), (row(0) - CInt(TagValue)), row(0) - CInt(TagValue)).Tag = row(0)
+                        .Add(row(1), row(1), CInt(row(0) - CInt(TagValue)), CInt(row(0) - CInt(TagValue))).Tag = row(0)
 
                     End With
                     If row(2) = String.Empty Then

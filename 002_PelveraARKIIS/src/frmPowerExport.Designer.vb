@@ -78,6 +78,15 @@ Partial Class frmPowerExport
         Me.imgVirtualDirectoryReports = New System.Windows.Forms.ImageList(Me.components)
         Me.tltValidExportPath = New System.Windows.Forms.ToolTip(Me.components)
         Me.BrowseForFolder = New System.Windows.Forms.FolderBrowserDialog()
+        ' The art is missing: a blank first image, and the two marks of the items chosen in step 2
+        ' (virtual directories, applications) drawn as check boxes.
+        For Each mark As String In New String() {"", "Uncheck", "Check"}
+            Dim glyph As New System.Drawing.Bitmap(16, 16)
+            Using canvas As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(glyph)
+                If mark <> "" Then System.Windows.Forms.ControlPaint.DrawCheckBox(canvas, 1, 1, 13, 13, If(mark = "Check", System.Windows.Forms.ButtonState.Checked, System.Windows.Forms.ButtonState.Normal))
+            End Using
+            Me.imgWebSiteReports.Images.Add(mark, glyph)
+        Next
         Me.picPowerExport = New System.Windows.Forms.PictureBox() : Me.picDescription = New System.Windows.Forms.PictureBox()
         Me.lblSteps = New System.Windows.Forms.Label() : Me.lblStepDescription = New System.Windows.Forms.Label() : Me.lblCount = New System.Windows.Forms.Label()
         Me.tvwReports = New System.Windows.Forms.TreeView() : Me.Panel1 = New System.Windows.Forms.Panel()
@@ -116,14 +125,14 @@ Partial Class frmPowerExport
         '
         Place(Me.picPowerExport, Me, 0, 0, 640, 62, "") : Me.picPowerExport.BackColor = System.Drawing.Color.White
         Place(Me.lblSteps, Me, 12, 8, 480, 18, "") : Me.lblSteps.Font = New System.Drawing.Font(Me.Font, System.Drawing.FontStyle.Bold)
-        Place(Me.lblStepDescription, Me, 24, 22, 552, 40, "")
+        Place(Me.lblStepDescription, Me, 24, 22, 604, 40, "")
         Place(Me.lblCount, Me, 500, 8, 60, 18, "Step 1") : Me.lblCount.Visible = False
         Place(Me.picDescription, Me, 580, 6, 48, 48, "")
+        Me.picDescription.BackColor = System.Drawing.Color.White : Me.picDescription.BringToFront()
         For Each headerLabel As System.Windows.Forms.Label In New System.Windows.Forms.Label() {Me.lblSteps, Me.lblStepDescription, Me.lblCount}
             headerLabel.BackColor = System.Drawing.Color.White
             headerLabel.BringToFront()
         Next
-        Me.picDescription.BackColor = System.Drawing.Color.White : Me.picDescription.BringToFront()
         '
         'Step 1: reports and their description
         '
