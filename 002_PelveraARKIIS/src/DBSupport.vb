@@ -186,7 +186,7 @@ Public Class DBSupport
             Dim fields(UBound(WebSiteTopTab)) As String
             For index As Integer = 0 To UBound(WebSiteTopTab)
                 If ReportTypeCollection(index) = _builtinReportType Then
-                    fields(index) = Replace(BuiltinFields(CInt(WebSiteReportID(index)) - 1), "/", ",")
+                    fields(index) = Replace(BuiltinFields(CInt(WebSiteReportID(index)) - 1), "]/[", "],[")
                 Else
                     fields(index) = TableFields(_mdbNames(index), TableName(index), False)
                 End If
