@@ -1556,8 +1556,14 @@ Partial Public Class frmScheduledTask
                 Process.Start(filePath)
             End If
         Catch ex As Exception
-            MessageBox.Show(text:="Unable to open the export folder. Ensure the export folder exists.", _
-                        caption:="ARKIIS", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Warning)
+            Try
+                ' Mono has no shell that opens a folder: an existing one is handed to xdg-open.
+                If Not IO.Directory.Exists(filePath) Then Throw ex
+                Process.Start("xdg-open", ControlChars.Quote & filePath.Replace("\"c, IO.Path.DirectorySeparatorChar) & ControlChars.Quote)
+            Catch
+                MessageBox.Show(text:="Unable to open the export folder. Ensure the export folder exists.", _
+                            caption:="ARKIIS", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Warning)
+            End Try
         End Try
     End Function
 
