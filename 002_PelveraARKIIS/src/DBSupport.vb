@@ -357,7 +357,7 @@ Public Class DBSupport
                     AddStandardTabs(AddGroup(roots, WEBSITESUBCATEGORY, "Web Site Settings").Nodes, WebSiteTabs, WEBSITESTANDARD)
                     AddStandardTabs(AddGroup(roots, ASPSUBCATEGORY, "ASP.NET Settings").Nodes, DotNetTabs, WEBSITESTANDARD)
                     AddStandardTabs(AddGroup(roots, APPPOOLCATEGORY, "ApplicationPool").Nodes, AppPoolTabs, APPPOOLSTANDARD)
-                    AddBuiltinReports(AddGroup(reportTree.Nodes, "Built-in Reports", "Built-in.ico").Nodes, String.Empty)
+                    AddBuiltinReports(AddGroup(reportTree.Nodes, "Built-in Reports", "Built-in.ico").Nodes, "*")
                     AddCustomReports(AddGroup(reportTree.Nodes, CUSTOMCATEGORY, "Reportwindow").Nodes)
                 Case "Area"
                     roots = AddGroup(reportTree.Nodes, WEBSITECATEGORY, "web sites reports").Nodes
@@ -373,7 +373,7 @@ Public Class DBSupport
                     AddStandardTabs(AddGroup(reportTree.Nodes, WEBSITESUBCATEGORY, "Web Site Settings").Nodes, WebSiteTabs, WEBSITESTANDARD)
                     AddStandardTabs(AddGroup(reportTree.Nodes, ASPSUBCATEGORY, "ASP.NET Settings").Nodes, DotNetTabs, WEBSITESTANDARD)
                     AddStandardTabs(AddGroup(reportTree.Nodes, APPPOOLCATEGORY, "ApplicationPool").Nodes, AppPoolTabs, APPPOOLSTANDARD)
-                    AddBuiltinReports(AddGroup(reportTree.Nodes, "Built-in Reports", "Built-in.ico").Nodes, "*")
+                    AddBuiltinReports(AddGroup(reportTree.Nodes, "Built-in Reports", "Built-in.ico").Nodes, String.Empty)
                     AddCustomReports(AddGroup(reportTree.Nodes, CUSTOMCATEGORY, "Reportwindow").Nodes)
             End Select
             If reportTree.Nodes.Count <> 0 Then reportTree.Nodes(0).Expand()
@@ -408,8 +408,9 @@ Public Class DBSupport
     End Sub
 
     ''' <summary>
-    ''' Adds the built-in reports of one category ("*" for all of them, grouped by category),
-    ''' grouped by subcategory, as listed in tblReports.
+    ''' Adds the built-in reports listed in tblReports: those of one category grouped by
+    ''' subcategory, all of them grouped by category and subcategory ("*"), or all of them in one
+    ''' list (String.Empty, No Grouping).
     ''' </summary>
     Friend Shared Sub AddBuiltinReports(ByVal nodes As TreeNodeCollection, ByVal category As String)
         Dim db As New DataBase
@@ -422,10 +423,10 @@ Public Class DBSupport
                 adapter.Fill(reports)
             End Using
             For Each row As DataRow In reports.Rows
-                If category = "*" OrElse row(1).ToString = category Then
+                If category = "*" OrElse category = String.Empty OrElse row(1).ToString = category Then
                     parent = nodes
                     If category = "*" Then parent = Child(parent, row(1).ToString, "web sites reports").Nodes
-                    If row(1).ToString <> row(2).ToString Then parent = Child(parent, row(2).ToString, row(2).ToString).Nodes
+                    If category <> String.Empty AndAlso row(1).ToString <> row(2).ToString Then parent = Child(parent, row(2).ToString, row(2).ToString).Nodes
                     AddReport(parent, row(3).ToString, row(0).ToString)
                 End If
             Next

@@ -544,7 +544,10 @@ Partial Class frmComparisonReportsData
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
-        Me.AutoSize = True
+        ' Not AutoSize: Mono's Form.OnLayout stops before laying out the children of an AutoSize
+        ' form whose size already holds them, so its docked parts would keep their design places
+        ' when the window is resized or maximised. A sizable window has nothing to grow to anyway.
+        Me.AutoSize = False
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.ClientSize = New System.Drawing.Size(929, 423)
         Me.Controls.Add(Me.splitComparisonReports)

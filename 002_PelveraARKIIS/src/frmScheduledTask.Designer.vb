@@ -411,7 +411,10 @@ Partial Class frmScheduledTask
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
-        Me.AutoSize = True
+        ' Not AutoSize: Mono's Form.OnLayout stops before laying out the children of an AutoSize
+        ' form whose size already holds them, so its docked parts would keep their design places
+        ' when the window is resized or maximised. A sizable window has nothing to grow to anyway.
+        Me.AutoSize = False
         Me.ClientSize = New System.Drawing.Size(830, 418)
         Me.Controls.Add(Me.SplitContainer1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
