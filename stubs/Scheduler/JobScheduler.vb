@@ -89,7 +89,9 @@ Public Class JobScheduler
         Dim program As String = task.ApplicationName.Replace("\"c, Path.DirectorySeparatorChar)
         Dim start As New ProcessStartInfo(program, task.Parameters)
         If Type.GetType("Mono.Runtime") IsNot Nothing AndAlso program.EndsWith(".exe", StringComparison.OrdinalIgnoreCase) Then
-            start = New ProcessStartInfo("mono", """" & program & """ " & task.Parameters)
+            ' The runtime copy named after the program (made by the build) lets others see it by name.
+            Dim runtime As String = Path.ChangeExtension(program, Nothing)
+            start = New ProcessStartInfo(If(File.Exists(runtime), runtime, "mono"), """" & program & """ " & task.Parameters)
         End If
         start.UseShellExecute = False
         task.ProcessId = Process.Start(start).Id
