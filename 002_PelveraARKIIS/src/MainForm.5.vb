@@ -18,6 +18,8 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
+            ' Mono lays out no docked control of a form that sizes itself (AutoSize).
+            Me.AutoSize = False
             pnlReportsbyGroup.Dock = DockStyle.Right
             reportSplitter.Dock = DockStyle.Right
             Me.Controls.Add(reportSplitter)

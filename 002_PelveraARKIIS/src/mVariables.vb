@@ -5,8 +5,10 @@ Imports Pelvera.ARKIIS.Common
 Public Module mVariables
 
 #Region "Windows API Calls and Constants"
-    ' This API locks the given window so that it will not update
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Long) As Long
+    ' This API locks the given window so that it will not update (the Office library's, without user32)
+    Public Function LockWindowUpdate(ByVal hwndLock As Long) As Long
+        Return -CLng(Pelvera.Office.Application.UI.UIManagement.LockWindowUpdate(New IntPtr(hwndLock)))
+    End Function
 #End Region 'Windows API Calls and Constants
     Public Const FILTER_OPERATOR_STARTS_WITH = "starts with"
     Public Const FILTER_OPERATOR_ENDS_WITH = "ends with"
