@@ -104,7 +104,10 @@ Namespace Global.Jet
             cmd.CommandText = sql
             For i As Integer = 0 To markers - 1
                 If i >= _parameters.Count Then Throw New JetException("No value given for one or more required parameters.", &H80040E10)
-                cmd.Parameters.Add(New SqliteParameter("@jp" & i, SqliteValue(_parameters(i).Value)))
+                Dim value As Object = _parameters(i).Value
+                ' A Boolean given to a parameter typed as text is stored as its text, as OleDb converts it.
+                If TypeOf value Is Boolean AndAlso _parameters.Item(i).IsText Then value = value.ToString()
+                cmd.Parameters.Add(New SqliteParameter("@jp" & i, SqliteValue(value)))
             Next
             Return cmd
         End Function
@@ -141,11 +144,14 @@ Namespace Global.Jet
         Public Sub New(name As String, type As OleDbType, Optional size As Integer = 0, Optional sourceColumn As String = Nothing)
             ParameterName = name
             OleDbType = type
+            IsText = Array.IndexOf({OleDbType.Char, OleDbType.VarChar, OleDbType.LongVarChar, OleDbType.WChar, OleDbType.VarWChar, OleDbType.LongVarWChar, OleDbType.BSTR}, type) >= 0
             Me.Size = size
             Me.SourceColumn = sourceColumn
         End Sub
 
         Public Property OleDbType As OleDbType = OleDbType.VarWChar
+        ' Made with a text type; else the type follows the value.
+        Friend Property IsText As Boolean
         Public Overrides Property DbType As DbType = DbType.String
         Public Overrides Property Direction As ParameterDirection = ParameterDirection.Input
         Public Overrides Property IsNullable As Boolean
