@@ -40,7 +40,7 @@ Partial Public Class ApplicationPools
             ' The placeholder is removed only after every pool has been added. A later expand then
             ' finds no "Loading" child and does not enumerate the pools again.
             If AppPoolTree.SelectedNode.NextVisibleNode.Text = "Loading" Then
-                AppPoolTree.Nodes.Remove(AppPoolTree.SelectedNode.NextVisibleNode())
+                AppPoolTree.SelectedNode.NextVisibleNode().Remove()
             End If
         Catch ex As Exception
             Call Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("ApplicationPools", MethodInfo.GetCurrentMethod.Name, ex.Message)
@@ -50,7 +50,7 @@ Partial Public Class ApplicationPools
                 ' checks this key to hide the grid and disable the menus.
                 AppPoolTree.Nodes.Item(_serverName).ImageKey = "No server"
                 AppPoolTree.Nodes.Item(_serverName).SelectedImageKey = "No server"
-                AppPoolTree.Nodes.Remove(AppPoolTree.SelectedNode.NextVisibleNode())
+                AppPoolTree.SelectedNode.NextVisibleNode().Remove()
             End If
         Finally
             System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -182,10 +182,10 @@ Partial Public Class ApplicationPools
                 AppPoolRecycleTab.TabPages.Add("Periodic Restart")
                 AppPoolRecycleTab.TabPages.Add("Recycling EventLog")
                 AppPoolRecycleTab.Visible = True
-                ' Only the server level restores a saved bottom tab. The pool level always starts
-                ' on "General".
+                ' A saved bottom tab (the one the user picked) is selected again; else "General".
                 If Not _bottomTabTag = -1 Then
                     _bottomSelectedTabName = AppPoolRecycleTab.TabPages(_bottomTabTag).Text
+                    AppPoolRecycleTab.SelectTab(_bottomTabTag)
                 Else
                     _bottomSelectedTabName = "General"
                 End If
@@ -218,6 +218,7 @@ Partial Public Class ApplicationPools
                 AppPoolRecycleTab.TabPages.Add("Recycling EventLog")
                 AppPoolRecycleTab.Visible = True
                 _bottomSelectedTabName = "General"
+                If _bottomTabTag <> -1 Then AppPoolRecycleTab.SelectTab(_bottomTabTag)
             Else
                 AppPoolRecycleTab.Visible = False
                 AppPoolRecycleTab.SelectedTab.Text = ""

@@ -17,7 +17,7 @@ Partial Public Class ApplicationPools
     Private components As System.ComponentModel.IContainer
 
     Public _serverName As String
-    Dim _appPoolMDBName As String
+    Dim _appPoolMDBName As String = "AppPoolDataDB.mdb"
     Public _appMDBPath As String
     Public _topSelectedTabName As String
     Public _bottomSelectedTabName As String

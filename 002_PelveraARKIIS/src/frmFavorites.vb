@@ -181,7 +181,7 @@ Public Class frmFavorites
 
                 ' Removing the placeholder after the sites are added stops later expansions from
                 ' enumerating again.
-                tvwFavorites.Nodes.Remove(e.Node.NextVisibleNode)
+                e.Node.NextVisibleNode.Remove()
             End If
 
         Catch ex As Exception
