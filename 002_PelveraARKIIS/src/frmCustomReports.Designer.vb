@@ -250,7 +250,8 @@ Partial Class frmCustomReports
         '
         Me.CheckedColumn.FalseValue = "False"
         Me.CheckedColumn.FillWeight = 11.62617!
-        Me.CheckedColumn.FlatStyle = System.Windows.Forms.FlatStyle.Popup
+        ' Mono refuses Popup on a check box column.
+        Me.CheckedColumn.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.CheckedColumn.HeaderText = ""
         Me.CheckedColumn.IndeterminateValue = ""
         Me.CheckedColumn.Name = "CheckedColumn"
