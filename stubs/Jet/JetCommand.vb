@@ -381,7 +381,13 @@ Namespace Global.Jet
         End Function
 
         Public Overrides Function GetValue(ordinal As Integer) As Object
-            Dim value As Object = _inner.GetValue(ordinal)
+            Dim value As Object
+            Try
+                value = _inner.GetValue(ordinal)
+            Catch ex As FormatException
+                ' Jet turns a date written as text ("12/14/2026 3:31:49 PM") into a date; SQLite keeps the text.
+                Return Date.Parse(_inner.GetString(ordinal), Globalization.CultureInfo.GetCultureInfo("en-US"))
+            End Try
             If TypeOf value Is Long AndAlso CLng(value) >= Integer.MinValue AndAlso CLng(value) <= Integer.MaxValue Then Return CInt(value)
             Return value
         End Function
