@@ -13,12 +13,8 @@ Partial Public Class frmComparisonReports
 #Region "  Tvw AfterExpand Event to load the Virtual Directories "
 
     Private Sub tvwCompare_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwCompare.AfterExpand
-        ' Runs before the action test, so the pointer moves 10 pixels right and down even for
-        ' expansions that are then ignored.
         System.Windows.Forms.Cursor.Position = New Point(System.Windows.Forms.Cursor.Position.X + 10, System.Windows.Forms.Cursor.Position.Y + 10)
-        ' Events with TreeViewAction.Unknown are ignored, so only expansions reported with a known
-        ' action load children.
-        If e.Action = TreeViewAction.Unknown Then Exit Sub
+        ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
 
         IsblnExpandActivatedforCompare = True
         Dim objDatabase As New DataBase
@@ -269,7 +265,7 @@ Partial Public Class frmComparisonReports
 
     Private Sub tvwReference_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwBaseline.AfterExpand
         System.Windows.Forms.Cursor.Position = New Point(System.Windows.Forms.Cursor.Position.X + 10, System.Windows.Forms.Cursor.Position.Y + 10)
-        If e.Action = TreeViewAction.Unknown Then Exit Sub
+        ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
         IsblnExpandActivatedforBaseline = True
         Dim objDatabase As New DataBase
         Dim objConnection As OleDbConnection = Nothing

@@ -326,9 +326,7 @@ Partial Public Class frmComparisonReports
 
       Windows.Forms.Cursor.Position = New System.Drawing.Point(Windows.Forms.Cursor.Position.X + 10, Windows.Forms.Cursor.Position.Y + 10)
 
-      ' Expansions made by code report TreeViewAction.Unknown, so only an expand by mouse or
-      ' keyboard loads children. The cursor nudge above still happens for every expand.
-      If e.Action = TreeViewAction.Unknown Then Exit Sub
+      ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
       IsblnExpandActivatedforCompareandBaseline = True
 
 

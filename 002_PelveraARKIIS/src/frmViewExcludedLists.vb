@@ -29,9 +29,7 @@ Public Class frmViewExcludedLists
     End Sub
 
     Private Sub tvwExcludedLists_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwExcludedLists.AfterExpand
-        ' Expansions reported with TreeViewAction.Unknown are ignored; only those raised with a
-        ' known action load data.
-        If e.Action = TreeViewAction.Unknown Then Exit Sub
+        ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
         Dim objDataBase As Common.DataBase = New Common.DataBase
         Dim objConnection As OleDbConnection = Nothing
         Dim objCommand As OleDbCommand = Nothing
