@@ -206,10 +206,9 @@ Partial Public Class frmComparisonReports
                     End If
                 End If
 
-                ' TreeNodeCollection.Remove detaches the node from whatever parent holds it, so
-                ' removing the placeholder through the root collection works even though it is a
-                ' child of the expanded node.
-                tvwCompare.Nodes.Remove(tvwCompare.SelectedNode.NextVisibleNode)
+                ' The placeholder is a child of the expanded node: Mono's root collection would not
+                ' remove it, the node itself does.
+                tvwCompare.SelectedNode.NextVisibleNode.Remove()
                 ' Newly loaded children follow Select All. Only nodes already keyed "Check" or
                 ' "Uncheck" are marked, so the site's own image stays.
                 If chkSelectAll.Checked Then
@@ -415,7 +414,7 @@ Partial Public Class frmComparisonReports
 
                     End If
                 End If
-                tvwBaseline.Nodes.Remove(tvwBaseline.SelectedNode.NextVisibleNode)
+                tvwBaseline.SelectedNode.NextVisibleNode.Remove()
             End If
 
         Catch ex As Exception

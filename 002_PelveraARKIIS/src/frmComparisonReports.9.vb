@@ -442,7 +442,7 @@ Partial Public Class frmComparisonReports
           ' New children are appended after the "Loading" placeholder, so the first visible child
           ' is still the placeholder here. It is removed even when no query ran, so each node is
           ' loaded only once.
-          tvwBaselineAndCompare.Nodes.Remove(tvwBaselineAndCompare.SelectedNode.NextVisibleNode)
+          tvwBaselineAndCompare.SelectedNode.NextVisibleNode.Remove()
           ' With select-all checked, newly loaded children take the checked state. The node itself
           ' is set to Check only if it is a checkable node.
           If chkSelectWebSiteorVirAll.Checked = True Then

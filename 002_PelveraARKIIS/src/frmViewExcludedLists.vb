@@ -155,7 +155,7 @@ Public Class frmViewExcludedLists
                 End If
                 ' The placeholder is removed even when the connection could not be opened, so a
                 ' failed load is not retried on the next expansion.
-                tvwExcludedLists.Nodes.Remove(tvwExcludedLists.SelectedNode.NextVisibleNode)
+                tvwExcludedLists.SelectedNode.NextVisibleNode.Remove()
             End If
         Catch ex As Exception
             ' Errors are logged and not rethrown, so a failed expansion leaves the tree as far as
