@@ -21,10 +21,10 @@ Partial Public Class frmComparisonReports
 
         ' Displaying the summary reports
         With rxtSummary
-            ' The starting selection font is captured once, before any formatting changes. Every
-            ' regular-style line then reuses its family and size, while headings use fixed 9 and
-            ' 10 point bold.
-            Dim newfont As Font = .SelectionFont
+            ' A copy of the starting selection font, captured once, before any formatting changes.
+            ' Every regular-style line then reuses its family and size, while headings use fixed 9
+            ' and 10 point bold. (Mono hands out the box's own font, which Finally must not dispose.)
+            Dim newfont As Font = CType(.SelectionFont.Clone(), Font)
             Try
                 .SelectionFont = New Font(newfont.FontFamily, 10, FontStyle.Bold)
                 .SelectedText = "Summary" & vbCr & "***********" & vbCr
