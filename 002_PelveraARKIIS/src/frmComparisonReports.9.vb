@@ -326,9 +326,7 @@ Partial Public Class frmComparisonReports
 
       Windows.Forms.Cursor.Position = New System.Drawing.Point(Windows.Forms.Cursor.Position.X + 10, Windows.Forms.Cursor.Position.Y + 10)
 
-      ' Expansions made by code report TreeViewAction.Unknown, so only an expand by mouse or
-      ' keyboard loads children. The cursor nudge above still happens for every expand.
-      If e.Action = TreeViewAction.Unknown Then Exit Sub
+      ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
       IsblnExpandActivatedforCompareandBaseline = True
 
 
@@ -444,7 +442,7 @@ Partial Public Class frmComparisonReports
           ' New children are appended after the "Loading" placeholder, so the first visible child
           ' is still the placeholder here. It is removed even when no query ran, so each node is
           ' loaded only once.
-          tvwBaselineAndCompare.Nodes.Remove(tvwBaselineAndCompare.SelectedNode.NextVisibleNode)
+          tvwBaselineAndCompare.SelectedNode.NextVisibleNode.Remove()
           ' With select-all checked, newly loaded children take the checked state. The node itself
           ' is set to Check only if it is a checkable node.
           If chkSelectWebSiteorVirAll.Checked = True Then
