@@ -758,10 +758,7 @@ Partial Class MainForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        ' Not AutoSize: Mono's Form.OnLayout stops before laying out the children of an AutoSize
-        ' form whose size already holds them, so its docked parts would keep their design places
-        ' when the window is resized or maximised. A sizable window has nothing to grow to anyway.
-        Me.AutoSize = False
+        Me.AutoSize = True
         Me.AutoValidate = System.Windows.Forms.AutoValidate.EnablePreventFocusChange
         Me.BackColor = System.Drawing.SystemColors.Control
         Me.ClientSize = New System.Drawing.Size(810, 460)

@@ -1,10 +1,6 @@
-Imports System.Collections
-Imports System.Collections.ObjectModel
 Imports System.IO
 Imports System.Reflection
-Imports System.Runtime.Serialization.Formatters.Soap
 Imports System.Windows.Forms
-Imports Microsoft.VisualBasic.ApplicationServices
 Imports Pelvera.ARKIIS
 Imports Pelvera.ARKIIS.Common
 Imports Pelvera.Office.Application.Logging
@@ -22,24 +18,14 @@ Public Class MainProgramTests
 
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
 
-    Private ReadOnly dataFolder As String = Path.Combine(Path.GetTempPath(), "arkiis-main-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly installState As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
+    Private ReadOnly dataFolder As String = NewDataFolder("main")
     Private ReadOnly comparisonFolder As String = Path.Combine(dataFolder, "Comparison", Environment.UserName)
     Private ReadOnly writer As IErrorLogWriter
     Private ReadOnly db As New DataBase
 
     Public Sub New()
-        Dim saved As New Hashtable()
-        saved("ProgramData") = dataFolder
-        Using stream As FileStream = File.Create(installState)
-            Dim state As New Hashtable()
-            state("_reserved_nestedSavedStates") = New IDictionary() {saved}
-            Call New SoapFormatter().Serialize(stream, state)
-        End Using
-
         ' The steps of My.MyApplication's Startup (its splash and its check of the program folder,
         ' which is the test host's here, left out).
-        Directory.CreateDirectory(dataFolder)
         writer = ErrorLog.CreateErrorLogWriter(LogFileType.Debug)
         writer.ErrorLogPath = Path.Combine(dataFolder, "Log")
         EvalChecker.CheckEval(False, False)
@@ -55,7 +41,7 @@ Public Class MainProgramTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ErrorLog.CloseErrorLogWriter(writer)
-        File.Delete(installState)
+        File.Delete(InstallStateFile)
         Directory.Delete(dataFolder, True)
     End Sub
 
