@@ -156,6 +156,7 @@ Namespace My
             Try
 
                 _errorLogWriter = ErrorLog.CreateErrorLogWriter(LogFileType.Debug)
+                Me.errorLogWriter = _errorLogWriter
                 _errorLogWriter.ProductName = "ARKIIS"
                 _errorLogWriter.ProductLongName = "Admin Report Kit for IIS 7"
                 _errorLogWriter.ProductVersion = "2.1"
