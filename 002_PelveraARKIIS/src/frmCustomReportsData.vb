@@ -34,7 +34,7 @@ Public Class frmCustomReportsData
     Friend WithEvents tbrRefresh As New ToolStripButton("Refresh")
     Friend WithEvents tbrExport As New ToolStripButton("Export")
     Friend WithEvents tbrPrintPreview As New ToolStripButton("Print Preview")
-    Friend WithEvents lblFilter As New ToolStripLabel("Filter: Not Applied")
+    Public WithEvents lblFilter As New ToolStripLabel("Filter: Not Applied")
     Friend WithEvents pnlFilterOptions As New Panel With {.Dock = DockStyle.Top, .Height = 32}
     Friend WithEvents lblAdvancedFilterName As New Label With {.Text = "Advanced Filters:", .Location = New Point(6, 9), .AutoSize = True}
     Friend WithEvents cboAdvancedFilters As New ComboBox With {.Location = New Point(104, 5), .Width = 220, .DropDownStyle = ComboBoxStyle.DropDownList}

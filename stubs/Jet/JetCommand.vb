@@ -2,6 +2,8 @@
 ' reader and the data adapter, handing on to Mono.Data.Sqlite.
 Imports System.Data.Common
 Imports System.Data.OleDb
+Imports System.IO
+Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
 
 Namespace Global.Jet
@@ -99,6 +101,8 @@ Namespace Global.Jet
             If _connection.IsText Then
                 memory = JetText.Load(JetPath.Resolve(_connection.DataSource), sql)
                 target = memory
+            Else
+                sql = AttachExternal(sql, target)
             End If
             Dim cmd As SqliteCommand = target.CreateCommand()
             cmd.CommandText = sql
@@ -107,6 +111,35 @@ Namespace Global.Jet
                 cmd.Parameters.Add(New SqliteParameter("@jp" & i, SqliteValue(_parameters(i).Value)))
             Next
             Return cmd
+        End Function
+
+        ' Jet's "FROM table [alias] IN database" (a path as the program writes it, from its current
+        ' folder): that database is attached to the connection and its table named through it.
+        Private Shared Function AttachExternal(sql As String, cn As SqliteConnection) As String
+            Return Regex.Replace(sql, "(\[[^\]]+\]|\w+)((?:\s+AS)?\s+\w+)?\s+IN\s+'?([^\s'()]+\.(?:mdb|src))'?",
+                Function(m)
+                    Dim file As String = Path.GetFullPath(JetPath.Resolve(m.Groups(3).Value))
+                    Dim schema As String = Nothing
+                    Dim count As Integer = 0
+                    Using list As SqliteCommand = cn.CreateCommand()
+                        list.CommandText = "PRAGMA database_list"
+                        Using reader As SqliteDataReader = list.ExecuteReader()
+                            While reader.Read()
+                                count += 1
+                                If reader.GetString(1) <> "main" AndAlso Convert.ToString(reader(2)) = file Then schema = reader.GetString(1)
+                            End While
+                        End Using
+                    End Using
+                    If schema Is Nothing Then
+                        schema = "jet" & count
+                        Using attach As SqliteCommand = cn.CreateCommand()
+                            attach.CommandText = "ATTACH DATABASE @file AS " & schema
+                            attach.Parameters.Add(New SqliteParameter("@file", file))
+                            attach.ExecuteNonQuery()
+                        End Using
+                    End If
+                    Return schema & "." & m.Groups(1).Value & m.Groups(2).Value
+                End Function, RegexOptions.IgnoreCase)
         End Function
 
         Friend Shared Function SqliteValue(value As Object) As Object
