@@ -17,8 +17,8 @@ Partial Public Class ApplicationPools
     Private components As System.ComponentModel.IContainer
 
     Public _serverName As String
-    Dim _appPoolMDBName As String
-    Public _appMDBPath As String
+    Dim _appPoolMDBName As String = "AppPoolDataDB.mdb"
+    Public _appMDBPath As String = Product.GetApplicationStartupPath & "\" & _appPoolMDBName
     Public _topSelectedTabName As String
     Public _bottomSelectedTabName As String
     Dim _serverLevel As Boolean
