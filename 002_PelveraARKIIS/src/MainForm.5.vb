@@ -150,8 +150,7 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Exports the rows the active report window shows (its ResultQuery on its database) with the
-    ''' report viewer: the export dialog, or (isPreview) an HTML copy in the Preview folder shown in
-    ''' the preview window, which prints it.
+    ''' report viewer: the export dialog, or (isPreview) the viewer window, which prints it.
     ''' </summary>
     Public Sub ExportReport(ByVal isPreview As Boolean)
         Dim db As New DataBase
@@ -159,7 +158,7 @@ Partial Public Class MainForm
         Dim connection As OleDbConnection = Nothing
         Dim rows As New DataTable
         Dim viewer As Pelvera.ReportViewer.Manager.Main
-        Dim query, databasePath, folder As String
+        Dim query, databasePath As String
         Try
             If report Is Nothing Then Exit Sub
             Cursor.Current = Cursors.WaitCursor
@@ -175,24 +174,13 @@ Partial Public Class MainForm
             For Each column As DataColumn In rows.Columns
                 column.ColumnName = Replace(column.ColumnName, ".", "_")
             Next
-            viewer = New Pelvera.ReportViewer.Manager.Main(Product.FullName, Product.Version, Product.ShortName, Product.GetApplicationStartupPath(), ErrorLog.ActiveErrorLogWriter.ErrorLogFile, False, Product.EvalMessage, 10, False, False, False, False)
+            viewer = New Pelvera.ReportViewer.Manager.Main(Product.FullName, Product.Version, Product.ShortName, Product.GetApplicationStartupPath(), ErrorLog.ActiveErrorLogWriter.ErrorLogFile, False, Product.EvalMessage, 10, isPreview, False, False, False)
             viewer.AddReportHeader("Server Name", ReportMember(report, "_serverName", ReportMember(report, "ServerName")))
-            viewer.AddReportHeader("Report Name", report.Text)
+            viewer.AddReportHeader("Report Name", ReportMember(report, "txtSelectedReportName.Text", report.Text))
             viewer.AddReportHeader("Filter", Replace(ReportMember(report, "FilterStatus", ReportMember(report, "mnuFilterStatus.Text", ReportMember(report, "lblFilter.Text"))), "Filter: ", ""))
             viewer.CreateReportUsingDataTable(rows)
             viewer.LoadReportViewer()
-            If isPreview Then
-                folder = Product.GetApplicationStartupPath.TrimEnd("\"c) & "\Preview\" & Format(Now, "yyyy-MM-d H.m.s")
-                Directory.CreateDirectory(folder)
-                viewer.Export(folder, "Preview", "HTML", True, "")
-                For Each file As String In Directory.GetFiles(folder, "Preview.*")
-                    Dim preview As New frmPreviewforComparison(New Uri(file).AbsoluteUri)
-                    preview.Show()
-                    Exit For
-                Next
-            Else
-                viewer.ShowExportDialog()
-            End If
+            If Not isPreview Then viewer.ShowExportDialog()
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
@@ -206,7 +194,9 @@ Partial Public Class MainForm
         Dim value As Object = report
         Try
             For Each member As String In memberPath.Split("."c)
-                value = CallByName(value, member, CallType.Get)
+                ' A form's controls (lblFilter, mnuFilterStatus) are Friend, out of CallByName's reach.
+                Dim control As Reflection.PropertyInfo = value.GetType().GetProperty(member, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                value = If(control Is Nothing, CallByName(value, member, CallType.Get), control.GetValue(value, Nothing))
             Next
             If value Is Nothing OrElse CStr(value) = String.Empty Then Return fallback
             Return CStr(value)

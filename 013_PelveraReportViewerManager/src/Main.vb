@@ -36,7 +36,7 @@ Public Class Main
     End Sub
 
     Public Sub AddReportHeader(ByVal name As String, ByVal value As String)
-        _headers.Add(New KeyValuePair(Of String, String)(name, value))
+        _headers.Add(New KeyValuePair(Of String, String)(name, If(value, "")))
     End Sub
 
     Public Sub CreateReportUsingDataTable(ByVal table As DataTable)
@@ -49,9 +49,9 @@ Public Class Main
         If _showViewer Then _viewer.Show()
     End Sub
 
-    ''' <summary>Asks for a format, a folder and a file name, then exports there.</summary>
+    ''' <summary>Asks for a format, a folder (or its time-stamped sub-folder) and a file name, then exports there.</summary>
     Public Sub ShowExportDialog()
-        Using dialog As New ExportDialog(Path.Combine(_applicationPath, "Export"), ReportName())
+        Using dialog As New ExportDialog(Path.Combine(_applicationPath, "Export"), String.Join("-", ReportName().Split(Path.GetInvalidFileNameChars().Concat({"\"c, "/"c}).ToArray())))
             If dialog.ShowDialog() = DialogResult.OK Then
                 Export(dialog.Folder, dialog.FileName, dialog.Format, True, "")
                 MessageBox.Show("Report exported to " & dialog.Folder, _productName, MessageBoxButtons.OK, MessageBoxIcon.Information)

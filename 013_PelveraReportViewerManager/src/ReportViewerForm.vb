@@ -17,7 +17,7 @@ Friend Class ReportViewerForm
         Dim pagePanel As New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True, .BackColor = Color.Gray}
         pagePanel.Controls.Add(_pagePicture)
         Dim tools As New ToolStrip()
-        tools.Items.Add("Print", Nothing, Sub() _report.PrintPages(_report.DefaultLayout(), New Printing.PrinterSettings().PrinterName, _report.ReportName()))
+        tools.Items.Add("Print", Nothing, Sub() PrintReport())
         tools.Items.Add("Export...", Nothing, Sub() _report.ShowExportDialog())
         tools.Items.Add(New ToolStripSeparator())
         tools.Items.Add("< Previous", Nothing, Sub() ShowPage(_page - 1))
@@ -26,6 +26,13 @@ Friend Class ReportViewerForm
         Controls.Add(pagePanel)
         Controls.Add(tools)
         ShowPage(0)
+    End Sub
+
+    ''' <summary>Prints the pages on the printer picked in the print dialog.</summary>
+    Private Sub PrintReport()
+        Using dialog As New PrintDialog With {.PrinterSettings = New Printing.PrinterSettings()}
+            If dialog.ShowDialog(Me) = DialogResult.OK Then _report.PrintPages(_report.DefaultLayout(), dialog.PrinterSettings.PrinterName, _report.ReportName())
+        End Using
     End Sub
 
     Private Sub ShowPage(ByVal page As Integer)

@@ -9,6 +9,7 @@ Public Class Spool
         If String.IsNullOrEmpty(root) Then root = Path.Combine(Path.GetTempPath(), "ARKIIS printers")
         Dim folder As String = Path.Combine(root, If(String.IsNullOrEmpty(printerName), "Default", printerName))
         Directory.CreateDirectory(folder)
+        documentName = String.Join("-", documentName.Split(Path.GetInvalidFileNameChars().Concat({"\"c, "/"c}).ToArray()))
         For index As Integer = 0 To pages.Count - 1
             pages(index).Save(Path.Combine(folder, documentName & " - page " & (index + 1) & ".png"), Imaging.ImageFormat.Png)
         Next
