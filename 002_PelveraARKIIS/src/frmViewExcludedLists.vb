@@ -29,9 +29,7 @@ Public Class frmViewExcludedLists
     End Sub
 
     Private Sub tvwExcludedLists_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwExcludedLists.AfterExpand
-        ' Expansions reported with TreeViewAction.Unknown are ignored; only those raised with a
-        ' known action load data.
-        If e.Action = TreeViewAction.Unknown Then Exit Sub
+        ' Mono reports every expansion, by mouse too, with TreeViewAction.Unknown: each one loads.
         Dim objDataBase As Common.DataBase = New Common.DataBase
         Dim objConnection As OleDbConnection = Nothing
         Dim objCommand As OleDbCommand = Nothing
@@ -157,7 +155,7 @@ Public Class frmViewExcludedLists
                 End If
                 ' The placeholder is removed even when the connection could not be opened, so a
                 ' failed load is not retried on the next expansion.
-                tvwExcludedLists.Nodes.Remove(tvwExcludedLists.SelectedNode.NextVisibleNode)
+                tvwExcludedLists.SelectedNode.NextVisibleNode.Remove()
             End If
         Catch ex As Exception
             ' Errors are logged and not rethrown, so a failed expansion leaves the tree as far as
