@@ -17,6 +17,16 @@ Partial Public Class frmBuiltinReportsData
         End Set
     End Property
 
+    ''' <summary>
+    ''' The report panel fills the window under the toolbar, the grid fills the panel down to the
+    ''' filter options, which keep to its bottom (the designer leaves them over the grid).
+    ''' </summary>
+    Private Sub frmBuiltinReportsData_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        pnlBuilinReportsData.SetBounds(0, tbrBuiltinReports.Bottom, ClientSize.Width, Math.Max(0, ClientSize.Height - tbrBuiltinReports.Bottom))
+        pnlFilterOptions.Location = New Point(BuiltinReportsDataGrid.Left, Math.Max(0, pnlBuilinReportsData.ClientSize.Height - pnlFilterOptions.Height - 2))
+        BuiltinReportsDataGrid.Size = New Size(Math.Max(0, pnlBuilinReportsData.ClientSize.Width - 2 * BuiltinReportsDataGrid.Left), Math.Max(0, pnlFilterOptions.Top - BuiltinReportsDataGrid.Top - 2))
+    End Sub
+
     ''' <summary>Picks another built-in report to show.</summary>
     Private Sub cmdBrowseforReport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdBrowseforReport.Click
         Try
