@@ -152,10 +152,10 @@ Partial Class CustomView
     End Sub
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents lblExportDescription As System.Windows.Forms.Label
-    Friend WithEvents chkTimestampedexport As System.Windows.Forms.CheckBox
-    Friend WithEvents txtfilename As System.Windows.Forms.TextBox
+    Public WithEvents chkTimestampedexport As System.Windows.Forms.CheckBox
+    Public WithEvents txtfilename As System.Windows.Forms.TextBox
     Friend WithEvents lblfilename As System.Windows.Forms.Label
-    Friend WithEvents txtexportpath As System.Windows.Forms.TextBox
+    Public WithEvents txtexportpath As System.Windows.Forms.TextBox
     Friend WithEvents lblexportpath As System.Windows.Forms.Label
     Friend WithEvents Button3 As System.Windows.Forms.Button
     Friend WithEvents cmdOk As System.Windows.Forms.Button

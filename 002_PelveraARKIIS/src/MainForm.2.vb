@@ -246,7 +246,11 @@ Partial Public Class MainForm
             activechildMDI = Me.ActiveMdiChild
 
             If Not activechildMDI Is Nothing Then
-                objCustomView.ShowDialog()
+                ' The dialog asks where the active report goes: its folder (the export folder at first),
+                ' file name and time-stamped sub-folder; OK exports the report there as HTML.
+                objCustomView.txtexportpath.Text = Product.GetApplicationStartupPath.TrimEnd("\"c) & "\Export"
+                objCustomView.txtfilename.Text = activechildMDI.Text
+                If objCustomView.ShowDialog() = Windows.Forms.DialogResult.OK Then ExportReport(False, objCustomView.txtexportpath.Text, objCustomView.txtfilename.Text, objCustomView.chkTimestampedexport.Checked)
                 objCustomView.BringToFront()
             End If
             Cursor.Current = Cursors.Default

@@ -152,9 +152,10 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Exports the rows the active report window shows (its ResultQuery on its database) with the
-    ''' report viewer: the export dialog, or (isPreview) the viewer window, which prints it.
+    ''' report viewer: the export dialog, or (isPreview) the viewer window, which prints it. Given a
+    ''' folder (Customize), the report goes there as HTML, into a time-stamped sub-folder when asked.
     ''' </summary>
-    Public Sub ExportReport(ByVal isPreview As Boolean)
+    Public Sub ExportReport(ByVal isPreview As Boolean, Optional ByVal folder As String = "", Optional ByVal fileName As String = "", Optional ByVal isTimeStamped As Boolean = False)
         Dim db As New DataBase
         Dim report As Object = ActiveMdiChild
         Dim connection As OleDbConnection = Nothing
@@ -182,7 +183,11 @@ Partial Public Class MainForm
             viewer.AddReportHeader("Filter", Replace(ReportMember(report, "FilterStatus", ReportMember(report, "mnuFilterStatus.Text", ReportMember(report, "lblFilter.Text"))), "Filter: ", ""))
             viewer.CreateReportUsingDataTable(rows)
             viewer.LoadReportViewer()
-            If Not isPreview Then viewer.ShowExportDialog()
+            If folder <> String.Empty Then
+                viewer.Export(IIf(isTimeStamped, folder & "\" & Format(Now, "yyyy-MM-d H.m.s"), folder), fileName, "HTML", True, "")
+            ElseIf Not isPreview Then
+                viewer.ShowExportDialog()
+            End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
