@@ -76,11 +76,19 @@ Partial Public Class frmComparisonReportsData
             End If
             _selectedCSVFileName = topTabName.Trim & IIf(bottomTabName.Trim = String.Empty, "", "-" & bottomTabName.Trim)
             _reportName = _selectedCSVFileName
+            ' The export and the preview name the report from these.
+            lblReportName.Text = _reportName
+            gComparisonInfo.ReportName = _reportName
+            gComparisonInfo.ReportCategoryName = reportCategoryName
+            gComparisonInfo.ReportSubCategoryName = reportSubCategoryName
             _reportFields = reportFields
             _reportSubCategory = reportSubCategoryName
             _isReportHeader = True
             _isCanceled = False
             CleanedupDatasets()
+            ' The result tables replace the window's first columns and the last report's.
+            comparisonGridviewer.DataSource = Nothing
+            comparisonGridviewer.Columns.Clear()
             For Each table As DataTable In New DataTable() {_modifiedTable, _modifiedVerticalTable, _addedTable, _deletedTable}
                 table.Columns.Clear()
             Next
@@ -126,8 +134,10 @@ Partial Public Class frmComparisonReportsData
                 If key.Trim <> String.Empty Then keys.Add(key.Trim)
             Next
             analyzer = New UI_Management.ARKAnalyzer(MainForm, Nothing)
-            analyzer.SetReportInfo(0, fileName, keys, appDataPath)
-            analyzer.CompareReportsOnly(fileName, referenceFile, compareFile, "CUSTOM", "", True, False, False, result, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, appDataPath)
+            ' The analyzer knows a report by its file's name without .csv; two lines (report name,
+            ' evaluation message) come before the table.
+            analyzer.SetReportInfo(2, selectedReportNameasCSVFile, keys, appDataPath)
+            analyzer.CompareReportsOnly(selectedReportNameasCSVFile, referenceFile, compareFile, "CUSTOM", "", True, False, False, result, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, appDataPath)
             If result Is Nothing Then Return Nothing
             AddComparedRows(result, "Added", _addedTable, compareWebSiteName)
             AddComparedRows(result, "Deleted", _deletedTable, compareWebSiteName)
@@ -192,7 +202,12 @@ Partial Public Class frmComparisonReportsData
         Dim last As Integer = comparisonGridviewer.Columns.Count - 1
         If last < 1 Then Exit Sub
         For Each row As DataGridViewRow In comparisonGridviewer.Rows
-            If CStr(row.Cells(last).Value & "") <> CStr(row.Cells(last - 1).Value & "") Then row.DefaultCellStyle.ForeColor = Color.Red
+            ' Cell by cell, as the export reads it (Mono's rows share the row template's style).
+            If CStr(row.Cells(last).Value & "") <> CStr(row.Cells(last - 1).Value & "") Then
+                For Each cell As DataGridViewCell In row.Cells
+                    cell.Style.ForeColor = Color.Red
+                Next
+            End If
         Next
     End Sub
 

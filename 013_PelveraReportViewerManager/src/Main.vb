@@ -36,6 +36,8 @@ Public Class Main
     End Sub
 
     Public Sub AddReportHeader(ByVal name As String, ByVal value As String)
+        ' A header added once the report was loaded starts the next report of this instance.
+        If _viewer IsNot Nothing Then _viewer = Nothing : _headers.Clear()
         _headers.Add(New KeyValuePair(Of String, String)(name, value))
     End Sub
 
@@ -158,6 +160,9 @@ Public Class Main
         For Each header In HeaderLines()
             csv.AppendLine(CsvField(header.Key) & "," & CsvField(header.Value))
         Next
+        ' Without an evaluation message its line stays, empty: Pelvera.ReportProcessor reads the
+        ' table of a report whose first line is "name,value" after the second blank line.
+        If csv.Length > 0 AndAlso String.IsNullOrEmpty(_evalMessage) Then csv.AppendLine()
         If csv.Length > 0 Then csv.AppendLine()
         csv.AppendLine(String.Join(",", _report.Columns.Cast(Of DataColumn)().Select(Function(c) CsvField(c.ColumnName))))
         For Each row As DataRow In _report.Rows
