@@ -254,7 +254,7 @@ Partial Public Class ARKAnalyzer
                     _totalReferenceFileRecordProcessed = 0
                     Dim objFile As StreamReader
                     Dim i As Integer
-                    File.OpenRead(referenceFile)
+                    File.OpenRead(referenceFile).Close()
                     Dim strRecord As String = Nothing
                     i = 0
                     Dim j As Integer
@@ -284,12 +284,13 @@ Partial Public Class ARKAnalyzer
                         End If
                         i += 1
                     Loop While Not strRecord Is Nothing
+                    objFile.Close()
                 End If
 
                 If File.Exists(targetFile) Then
                     Dim objFile1 As StreamReader
                     Dim i As Integer
-                    File.OpenRead(targetFile)
+                    File.OpenRead(targetFile).Close()
                     Dim strRecord As String = Nothing
                     i = 0
                     Dim j As Integer
@@ -317,6 +318,7 @@ Partial Public Class ARKAnalyzer
                         End If
                         i += 1
                     Loop While Not strRecord Is Nothing
+                    objFile1.Close()
                 End If
                 comp = New AnalyzerWindowfrm
                 objreportselectioninfo.TotalReferenceRecordProcessed = _totalReferenceFileRecordProcessed
