@@ -9,7 +9,16 @@ Public Module TestData
 
     Public ReadOnly InstallStateFile As String = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
 
+    ' That file sits in the SDK's test-host folder, which every test run on this machine shares:
+    ' a run holds this lock from its first data folder to its end, so runs don't mix them.
+    Private Declare Function flock Lib "libc" (ByVal fd As Integer, ByVal operation As Integer) As Integer
+    Private runLock As FileStream
+
     Public Function NewDataFolder(ByVal prefix As String) As String
+        If runLock Is Nothing Then
+            runLock = New FileStream(Path.Combine(Path.GetTempPath(), "arkiis-tests.lock"), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
+            flock(runLock.SafeFileHandle.DangerousGetHandle().ToInt32(), 2)
+        End If
         Dim folder As String = Path.Combine(Path.GetTempPath(), "arkiis-" & prefix & "-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Dim saved As New Hashtable()
