@@ -36,7 +36,9 @@ Public Class Main
     End Sub
 
     Public Sub AddReportHeader(ByVal name As String, ByVal value As String)
-        _headers.Add(New KeyValuePair(Of String, String)(name, value))
+        ' A header added once the report was loaded starts the next report of this instance.
+        If _viewer IsNot Nothing Then _viewer = Nothing : _headers.Clear()
+        _headers.Add(New KeyValuePair(Of String, String)(name, If(value, "")))
     End Sub
 
     Public Sub CreateReportUsingDataTable(ByVal table As DataTable)
@@ -49,9 +51,9 @@ Public Class Main
         If _showViewer Then _viewer.Show()
     End Sub
 
-    ''' <summary>Asks for a format, a folder and a file name, then exports there.</summary>
+    ''' <summary>Asks for a format, a folder (or its time-stamped sub-folder) and a file name, then exports there.</summary>
     Public Sub ShowExportDialog()
-        Using dialog As New ExportDialog(Path.Combine(_applicationPath, "Export"), ReportName())
+        Using dialog As New ExportDialog(Path.Combine(_applicationPath, "Export"), String.Join("-", ReportName().Split(Path.GetInvalidFileNameChars().Concat({"\"c, "/"c}).ToArray())))
             If dialog.ShowDialog() = DialogResult.OK Then
                 Export(dialog.Folder, dialog.FileName, dialog.Format, True, "")
                 MessageBox.Show("Report exported to " & dialog.Folder, _productName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -158,6 +160,9 @@ Public Class Main
         For Each header In HeaderLines()
             csv.AppendLine(CsvField(header.Key) & "," & CsvField(header.Value))
         Next
+        ' Without an evaluation message its line stays, empty: Pelvera.ReportProcessor reads the
+        ' table of a report whose first line is "name,value" after the second blank line.
+        If csv.Length > 0 AndAlso String.IsNullOrEmpty(_evalMessage) Then csv.AppendLine()
         If csv.Length > 0 Then csv.AppendLine()
         csv.AppendLine(String.Join(",", _report.Columns.Cast(Of DataColumn)().Select(Function(c) CsvField(c.ColumnName))))
         For Each row As DataRow In _report.Rows
