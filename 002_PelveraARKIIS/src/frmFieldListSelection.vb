@@ -51,8 +51,9 @@ Friend Class frmFieldListSelection
             End If
             ' iCtr is a Short, so an array with more than 32767 entries overflows. The error is
             ' logged and the list stays empty.
+            ' The list shows the names without brackets, as the rest of this form reads them.
             For iCtr = LBound(varFields) To UBound(varFields)
-                objListBox.Items.Add(varFields(iCtr))
+                objListBox.Items.Add(Replace(Replace(varFields(iCtr), "[", ""), "]", ""))
             Next
             ' Until another item is highlighted, the move buttons act on the first item.
             If objListBox.Items.Count > 0 Then
@@ -95,6 +96,8 @@ Friend Class frmFieldListSelection
             Else
                 varFields = ActiveMDIForm.StoredFieldNameForEdit
             End If
+            ' A filter with no saved fields yet keeps every field in the list.
+            If varFields Is Nothing Then varFields = New Object() {}
 
             ' This first pass only marks which list items are already saved, so the unchecked ones
             ' can be collected below without duplicating them. Matching ignores case and wraps the
@@ -125,7 +128,7 @@ Friend Class frmFieldListSelection
 
                 For iCntr = 0 To objListBox.Items.Count - 1
                     If objListBox.GetItemChecked(iCntr) = False Then
-                        varItemChecked(iItemIndex) = objListBox.Items(iCntr).ToString()
+                        varItemChecked(iItemIndex) = objListBox.Items.Item(iCntr).ToString()
                         iItemIndex += 1
                     End If
                 Next

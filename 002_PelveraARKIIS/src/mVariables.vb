@@ -580,7 +580,7 @@ ErrHandler:
             If SourceControl.Items.Count > 0 Then  ' IF any item exists in the list
                 For iLoopCount = 0 To SourceControl.Items.Count - 1
                     ' This loop checks for the field being present in the list box
-                    If UCase(SourceControl.Items(iLoopCount).ToString()) = UCase(strItem) Then
+                    If UCase(SourceControl.Items.Item(iLoopCount).ToString()) = UCase(strItem) Then
                         blnFound = True
                         iPositionOfItemInList = iLoopCount 'return value of item position
                         Exit For
