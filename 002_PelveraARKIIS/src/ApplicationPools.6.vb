@@ -42,6 +42,11 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
+    ''' <summary>Shows the current tab again, as the Filter dialog asks once it has rewritten the filter table.</summary>
+    Public Sub DisplayAppPoolsProperties()
+        AppPoolTab_SelectedIndexChanged(AppPoolTab, EventArgs.Empty)
+    End Sub
+
     ''' <summary>Collects the application pools of the server under the progress window.</summary>
     Private Sub processStatusUpdater_ProcessStart(ByVal sender As Object, ByVal e As ProcessStartEventArgs) Handles processStatusUpdater.ProcessStart
         CollectAppPoolsData()

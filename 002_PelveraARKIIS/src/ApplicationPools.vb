@@ -18,7 +18,7 @@ Partial Public Class ApplicationPools
 
     Public _serverName As String
     Dim _appPoolMDBName As String = "AppPoolDataDB.mdb"
-    Public _appMDBPath As String
+    Public _appMDBPath As String = Product.GetApplicationStartupPath.TrimEnd("\"c) & "\" & _appPoolMDBName
     Public _topSelectedTabName As String
     Public _bottomSelectedTabName As String
     Dim _serverLevel As Boolean

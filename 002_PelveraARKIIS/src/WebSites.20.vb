@@ -229,6 +229,27 @@ Partial Public Class WebSites
 
 #Region "Refresh"
 
+    ''' <summary>
+    ''' Shows the report of the current top and bottom tab again, as the Filter dialog asks once it
+    ''' has rewritten the filter table.
+    ''' </summary>
+    Public Sub DisplayWebSitesProperties()
+        Dim bottom As Integer = IIf(bottomTab.Visible, bottomTab.SelectedIndex, -1)
+        Try
+            _isBottomTabChanging = True
+            _bottomTabTag = bottom
+            TabControl_SelectedIndexChanged(TopTab, EventArgs.Empty)
+            If bottom >= 0 And bottom < bottomTab.TabCount Then bottomTab.SelectTab(bottom)
+        Finally
+            _bottomTabTag = -1
+            _isBottomTabChanging = False
+        End Try
+    End Sub
+
+    Public Sub DisplayDotNetProperties()
+        DisplayWebSitesProperties()
+    End Sub
+
     Private _refreshCollector As Action
 
     ''' <summary>
