@@ -34,7 +34,6 @@ Partial Class frmCreateFavoriteGroup
         '
         Me.OK_Button.AccessibleRole = System.Windows.Forms.AccessibleRole.None
         Me.OK_Button.Anchor = System.Windows.Forms.AnchorStyles.None
-        Me.OK_Button.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.OK_Button.Location = New System.Drawing.Point(256, 79)
         Me.OK_Button.Name = "OK_Button"
         Me.OK_Button.Size = New System.Drawing.Size(56, 23)

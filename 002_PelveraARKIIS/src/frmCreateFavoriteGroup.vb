@@ -23,9 +23,9 @@ Partial Public Class frmCreateFavoriteGroup
         Dim objDatabase As New DataBase
         Dim intRecordCount As Integer
         Try
-            ' OK_Button has DialogResult.OK, so clicking it starts a close. The flag is set first
-            ' so that every path except a successful save makes FormClosing veto that close. This
-            ' includes a blank field, a duplicate name and an exception.
+            ' Only a successful save closes the dialog, with DialogResult OK (Mono closes a dialog
+            ' whose button carries a DialogResult before the click handler can veto it). The flag
+            ' makes FormClosing veto any other close until the next Cancel.
             _isCancel = True
             If Not (txtGroupName.Text.Trim = String.Empty) Then
                 If txtDescription.Text.Trim = String.Empty Then
@@ -50,7 +50,7 @@ Partial Public Class frmCreateFavoriteGroup
                         _cmbGroupName.Items.Insert(0, txtGroupName.Text.Trim)
                         _cmbGroupName.Text = txtGroupName.Text.Trim
                         _isCancel = False
-                        Me.Close()
+                        Me.DialogResult = DialogResult.OK
                     End If
                 End If
             Else
