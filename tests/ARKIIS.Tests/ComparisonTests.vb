@@ -1,0 +1,254 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Pelvera.ARKIIS
+Imports Pelvera.ARKIIS.Common
+Imports Pelvera.Office.Application.Logging
+Imports Xunit
+
+''' <summary>
+''' Comparison reports (002 frmComparisonReports, frmComparisonReportsData) of the sample servers
+''' WEB01 and WEB02, started as the program starts them behind its licence check: the main
+''' window's menu handler opens the wizard, whose steps are driven while it is up. The servers are
+''' a copy of stubs/iis in the test's data folder, so a test may change one.
+''' </summary>
+Public Class ComparisonTests
+    Implements IDisposable
+
+    Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
+
+    Private ReadOnly dataFolder As String = NewDataFolder("compare")
+    Private ReadOnly iisRoot As String = Path.Combine(dataFolder, "iis")
+    Private ReadOnly writer As IErrorLogWriter
+    Private ReadOnly main As MainForm
+    Private ReadOnly messages As New List(Of String)
+    Private ReadOnly dialogs As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly failures As New List(Of Exception)
+    Private ReadOnly watcher As New Timer With {.Interval = 100}
+    Private ReadOnly startFolder As String = Environment.CurrentDirectory
+
+    Public Sub New()
+        writer = ErrorLog.CreateErrorLogWriter(LogFileType.Debug)
+        writer.ErrorLogPath = Path.Combine(dataFolder, "Log")
+        EvalChecker.CheckEval(False, False)
+        ' As the program's start does: the data folder is the current folder.
+        Environment.CurrentDirectory = dataFolder
+        Dim db As New DataBase
+        Assert.True(db.CheckandCreateDB(dataFolder, False))
+        For Each folder As String In {"Baseline Data", "Compare Data"}
+            Directory.CreateDirectory(Path.Combine(dataFolder, "Comparison", Environment.UserName, folder))
+            Assert.True(db.CheckandCreateDB(Path.Combine(dataFolder, "Comparison", Environment.UserName, folder), True))
+        Next
+        db.AddServerToDB(New List(Of String) From {"WEB01", "WEB02"})
+        Dim sample As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ComparisonTests).Assembly.CodeBase).LocalPath))
+        Do Until Directory.Exists(Path.Combine(sample.FullName, "stubs", "iis"))
+            sample = sample.Parent
+        Loop
+        For Each source As String In Directory.GetFiles(Path.Combine(sample.FullName, "stubs", "iis"), "*", SearchOption.AllDirectories)
+            Dim target As String = Path.Combine(iisRoot, source.Substring(Path.Combine(sample.FullName, "stubs", "iis").Length + 1))
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            File.Copy(source, target)
+        Next
+        Environment.SetEnvironmentVariable("ARKIIS_IIS_ROOT", iisRoot)
+        ' The program's main window (My.Forms.MainForm, which the comparison window takes as its
+        ' MDI parent), shown without the licence check of its Shown event.
+        Dim forms As Object = GetType(MainForm).Assembly.GetType("Pelvera.ARKIIS.My.MyProject").GetProperty("Forms", Flags).GetValue(Nothing)
+        main = DirectCast(forms.GetType().GetProperty("MainForm").GetValue(forms), MainForm)
+        AddHandler main.Load, Sub() GetType(Form).GetField("shown_raised", Flags).SetValue(main, True)
+        main.Show()
+        ' Message boxes are answered with their first button and kept; the windows the steps
+        ' open are filled in once they are up, outside this tick.
+        AddHandler watcher.Tick, Sub()
+                                     For Each open As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                         Dim text As FieldInfo = open.GetType().GetField("msgbox_text", Flags)
+                                         If text IsNot Nothing Then
+                                             messages.Add(CStr(text.GetValue(open)))
+                                             open.Controls.OfType(Of Button).OrderBy(Function(b) b.Left).First().PerformClick()
+                                         ElseIf open.Visible AndAlso dialogs.ContainsKey(open.Name) Then
+                                             Dim fill As Action(Of Form) = dialogs(open.Name)
+                                             dialogs.Remove(open.Name)
+                                             open.BeginInvoke(New Action(Sub()
+                                                                             Try
+                                                                                 fill(open)
+                                                                             Catch ex As Exception
+                                                                                 failures.Add(ex)
+                                                                                 open.Close()
+                                                                             End Try
+                                                                         End Sub))
+                                         End If
+                                     Next
+                                 End Sub
+        watcher.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        watcher.Dispose()
+        main.Dispose()
+        Environment.SetEnvironmentVariable("ARKIIS_IIS_ROOT", Nothing)
+        Environment.CurrentDirectory = startFolder
+        ErrorLog.CloseErrorLogWriter(writer)
+        File.Delete(InstallStateFile)
+        Directory.Delete(dataFolder, True)
+    End Sub
+
+    Private Shared Function Control(Of T As Control)(ByVal form As Control, ByVal name As String) As T
+        Return DirectCast(form.Controls.Find(name, True)(0), T)
+    End Function
+
+    Private Shared Function Node(ByVal tree As TreeView, ByVal ParamArray path As String()) As TreeNode
+        Dim found As TreeNode = Nothing
+        Dim nodes As TreeNodeCollection = tree.Nodes
+        For Each text As String In path
+            found = nodes.Cast(Of TreeNode).First(Function(n) n.Text = text)
+            nodes = found.Nodes
+        Next
+        Return found
+    End Function
+
+    ''' <summary>A click on a node, as the tree raises it.</summary>
+    Private Shared Sub ClickNode(ByVal tree As TreeView, ByVal node As TreeNode)
+        tree.SelectedNode = node
+        GetType(TreeView).GetMethod("OnNodeMouseClick", Flags).Invoke(tree, {New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' Runs the wizard that the main window's menu handler opens; steps gets it at step 1 and
+    ''' ends with Finish. Returns the comparison window then shown.
+    ''' </summary>
+    Private Function Compare(ByVal handler As String, ByVal steps As Action(Of Form)) As Form
+        dialogs("frmComparisonReports") = steps
+        GetType(MainForm).GetMethod(handler, Flags).Invoke(main, {main, EventArgs.Empty})
+        Application.DoEvents()
+        If failures.Count <> 0 Then Throw failures(0)
+        Return main.MdiChildren.SingleOrDefault()
+    End Function
+
+    ''' <summary>Picks a server in the server list that the wizard's button opens.</summary>
+    Private Sub Pick(ByVal wizard As Form, ByVal button As String, ByVal server As String)
+        dialogs("ConnectServer") = Sub(list)
+            Control(Of ListBox)(list, "lstServerList").SelectedItem = server
+            Control(Of Button)(list, "OK_Button").PerformClick()
+        End Sub
+        Control(Of Button)(wizard, button).PerformClick()
+    End Sub
+
+    ''' <summary>Checks the report leaves named (under Web Sites Reports) and no other.</summary>
+    Private Shared Sub ChooseReports(ByVal tree As TreeView, ByVal ParamArray reports As String()())
+        For Each group As TreeNode In tree.Nodes(0).Nodes
+            ClickNode(tree, group)
+        Next
+        For Each report As String() In reports
+            ClickNode(tree, Node(tree, {tree.Nodes(0).Text}.Concat(report).ToArray()))
+        Next
+    End Sub
+
+    ''' <summary>The rows of the comparison grid, each cell's text, a "*" before those in red.</summary>
+    Private Shared Function Rows(ByVal window As Form, ByVal showBy As String) As List(Of String)
+        Dim combo As ComboBox = Control(Of ComboBox)(window, "toolComboPrimarykey")
+        combo.SelectedIndex = combo.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(showBy))
+        Dim grid As DataGridView = Control(Of DataGridView)(window, "comparisonGridviewer")
+        Return grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(
+            Function(c) If(c.Style.ForeColor = Drawing.Color.Red, "*", "") & CStr(c.Value & "")))).ToList()
+    End Function
+
+    Private Shared Sub ShowReport(ByVal window As Form, ByVal ParamArray path As String())
+        Dim tree As TreeView = Control(Of TreeView)(window, "tvwComparison")
+        tree.SelectedNode = Node(tree, path)
+        GetType(TreeView).GetMethod("OnAfterSelect", Flags).Invoke(tree, {New TreeViewEventArgs(tree.SelectedNode, TreeViewAction.ByMouse)})
+    End Sub
+
+    ''' <summary>Web site comparison: WEB01's Default Web Site against WEB02's and its Intranet.</summary>
+    Private Function CompareWebSites() As Form
+        Return Compare("ComparisonReportsToolStripMenuItem1_Click", Sub(wizard)
+            Dim nextButton As Button = Control(Of Button)(wizard, "cmdNext")
+            nextButton.PerformClick()
+            Dim baseline As TreeView = Control(Of TreeView)(wizard, "tvwBaseline")
+            Dim compared As TreeView = Control(Of TreeView)(wizard, "tvwCompare")
+            Node(baseline, "WEB01").Expand()
+            Node(compared, "WEB02").Expand()
+            ClickNode(baseline, Node(baseline, "WEB01", "Default Web Site"))
+            nextButton.PerformClick()
+            Application.DoEvents()
+            ClickNode(compared, Node(compared, "WEB02", "Default Web Site"))
+            ClickNode(compared, Node(compared, "WEB02", "Intranet"))
+            nextButton.PerformClick()
+            ChooseReports(Control(Of TreeView)(wizard, "tvwReportSelection"), {"Web Site Settings", "General"}, {"Web Site Settings", "Compression"})
+            nextButton.PerformClick()
+            nextButton.PerformClick()
+        End Sub)
+    End Function
+
+    <Fact>
+    Public Sub WebSitesComparedShowTheirDifferencesShownByAndRefreshed()
+        Dim window As Form = CompareWebSites()
+
+        Assert.Equal({"Select a web site to be compared."}, messages)
+        Assert.Equal("WEB01-Default Web Site", Control(Of TextBox)(window, "lblBaselineHeaderText").Text)
+        Dim general As List(Of String) = Rows(window, "Modified")
+        Assert.Contains(general, Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:8081:,[https]*:443:|"))
+        Assert.Contains(general, Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:80:,[https]*:443:,[net.tcp] 808:*|"))
+        Assert.Contains(general, Function(r) r.StartsWith("WEB02-Intranet|*Intranet|*[http]*:8080:portal.example.local|"))
+        Assert.Contains("WEB02-Intranet|Physical Path Credentials|Application User|Application User", Rows(window, "Vertical"))
+        Assert.Empty(Rows(window, "Included"))
+
+        ShowReport(window, "Web Sites Reports", "Web Site Settings", "Compression")
+        Assert.Contains("*WEB02-Default Web Site|*Enable dynamic content compression|*False|*True", Rows(window, "Vertical"))
+
+        ' WEB02's site moves to another port; Refresh collects both servers again.
+        ShowReport(window, "Web Sites Reports", "Web Site Settings", "General")
+        Dim config As String = Path.Combine(iisRoot, "WEB02", "applicationHost.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("*:8081:", "*:8082:"))
+        Control(Of ToolStrip)(window, "toolComparisonReports").Items("tbrRefresh").PerformClick()
+        Assert.Contains(Rows(window, "Modified"), Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:8082:,[https]*:443:|"))
+    End Sub
+
+    <Fact>
+    Public Sub ExcludedListsShowWhatOnlyOneServerHas()
+        Dim config As String = Path.Combine(iisRoot, "WEB02", "applicationHost.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("<virtualDirectory path=""/docs"" physicalPath=""D:\sites\docs"" />",
+            "<virtualDirectory path=""/docs"" physicalPath=""D:\sites\docs"" /><virtualDirectory path=""/wiki"" physicalPath=""D:\sites\wiki"" />"))
+        Dim excluded As TreeView = Nothing
+        Compare("comparisonReports_Click", Sub(wizard)
+            Control(Of RadioButton)(wizard, "rdoWholeServer").Checked = True
+            Control(Of Button)(wizard, "cmdNext").PerformClick()
+            Pick(wizard, "cmdBrowseForBaselineServer", "WEB01")
+            Pick(wizard, "cmdBrowseForComparisonServer", "WEB01")
+            Pick(wizard, "cmdBrowseForComparisonServer", "WEB02")
+            dialogs("frmViewExcludedLists") = Sub(lists)
+                excluded = Control(Of TreeView)(lists, "tvwExcludedLists")
+                Node(excluded, "WEB01", "Intranet").Expand()
+                Node(excluded, "WEB02", "Intranet").Expand()
+                lists.Close()
+            End Sub
+            Control(Of Button)(wizard, "cmdExcludedFiles").PerformClick()
+            Control(Of Button)(wizard, "cmdClose").PerformClick()
+        End Sub)
+
+        Assert.Equal({"Select a different server to compare.", "Are you sure you want to close the Comparison Reports wizard?"}, messages)
+        Dim marks = Function(path As String()) Node(excluded, path).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text & " " & n.ImageKey)
+        Assert.Equal({"Default Web Site Done", "Intranet Done", "Extranet Error"}, marks({"WEB01"}))
+        Assert.Equal({"Default Web Site Done", "Intranet Done", "Reports Error"}, marks({"WEB02"}))
+        Assert.Equal({"docs Done"}, marks({"WEB01", "Intranet"}))
+        Assert.Equal({"docs Done", "wiki Error"}, marks({"WEB02", "Intranet"}))
+    End Sub
+
+    <Fact>
+    Public Sub ComparisonIsExportedAsHtmlAndPreviewed()
+        Dim window As Form = CompareWebSites()
+        Dim tools As ToolStrip = Control(Of ToolStrip)(window, "toolComparisonReports")
+
+        dialogs("frmExportForComparison") = Sub(export) Control(Of Button)(export, "cmdOk").PerformClick()
+        tools.Items("toolExport").PerformClick()
+        Dim html As String = File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "Export"), "General.htm", SearchOption.AllDirectories).Single())
+        Assert.Contains("Report exported successfully.", messages)
+        Assert.Contains("<b>Report Name: </b>General", html)
+        Assert.Contains("<font color=Red> <FONT-FAMILY:Tahoma;FONT-SIZE:11PT;FONT STYLE=Bold><b> [http]*:8081:,[https]*:443:</b>", html)
+
+        tools.Items("toolPrintpreview").PerformClick()
+        Dim preview As Form = Application.OpenForms.OfType(Of frmPreviewforComparison).Single()
+        Assert.Contains("[http]*:8081:,[https]*:443:", File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "Comparison", "Preview"), "Preview_Comparison.htm", SearchOption.AllDirectories).Single()))
+        Assert.Equal({"&Print", "Page Setup", "&Save"}, Control(Of ToolStrip)(preview, "ToolStrip1").Items.Cast(Of ToolStripItem).Take(3).Select(Function(i) i.Text))
+        preview.Close()
+    End Sub
+
+End Class
