@@ -117,11 +117,12 @@ Namespace Global.Jet
         End Function
 
         ' Jet's "FROM table [alias] IN database" (a path as the program writes it, from its current
-        ' folder): that database is attached to the connection and its table named through it.
+        ' folder; quoted, it may hold spaces): that database is attached to the connection (unless it
+        ' is the connection's own) and its table named through it.
         Private Shared Function AttachExternal(sql As String, cn As SqliteConnection) As String
-            Return Regex.Replace(sql, "(\[[^\]]+\]|\w+)((?:\s+AS)?\s+\w+)?\s+IN\s+'?([^\s'()]+\.(?:mdb|src))'?",
+            Return Regex.Replace(sql, "(\[[^\]]+\]|\w+)((?:\s+AS)?\s+\w+)?\s+IN\s+(?:'([^']+\.(?:mdb|src))'|([^\s'()]+\.(?:mdb|src)))",
                 Function(m)
-                    Dim file As String = Path.GetFullPath(JetPath.Resolve(m.Groups(3).Value))
+                    Dim file As String = Path.GetFullPath(JetPath.Resolve(m.Groups(3).Value & m.Groups(4).Value))
                     Dim schema As String = Nothing
                     Dim count As Integer = 0
                     Using list As SqliteCommand = cn.CreateCommand()
@@ -129,7 +130,7 @@ Namespace Global.Jet
                         Using reader As SqliteDataReader = list.ExecuteReader()
                             While reader.Read()
                                 count += 1
-                                If reader.GetString(1) <> "main" AndAlso Convert.ToString(reader(2)) = file Then schema = reader.GetString(1)
+                                If Convert.ToString(reader(2)) = file Then schema = reader.GetString(1)
                             End While
                         End Using
                     End Using

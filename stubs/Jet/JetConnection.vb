@@ -94,7 +94,10 @@ Namespace Global.Jet
         End Sub
 
         Friend Shared Function OpenSqlite(path As String) As SqliteConnection
-            Dim cn As New SqliteConnection("Data Source=" & path & ";Version=3")
+            ' Mono.Data.Sqlite sets the journal mode on each opening (Delete unless told): kept as the
+            ' database was created, write-ahead, so that a reader and a writer on two connections go
+            ' on together as Jet allows.
+            Dim cn As New SqliteConnection("Data Source=" & path & ";Version=3;Journal Mode=WAL")
             cn.Open()
             Using cmd As SqliteCommand = cn.CreateCommand()
                 cmd.CommandText = "PRAGMA busy_timeout=10000; PRAGMA synchronous=NORMAL"
