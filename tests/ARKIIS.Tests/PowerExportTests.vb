@@ -97,16 +97,6 @@ Public Class PowerExportTests
         Return messages
     End Function
 
-    ''' <summary>Runs the task's tblSchedule rows through the task runner's frmSchedule (003), as T1 does.</summary>
-    Private Sub RunTask(ByVal task As String)
-        Dim runner As New ARKIISTaskRunner.frmSchedule()
-        GetType(ARKIISTaskRunner.frmSchedule).GetField("TaskName", Flags).SetValue(runner, task)
-        runner.applicationPath = Path.Combine(dataFolder, "Power Export", task, "run")
-        Directory.CreateDirectory(runner.applicationPath)
-        Assert.True(runner.CheckandCreateDB(runner.applicationPath))
-        GetType(ARKIISTaskRunner.frmSchedule).GetMethod("frmSchedule_Shown", Flags).Invoke(runner, {runner, EventArgs.Empty})
-    End Sub
-
     ''' <summary>
     ''' M12: Power Export > Web Sites Reports. Next without a report is refused; two reports, two
     ''' sites of WEB01, a new saved filter for one report (Web Site Name = Intranet), CSV, the task
@@ -183,7 +173,7 @@ Public Class PowerExportTests
         Assert.Equal(2, db.NumberOfRecords("select count(*) from tblSchedule where [Task Name] = 'Nightly' and [Export Format] = 'CSV'", "IISGlobalDatabase.mdb"))
         Assert.Equal(2, db.NumberOfRecords("select count(*) from tblWebsitesStandardPowerReports where [Task Name] = 'Nightly'", "IISGlobalDatabase.mdb"))
 
-        RunTask("Nightly")
+        TaskRun.Run("Nightly", dataFolder)
         Dim general As String = File.ReadAllText(Path.Combine(exportFolder, "Nightly", "WEB01-Web Sites Reports-Web Site Settings-General.csv"))
         Assert.Contains("OnlyIntranet", general)
         Assert.Contains("WEB01,Intranet", general)

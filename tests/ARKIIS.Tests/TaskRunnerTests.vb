@@ -5,8 +5,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Pelvera.Office.Application.Schedule
 Imports Xunit
 
-' The task runner (003) behind its licence check: Load's steps after the check (run folder and its
-' scratch databases), then frmSchedule's Shown, which runs every tblSchedule row of the task.
+' The task runner (003) behind its licence check (TaskRun below).
 Public Class TaskRunnerTests
 
     <Fact>
@@ -31,12 +30,7 @@ Public Class TaskRunnerTests
                 command.ExecuteNonQuery()
             End Using
 
-            Dim runner As New ARKIISTaskRunner.frmSchedule()
-            GetType(ARKIISTaskRunner.frmSchedule).GetField("TaskName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(runner, "Nightly")
-            runner.applicationPath = Path.Combine(dataFolder, "Power Export", "Nightly", "run")
-            Directory.CreateDirectory(runner.applicationPath)
-            Assert.True(runner.CheckandCreateDB(runner.applicationPath))
-            GetType(ARKIISTaskRunner.frmSchedule).GetMethod("frmSchedule_Shown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(runner, {runner, EventArgs.Empty})
+            TaskRun.Run("Nightly", dataFolder)
 
             Dim exported As String = File.ReadAllText(Path.Combine(exportFolder, "Nightly", "WEB01-Web Sites Reports-Web Site Settings-General.csv"))
             Assert.Contains("Default Web Site", exported)
@@ -72,6 +66,41 @@ Public Class TaskRunnerTests
         Finally
             Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", Nothing)
             File.Delete(tasksFile)
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>
+''' A task run of the task runner (003) in an application domain of its own, as in a runner process
+''' before its licence check: the check that other tests of this process made is not seen there.
+''' Load's steps after the check (run folder and its scratch databases), then frmSchedule's Shown,
+''' which runs every tblSchedule row of the task.
+''' </summary>
+Public Class TaskRun
+    Inherits MarshalByRefObject
+
+    Public Shared Sub Run(ByVal task As String, ByVal dataFolder As String)
+        Dim domain As AppDomain = AppDomain.CreateDomain("runner", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            CType(domain.CreateInstanceAndUnwrap(GetType(TaskRun).Assembly.FullName, GetType(TaskRun).FullName), TaskRun).RunHere(task, dataFolder)
+        Finally
+            AppDomain.Unload(domain)
+        End Try
+    End Sub
+
+    Public Sub RunHere(ByVal task As String, ByVal dataFolder As String)
+        Dim writer As IErrorLogWriter = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
+        Try
+            Dim runner As New ARKIISTaskRunner.frmSchedule()
+            GetType(ARKIISTaskRunner.frmSchedule).GetField("TaskName", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(runner, task)
+            runner.applicationPath = Path.Combine(dataFolder, "Power Export", task, "run")
+            Directory.CreateDirectory(runner.applicationPath)
+            writer.ErrorLogPath = Path.GetDirectoryName(runner.applicationPath)
+            Assert.True(runner.CheckandCreateDB(runner.applicationPath))
+            GetType(ARKIISTaskRunner.frmSchedule).GetMethod("frmSchedule_Shown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(runner, {runner, EventArgs.Empty})
+        Finally
+            ErrorLog.CloseErrorLogWriter(writer)
         End Try
     End Sub
 
