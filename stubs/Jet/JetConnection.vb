@@ -91,6 +91,7 @@ Namespace Global.Jet
 
         Shared Sub New()
             SqliteFunction.RegisterFunction(GetType(JetFormat))
+            SqliteFunction.RegisterFunction(GetType(JetTextCollation))
         End Sub
 
         Friend Shared Function OpenSqlite(path As String) As SqliteConnection

@@ -80,11 +80,11 @@ Namespace Global.Jet
         End Function
 
         ' Jet's column types under the names Mono.Data.Sqlite reads back as Jet does (memo as text,
-        ' number as Double, yesno as Boolean); text compares without case, as in Jet.
+        ' number as Double, yesno as Boolean); text compares as in Jet (JetTextCollation).
         Private Function ColumnType(m As Match) As String
             Select Case m.Groups(1).Value.ToLowerInvariant()
-                Case "text", "char", "varchar" : Return "TEXT" & m.Groups(2).Value.Replace(" ", "") & " COLLATE NOCASE"
-                Case "memo", "longtext" : Return "LONGTEXT COLLATE NOCASE"
+                Case "text", "char", "varchar" : Return "TEXT" & m.Groups(2).Value.Replace(" ", "") & " COLLATE JETTEXT"
+                Case "memo", "longtext" : Return "LONGTEXT COLLATE JETTEXT"
                 Case "number", "double", "float" : Return "DOUBLE"
                 Case "yesno", "bit", "logical" : Return "YESNO"
                 Case "datetime", "date" : Return "DATETIME"
@@ -100,6 +100,16 @@ Namespace Global.Jet
             Return "'" & body & "' ESCAPE '\'"
         End Function
     End Module
+
+    ''' <summary>Jet's text comparison: without case, and trailing spaces do not count ('abc ' = 'abc').</summary>
+    <SqliteFunction(Name:="JETTEXT", FuncType:=FunctionType.Collation)>
+    Public Class JetTextCollation
+        Inherits SqliteFunction
+
+        Public Overrides Function Compare(param1 As String, param2 As String) As Integer
+            Return String.Compare(param1.TrimEnd(" "c), param2.TrimEnd(" "c), StringComparison.OrdinalIgnoreCase)
+        End Function
+    End Class
 
     ''' <summary>Jet's Format(date, pattern) in SQL, e.g. format([Col], 'yyyymmddhhMMss') (VBA patterns:
     ''' case-insensitive, m after h is minutes); a value that is no date comes back as text.</summary>
