@@ -64,9 +64,10 @@ Public Class ComparisonTests
                                          If text IsNot Nothing Then
                                              messages.Add(CStr(text.GetValue(open)))
                                              open.Controls.OfType(Of Button).OrderBy(Function(b) b.Left).First().PerformClick()
-                                         ElseIf open.Visible AndAlso dialogs.ContainsKey(open.Name) Then
-                                             Dim fill As Action(Of Form) = dialogs(open.Name)
-                                             dialogs.Remove(open.Name)
+                                         ElseIf open.Visible AndAlso (dialogs.ContainsKey(open.Name) OrElse dialogs.ContainsKey(open.Text)) Then
+                                             Dim key As String = If(dialogs.ContainsKey(open.Name), open.Name, open.Text)
+                                             Dim fill As Action(Of Form) = dialogs(key)
+                                             dialogs.Remove(key)
                                              open.BeginInvoke(New Action(Sub()
                                                                              Try
                                                                                  fill(open)
@@ -247,7 +248,13 @@ Public Class ComparisonTests
         tools.Items("toolPrintpreview").PerformClick()
         Dim preview As Form = Application.OpenForms.OfType(Of frmPreviewforComparison).Single()
         Assert.Contains("[http]*:8081:,[https]*:443:", File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "Comparison", "Preview"), "Preview_Comparison.htm", SearchOption.AllDirectories).Single()))
-        Assert.Equal({"&Print", "Page Setup", "&Save"}, Control(Of ToolStrip)(preview, "ToolStrip1").Items.Cast(Of ToolStripItem).Take(3).Select(Function(i) i.Text))
+        Assert.Contains("| WEB02-Default Web Site | Default Web Site | [http]*:8081:,[https]*:443: |", Control(Of Control)(preview, "previewBrowser").Text)
+        ' Print in the print dialog: this machine has no printer, so the pages go to the printer stand-in.
+        Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Path.Combine(dataFolder, "printers"))
+        dialogs("Print") = Sub(print) print.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+        Control(Of ToolStrip)(preview, "ToolStrip1").Items("PrintToolStripButton").PerformClick()
+        Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Nothing)
+        Assert.True(File.Exists(Path.Combine(dataFolder, "printers", "Default", "Preview_Comparison - page 1.png")))
         preview.Close()
     End Sub
 
