@@ -152,16 +152,16 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Exports the rows the active report window shows (its ResultQuery on its database) with the
-    ''' report viewer: the export dialog, or (isPreview) an HTML copy in the Preview folder shown in
-    ''' the preview window, which prints it.
+    ''' report viewer: the export dialog, or (isPreview) the viewer window, which prints it. Given a
+    ''' folder (Customize), the report goes there as HTML, into a time-stamped sub-folder when asked.
     ''' </summary>
-    Public Sub ExportReport(ByVal isPreview As Boolean)
+    Public Sub ExportReport(ByVal isPreview As Boolean, Optional ByVal folder As String = "", Optional ByVal fileName As String = "", Optional ByVal isTimeStamped As Boolean = False)
         Dim db As New DataBase
         Dim report As Object = ActiveMdiChild
         Dim connection As OleDbConnection = Nothing
         Dim rows As New DataTable
         Dim viewer As Pelvera.ReportViewer.Manager.Main
-        Dim query, databasePath, folder As String
+        Dim query, databasePath As String
         Try
             If report Is Nothing Then Exit Sub
             Cursor.Current = Cursors.WaitCursor
@@ -177,22 +177,15 @@ Partial Public Class MainForm
             For Each column As DataColumn In rows.Columns
                 column.ColumnName = Replace(column.ColumnName, ".", "_")
             Next
-            viewer = New Pelvera.ReportViewer.Manager.Main(Product.FullName, Product.Version, Product.ShortName, Product.GetApplicationStartupPath(), ErrorLog.ActiveErrorLogWriter.ErrorLogFile, False, Product.EvalMessage, 10, False, False, False, False)
+            viewer = New Pelvera.ReportViewer.Manager.Main(Product.FullName, Product.Version, Product.ShortName, Product.GetApplicationStartupPath(), ErrorLog.ActiveErrorLogWriter.ErrorLogFile, False, Product.EvalMessage, 10, isPreview, False, False, False)
             viewer.AddReportHeader("Server Name", ReportMember(report, "_serverName", ReportMember(report, "ServerName")))
-            viewer.AddReportHeader("Report Name", report.Text)
+            viewer.AddReportHeader("Report Name", ReportMember(report, "txtSelectedReportName.Text", report.Text))
             viewer.AddReportHeader("Filter", Replace(ReportMember(report, "FilterStatus", ReportMember(report, "mnuFilterStatus.Text", ReportMember(report, "lblFilter.Text"))), "Filter: ", ""))
             viewer.CreateReportUsingDataTable(rows)
             viewer.LoadReportViewer()
-            If isPreview Then
-                folder = Product.GetApplicationStartupPath.TrimEnd("\"c) & "\Preview\" & Format(Now, "yyyy-MM-d H.m.s")
-                Directory.CreateDirectory(folder)
-                viewer.Export(folder, "Preview", "HTML", True, "")
-                For Each file As String In Directory.GetFiles(folder, "Preview.*")
-                    Dim preview As New frmPreviewforComparison(New Uri(file).AbsoluteUri)
-                    preview.Show()
-                    Exit For
-                Next
-            Else
+            If folder <> String.Empty Then
+                viewer.Export(IIf(isTimeStamped, folder & "\" & Format(Now, "yyyy-MM-d H.m.s"), folder), fileName, "HTML", True, "")
+            ElseIf Not isPreview Then
                 viewer.ShowExportDialog()
             End If
         Catch ex As Exception
@@ -208,7 +201,9 @@ Partial Public Class MainForm
         Dim value As Object = report
         Try
             For Each member As String In memberPath.Split("."c)
-                value = CallByName(value, member, CallType.Get)
+                ' A form's controls (lblFilter, mnuFilterStatus) are Friend, out of CallByName's reach.
+                Dim control As Reflection.PropertyInfo = value.GetType().GetProperty(member, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                value = If(control Is Nothing, CallByName(value, member, CallType.Get), control.GetValue(value, Nothing))
             Next
             If value Is Nothing OrElse CStr(value) = String.Empty Then Return fallback
             Return CStr(value)
