@@ -102,12 +102,11 @@ Public Class ReportWindowTests
     End Sub
 
     ' Clicks a button or menu item and does, in the modal windows it opens, what the user does: each
-    ' step runs once its window is the top one and shown (activated, as the window manager does on a desktop);
-    ' message boxes are answered Yes (else OK) and their text kept in messages. A window still open
-    ' after 30 seconds is closed, and the steps not done fail the test.
+    ' step runs once its window is the top one and shown; message boxes are answered Yes (else OK) and
+    ' their text kept in messages. A window still open after 30 seconds is closed, and the steps not
+    ' done fail the test.
     Private Sub Click(ByVal target As Object, ByVal ParamArray steps As (Window As String, Act As Action(Of Form))())
         Dim pending As New Queue(Of (Window As String, Act As Action(Of Form)))(steps)
-        Dim activated As New HashSet(Of Form)
         Dim timer As New Timer() With {.Interval = 50}
         Dim deadline As Date = Date.Now.AddSeconds(30)
         Dim failure As Exception = Nothing
@@ -123,7 +122,6 @@ Public Class ReportWindowTests
                                        Dim [step] = pending.Dequeue()
                                        top.BeginInvoke(New Action(Sub()
                                                                       Try
-                                                                          If activated.Add(top) Then GetType(Form).GetMethod("OnActivated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(top, {EventArgs.Empty})
                                                                           [step].Act(top)
                                                                       Catch ex As Exception
                                                                           failure = ex
