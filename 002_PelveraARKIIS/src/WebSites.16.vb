@@ -284,8 +284,7 @@ Partial Public Class WebSites
                         If ResultQuery = String.Empty Then
                         Else
                             DB.ReadRecord(ResultQuery, DataGrid, temp.CurrentDBName, False, False)
-                            cboAdvancedFilters.Items.Insert(0, frmAdvancedFilter.txtFilterName.Text)
-                            cboAdvancedFilters.Text = cboAdvancedFilters.Items.Item(0)
+                            cboAdvancedFilters.Text = frmAdvancedFilter.txtFilterName.Text
                             mnuFilterStatus.Text = "Filter: " & cboAdvancedFilters.Text & " (Advanced Filter)"
                             isAppliedFilter = True
                             cmbSelectedField.Text = "---Select Field---"
@@ -307,10 +306,8 @@ Partial Public Class WebSites
                             frmAdvancedFilter.txtFilterName.Text = temp.CurrentFilterName
                         End If
 
-                        ' On cancel the name goes back to the top of the list and is selected
-                        ' again. The grid is not reloaded.
-                        cboAdvancedFilters.Items.Insert(0, frmAdvancedFilter.txtFilterName.Text)
-                        cboAdvancedFilters.Text = cboAdvancedFilters.Items.Item(0)
+                        ' On cancel the name is selected again. The grid is not reloaded.
+                        cboAdvancedFilters.Text = frmAdvancedFilter.txtFilterName.Text
                         Exit Sub
                     End If
                 End If

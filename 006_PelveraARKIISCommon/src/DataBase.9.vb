@@ -665,7 +665,7 @@ End Function
                     strTwoChar = "'%" & strFilterType & "%'"
                     strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & "" & strTwoChar
                 Case Else
-                    strResult = strFilterValue
+                    strResult = " " & strFilterValue
             End Select
             Return strResult
         Catch ex As Exception

@@ -214,8 +214,8 @@ Public Class ReportWindowTests
         Assert.Equal("Filter: Not Applied", Part(sites, "mnuFilterStatus").Text)
     End Sub
 
-    ' In the advanced filter dialog: the filter's name, its fields (Select Fields), one condition, Save.
-    Private Function FilterSteps(ByVal name As String, ByVal fields As String(), ByVal field As String, ByVal value As String) As (String, Action(Of Form))()
+    ' In the advanced filter dialog: the filter's name, its fields (Select Fields), its conditions (the first added, the others ORed), Save.
+    Private Function FilterSteps(ByVal name As String, ByVal fields As String(), ByVal ParamArray conditions As (Field As String, Op As String, Value As String)()) As (String, Action(Of Form))()
         Dim steps As New List(Of (String, Action(Of Form)))
         steps.Add(("frmAdvancedFilter", Sub(dialog)
                                             Part(dialog, "txtFilterName").Text = name
@@ -231,44 +231,61 @@ Public Class ReportWindowTests
                                                 End Sub))
         End If
         steps.Add(("frmAdvancedFilter", Sub(dialog)
-                                            Pick(Part(dialog, "cboField"), "[" & field & "]")
-                                            Pick(Part(dialog, "cboOperator"), "=")
-                                            Part(dialog, "cboValue").Text = value
-                                            Part(dialog, If(Part(dialog, "lstConditions").Items.Count = 0, "cmdAdd", "cmdOR")).PerformClick()
+                                            For Each condition In conditions
+                                                Pick(Part(dialog, "cboField"), "[" & condition.Field & "]")
+                                                Pick(Part(dialog, "cboOperator"), condition.Op)
+                                                Part(dialog, "cboValue").Text = condition.Value
+                                                Part(dialog, If(Part(dialog, "lstConditions").Items.Count = 0, "cmdAdd", "cmdOR")).PerformClick()
+                                            Next
                                             Part(dialog, "cmdOK").PerformClick()
                                         End Sub))
         Return steps.ToArray()
     End Function
 
+    Private Shared Function FilterNames(ByVal window As Form) As IEnumerable(Of String)
+        Return DirectCast(Part(window, "cboAdvancedFilters").Items, IEnumerable).Cast(Of Object)().Select(Function(i) i.ToString())
+    End Function
+
+    ' Each saved filter here has a numeric condition followed by another one.
     <Fact>
     Public Sub SavedFilterIsCreatedAppliedEditedAndDeleted()
         Click(Menu("WebSitesSettingsToolStripMenuItem"))
         Dim sites As Form = Report()
-        Click(Part(sites, "cmdCreateNewFilter"), FilterSteps("Started sites", {"Server name", "Web Site Name", "Site Index", "TCP Port", "State"}, "State", "Started"))
-        Assert.Equal({"Default Web Site|80|Started", "Default Web Site|443|Started", "Default Web Site||Started", "Intranet|8080|Started"}, Rows(sites, "Web Site Name", "TCP Port", "State"))
-        Assert.Equal("Filter: Started sites (Advanced Filter)", Part(sites, "mnuFilterStatus").Text)
+        Click(Part(sites, "cmdCreateNewFilter"), FilterSteps("Long timeouts", {"Server name", "Web Site Name", "Site Index", "TCP Port", "Connection Timeout (seconds)"}, ("Connection Timeout (seconds)", ">", "200")))
+        Assert.Equal({"Intranet|8080|300"}, Rows(sites, "Web Site Name", "TCP Port", "Connection Timeout (seconds)"))
+        Assert.Equal("Filter: Long timeouts (Advanced Filter)", Part(sites, "mnuFilterStatus").Text)
 
         ' A second filter of the same name is refused; the dialog stays open until Cancel.
-        Dim steps As List(Of (String, Action(Of Form))) = FilterSteps("Started sites", Nothing, "Web Site Name", "Intranet").ToList()
+        Dim steps As List(Of (String, Action(Of Form))) = FilterSteps("Long timeouts", Nothing, ("Web Site Name", "=", "Intranet")).ToList()
         steps.Add(("frmAdvancedFilter", Sub(dialog) Part(dialog, "cmdCancel").PerformClick()))
         Click(Part(sites, "cmdCreateNewFilter"), steps.ToArray())
-        Assert.Equal({"A saved filter called 'Started sites' already exists."}, messages)
+        Assert.Equal({"A saved filter called 'Long timeouts' already exists."}, messages)
 
-        Part(sites, "cboAdvancedFilters").Text = "Started sites"
-        Click(Part(sites, "cmdEditFilter"), FilterSteps("Started sites", Nothing, "Web Site Name", "Extranet").Skip(1).ToArray())
-        Assert.Equal({"Intranet|Started", "Extranet|Stopped"}, Rows(sites, "Web Site Name", "State").Skip(3))
+        Part(sites, "cboAdvancedFilters").Text = "Long timeouts"
+        Click(Part(sites, "cmdEditFilter"), FilterSteps("Long timeouts", Nothing, ("Web Site Name", "=", "Extranet")).Skip(1).ToArray())
+        Assert.Equal({"Intranet|8080", "Extranet|81"}, Rows(sites, "Web Site Name", "TCP Port"))
+        Assert.Equal({"---No Filter---", "Long timeouts"}, FilterNames(sites))
 
         Part(sites, "cboAdvancedFilters").Text = "---No Filter---"
         Click(Part(sites, "cmdGoAdvancedfilter"))
         Assert.Equal(5, Rows(sites, "Server name").Count)
-        Part(sites, "cboAdvancedFilters").Text = "Started sites"
+        Part(sites, "cboAdvancedFilters").Text = "Long timeouts"
         Click(Part(sites, "cmdGoAdvancedfilter"))
-        Assert.Equal(5, Rows(sites, "State").Count)
+        Assert.Equal({"Intranet|8080", "Extranet|81"}, Rows(sites, "Web Site Name", "TCP Port"))
         Assert.Equal(5, DirectCast(Part(sites, "DataGrid"), DataGridView).Columns.Count)
+        ' The report shows its applied filter again when its tab comes back.
+        Tab(sites, "TopTab", "CGI")
+        Tab(sites, "TopTab", "General")
+        Assert.Equal({"Intranet|8080", "Extranet|81"}, Rows(sites, "Web Site Name", "TCP Port"))
 
         Click(Part(sites, "cmdDeleteFilter"))
-        Assert.Equal({"---No Filter---"}, DirectCast(Part(sites, "cboAdvancedFilters").Items, IEnumerable).Cast(Of Object)().Select(Function(i) i.ToString()))
+        Assert.Equal({"---No Filter---"}, FilterNames(sites))
         Assert.Equal(17, DirectCast(Part(sites, "DataGrid"), DataGridView).Columns.Count)
+
+        Click(Menu("ApplicationPoolToolStripMenuItem"))
+        Dim pools As Form = Report()
+        Click(Part(pools, "cmdCreateNewFilter"), FilterSteps("Long queues", {"Server name", "Application Pool Name", "Queue Length"}, ("Queue Length", ">", "1500"), ("Application Pool Name", "=", "IntranetPool")))
+        Assert.Equal({"ShopPool|2000", "IntranetPool|1000"}, Rows(pools, "Application Pool Name", "Queue Length"))
     End Sub
 
     <Fact>
