@@ -42,9 +42,19 @@ Partial Public Class ApplicationPools
         End Try
     End Sub
 
-    ''' <summary>Shows the current tab again, as the Filter dialog asks once it has rewritten the filter table.</summary>
+    ''' <summary>
+    ''' Shows the current tab again, as the Filter dialog asks once it has rewritten the filter table,
+    ''' with only the rows that the table's condition for this server and tabs keeps.
+    ''' </summary>
     Public Sub DisplayAppPoolsProperties()
+        Dim db As New DataBase
+        Dim condition As String = String.Empty
         AppPoolTab_SelectedIndexChanged(AppPoolTab, EventArgs.Empty)
+        If db.GetFilterCondition(_serverName, "tblAppPoolFilter", condition, _topSelectedTabName, _bottomSelectedTabName) Then
+            ResultQuery = ResultQuery & IIf(InStr(1, ResultQuery, " where ", CompareMethod.Text) = 0, " where ", " and ") & condition
+            db.ReadRecord(ResultQuery, AppPoolDataGrid, CurrentDBName, False, False)
+            mnuFilterStatus.Text = "Filter: Applied"
+        End If
     End Sub
 
     ''' <summary>Collects the application pools of the server under the progress window.</summary>

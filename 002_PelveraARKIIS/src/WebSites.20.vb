@@ -231,15 +231,23 @@ Partial Public Class WebSites
 
     ''' <summary>
     ''' Shows the report of the current top and bottom tab again, as the Filter dialog asks once it
-    ''' has rewritten the filter table.
+    ''' has rewritten the filter table, with only the rows that the table's condition for this
+    ''' server and tabs keeps.
     ''' </summary>
     Public Sub DisplayWebSitesProperties()
         Dim bottom As Integer = IIf(bottomTab.Visible, bottomTab.SelectedIndex, -1)
+        Dim db As New DataBase
+        Dim condition As String = String.Empty
         Try
             _isBottomTabChanging = True
             _bottomTabTag = bottom
             TabControl_SelectedIndexChanged(TopTab, EventArgs.Empty)
             If bottom >= 0 And bottom < bottomTab.TabCount Then bottomTab.SelectTab(bottom)
+            If db.GetFilterCondition(_serverName, IIf(_dotNetSetting, "tblDotNetFilter", "tblWebSiteFilter"), condition, _topSelectedTabName, _bottomSelectedTabName) Then
+                ResultQuery = ResultQuery & IIf(InStr(1, ResultQuery, " where ", CompareMethod.Text) = 0, " where ", " and ") & condition
+                db.ReadRecord(ResultQuery, DataGrid, CurrentDBName, False, False)
+                mnuFilterStatus.Text = "Filter: Applied"
+            End If
         Finally
             _bottomTabTag = -1
             _isBottomTabChanging = False

@@ -284,8 +284,8 @@ Public Class ReportWindowTests
             End Sub
         Click(Menu("FilterToolStripMenuItem"),
               ("Filter", Sub(dialog)
-                             condition(dialog, "Web Site Name", "Intranet", "AndButton")
-                             condition(dialog, "Enabled", "True", "OrButton")
+                             condition(dialog, "Web Site Name", "Default Web Site", "AndButton")
+                             condition(dialog, "Enabled", "False", "OrButton")
                              Part(dialog, "OpenBrack").PerformClick()
                              Part(dialog, "OK_Button").PerformClick()
                          End Sub),
@@ -305,8 +305,9 @@ Public Class ReportWindowTests
                 Loop
             End Using
         End Using
-        Assert.Equal({"Authentication|Anonymous Authentication|[Web Site Name] = 'Intranet'", "Authentication|Anonymous Authentication|OR  ([Enabled] = 'True')"}, conditions)
-        Assert.Equal({"Default Web Site|True", "Intranet|False", "Extranet|True"}, Rows(sites, "Web Site Name", "Enabled"))
+        Assert.Equal({"Authentication|Anonymous Authentication|[Web Site Name] = 'Default Web Site'", "Authentication|Anonymous Authentication|OR  ([Enabled] = 'False')"}, conditions)
+        Assert.Equal({"Default Web Site|True", "Intranet|False"}, Rows(sites, "Web Site Name", "Enabled"))
+        Assert.Equal("Filter: Applied", Part(sites, "mnuFilterStatus").Text)
 
         Click(Menu("FilterToolStripMenuItem"), ("Filter", Sub(dialog)
                                                               Assert.Equal(conditions.Select(Function(c) c.Split("|"c)(2)), DirectCast(Part(dialog, "lstFilterlists").Items, IEnumerable).Cast(Of Object)().Select(Function(i) i.ToString()))
