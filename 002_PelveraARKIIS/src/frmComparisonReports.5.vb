@@ -25,6 +25,9 @@ Partial Public Class frmComparisonReports
             ' Every regular-style line then reuses its family and size, while headings use fixed 9
             ' and 10 point bold. (Mono hands out the box's own font, which Finally must not dispose.)
             Dim newfont As Font = CType(.SelectionFont.Clone(), Font)
+            ' Redrawing (and, under Mono, laying out) the box is held back while the summary is
+            ' written, and released by passing zero in Finally.
+            mVariables.LockWindowUpdate(CLng(.Handle))
             Try
                 .SelectionFont = New Font(newfont.FontFamily, 10, FontStyle.Bold)
                 .SelectedText = "Summary" & vbCr & "***********" & vbCr
@@ -395,6 +398,7 @@ Partial Public Class frmComparisonReports
                     newfont = Nothing
                 End If
             Finally
+                mVariables.LockWindowUpdate(CLng(System.IntPtr.Zero))
                 If newfont IsNot Nothing Then
                     newfont.Dispose()
                     newfont = Nothing

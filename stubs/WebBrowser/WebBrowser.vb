@@ -3,7 +3,8 @@
 ' here, and its print, page setup, save-as and print-preview dialogs throw NotImplementedException.
 ' No engine is rebuilt: the page's text is shown without its markup, Save As copies the page, Page
 ' Setup, Print and Print Preview take that text as a print document through the framework's
-' dialogs; a printer this machine does not have gets the pages through stubs/Printer.
+' dialogs, with the printer stand-in of stubs/Printer as Mono's printer where it finds none; a
+' printer Mono does not list gets the pages through stubs/Printer's Spool.
 '
 ' How a project joins it (VB takes a type of the project's own sources over the framework's one of
 ' the same name): <Compile Include="..\..\stubs\WebBrowser\WebBrowser.vb" Link="WebBrowser.vb" />
@@ -20,9 +21,14 @@ Namespace Global.System.Windows.Forms
 
         Private _page As String
         Private _printing As Queue(Of String)
-        Private ReadOnly _document As New PrintDocument()
+        Private ReadOnly _document As PrintDocument
+        Private _standIn As Boolean
 
         Public Sub New()
+            ' Mono's page setup, preview and printing need a printer it lists. Where it has none, the
+            ' printer stand-in is listed while this browser is up (released in Dispose).
+            _standIn = Printer.Cups.Serve()
+            _document = New PrintDocument()
             Multiline = True
             [ReadOnly] = True
             WordWrap = False
@@ -60,9 +66,12 @@ Namespace Global.System.Windows.Forms
         End Sub
 
         Public Sub ShowPrintPreviewDialog()
+            ' Mono's preview leaves its own print controller on the document, which Print would use.
+            Dim controller As PrintController = _document.PrintController
             Using dialog As New PrintPreviewDialog With {.Document = _document}
                 dialog.ShowDialog()
             End Using
+            _document.PrintController = controller
         End Sub
 
         Public Sub Print()
@@ -80,6 +89,14 @@ Namespace Global.System.Windows.Forms
                 End Using
             Loop
             Printer.Spool.Print(_document.PrinterSettings.PrinterName, Path.GetFileNameWithoutExtension(_page), pages)
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso _standIn Then
+                _standIn = False
+                Printer.Cups.Release()
+            End If
+            MyBase.Dispose(disposing)
         End Sub
 
         ''' <summary>Draws the lines that fit; True while lines are left for another page.</summary>

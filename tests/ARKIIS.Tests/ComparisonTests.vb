@@ -67,8 +67,8 @@ Public Class ComparisonTests
                                          If text IsNot Nothing Then
                                              messages.Add(CStr(text.GetValue(open)))
                                              open.Controls.OfType(Of Button).OrderBy(Function(b) b.Left).First().PerformClick()
-                                         ElseIf open.Visible AndAlso (dialogs.ContainsKey(open.Name) OrElse dialogs.ContainsKey(open.Text)) Then
-                                             Dim key As String = If(dialogs.ContainsKey(open.Name), open.Name, open.Text)
+                                         ElseIf open.Visible AndAlso {open.Name, open.Text, open.GetType().Name}.Any(AddressOf dialogs.ContainsKey) Then
+                                             Dim key As String = {open.Name, open.Text, open.GetType().Name}.First(AddressOf dialogs.ContainsKey)
                                              Dim fill As Action(Of Form) = dialogs(key)
                                              dialogs.Remove(key)
                                              open.BeginInvoke(New Action(Sub()
@@ -207,6 +207,41 @@ Public Class ComparisonTests
         Assert.Contains(Rows(window, "Modified"), Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:8082:,[https]*:443:|"))
     End Sub
 
+    ''' <summary>
+    ''' Whole servers compared with the wizard's own choices (web sites and virtual directories,
+    ''' every report): the summary lists every report at once, and Finish shows the comparison.
+    ''' WEB02's Intranet is renamed first, so one web site is common and the run stays short.
+    ''' </summary>
+    <Fact>
+    Public Sub WholeServersComparedWithTheWizardsDefaults()
+        Dim config As String = Path.Combine(iisRoot, "WEB02", "applicationHost.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("<site name=""Intranet""", "<site name=""Portal"""))
+        Dim summary As String = Nothing
+        Dim watch As New Diagnostics.Stopwatch()
+        Dim window As Form = Compare("comparisonReports_Click", Sub(wizard)
+            Dim nextButton As Button = Control(Of Button)(wizard, "cmdNext")
+            Control(Of RadioButton)(wizard, "rdoWholeServer").Checked = True
+            nextButton.PerformClick()
+            Pick(wizard, "cmdBrowseForBaselineServer", "WEB01")
+            Pick(wizard, "cmdBrowseForComparisonServer", "WEB02")
+            nextButton.PerformClick()
+            watch.Start()
+            nextButton.PerformClick()
+            watch.Stop()
+            summary = Control(Of RichTextBox)(wizard, "rxtSummary").Text
+            nextButton.PerformClick()
+        End Sub)
+
+        Assert.InRange(watch.ElapsedMilliseconds, 0, 20000)
+        Dim lines As String() = summary.Split(CChar(vbCr)).Select(Function(l) l.Trim()).ToArray()
+        Assert.Contains("Server to Server (web sites and virtual directories)", summary)
+        Assert.Equal(1, lines.Count(Function(l) l.EndsWith(". Default Web Site")))
+        Assert.Contains("43. Web Sites Reports-ASP.NET Settings-Session State", lines)
+        Assert.Contains("42. Virtual Directories Reports-ASP.NET Settings-Session State", lines)
+        Assert.Equal("Comparison Reports-Server to Server (web sites and virtual directories)", window.Text)
+        Assert.Contains(Rows(window, "Modified"), Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:8081:,[https]*:443:|"))
+    End Sub
+
     <Fact>
     Public Sub ExcludedListsShowWhatOnlyOneServerHas()
         Dim config As String = Path.Combine(iisRoot, "WEB02", "applicationHost.config")
@@ -251,15 +286,33 @@ Public Class ComparisonTests
 
         tools.Items("toolPrintpreview").PerformClick()
         Dim preview As Form = Application.OpenForms.OfType(Of frmPreviewforComparison).Single()
-        Assert.Contains("[http]*:8081:,[https]*:443:", File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "Comparison", "Preview"), "Preview_Comparison.htm", SearchOption.AllDirectories).Single()))
-        Assert.Contains("| WEB02-Default Web Site | Default Web Site | [http]*:8081:,[https]*:443: |", Control(Of Control)(preview, "previewBrowser").Text)
-        ' Print in the print dialog: this machine has no printer, so the pages go to the printer stand-in.
-        Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Path.Combine(dataFolder, "printers"))
-        dialogs("Print") = Sub(print) print.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
-        Control(Of ToolStrip)(preview, "ToolStrip1").Items("PrintToolStripButton").PerformClick()
-        Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Nothing)
-        Assert.True(File.Exists(Path.Combine(dataFolder, "printers", "Default", "Preview_Comparison - page 1.png")))
-        preview.Close()
+        Try
+            Assert.Contains("[http]*:8081:,[https]*:443:", File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "Comparison", "Preview"), "Preview_Comparison.htm", SearchOption.AllDirectories).Single()))
+            Assert.Contains("| WEB02-Default Web Site | Default Web Site | [http]*:8081:,[https]*:443: |", Control(Of Control)(preview, "previewBrowser").Text)
+            ' This machine has no printer: Page Setup, Print Layout and Print use the printer stand-in,
+            ' which gets the pages as Mono prints them, landscape as chosen in Page Setup.
+            Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Path.Combine(dataFolder, "printers"))
+            Dim toolbar As ToolStrip = Control(Of ToolStrip)(preview, "ToolStrip1")
+            dialogs("Page Setup") = Sub(setup)
+                                        Control(Of RadioButton)(setup, "radio_landscape").Checked = True
+                                        Control(Of Button)(setup, "button_ok").PerformClick()
+                                    End Sub
+            toolbar.Items("PageSetup").PerformClick()
+            dialogs("PrintPreviewDialog") = Sub(layout) layout.Close()
+            toolbar.Items("Properties").PerformClick()
+            dialogs("Print") = Sub(print) print.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+            toolbar.Items("PrintToolStripButton").PerformClick()
+            Assert.Empty(dialogs)
+            Assert.DoesNotContain("No printers are installed.", messages)
+            Dim printed As String = File.ReadAllText(Directory.GetFiles(Path.Combine(dataFolder, "printers", Printer.Cups.PrinterName), "*.ps").Single())
+            Assert.Contains("%%DocumentMedia: 279x216mm 792 612", printed)
+        Finally
+            Environment.SetEnvironmentVariable("ARKIIS_PRINTER_ROOT", Nothing)
+            ' With the preview, the print status windows that Mono leaves hidden.
+            For Each open As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot main AndAlso f.Owner Is Nothing AndAlso Not f.IsMdiChild).ToArray()
+                open.Close()
+            Next
+        End Try
     End Sub
 
 End Class

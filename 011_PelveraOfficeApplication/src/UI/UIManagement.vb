@@ -11,6 +11,7 @@ Namespace UI
         ''' Holds back the layout of the control with the given handle while it is filled, until it
         ''' is called again with IntPtr.Zero, which lays it out and repaints it at once. As with the
         ''' Windows call of this name, one control at a time: it returns False while another is held.
+        ''' A text box's text is laid out once, on release, too (see HoldTextLayout).
         ''' </summary>
         Public Shared Function LockWindowUpdate(ByVal hWnd As IntPtr) As Boolean
             If hWnd = IntPtr.Zero Then
@@ -19,6 +20,7 @@ Namespace UI
                 _lockedControl = Nothing
                 If Not released.IsDisposed Then
                     released.ResumeLayout(True)
+                    HoldTextLayout(released, "ResumeRecalc", "ResumeUpdate")
                     released.Invalidate(True)
                 End If
                 Return True
@@ -26,9 +28,26 @@ Namespace UI
             Dim target As Control = Control.FromHandle(hWnd)
             If target Is Nothing OrElse _lockedControl IsNot Nothing Then Return False
             target.SuspendLayout()
+            HoldTextLayout(target, "SuspendRecalc", "SuspendUpdate")
             _lockedControl = target
             Return True
         End Function
+
+        ''' <summary>
+        ''' Mono lays a text box's text out again, from the changed line on, at each insertion and at
+        ''' each change of its selection's font or colour. Its text document (TextBoxBase's field
+        ''' "document", which only Mono has) holds that back between Suspend... and Resume... and
+        ''' lays the lines held back out on Resume.
+        ''' </summary>
+        Private Shared Sub HoldTextLayout(ByVal box As Control, ByVal ParamArray steps As String())
+            Dim document As Reflection.FieldInfo = GetType(TextBoxBase).GetField("document", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If document Is Nothing OrElse Not TypeOf box Is TextBoxBase Then Return
+            Dim text As Object = document.GetValue(box)
+            For Each [step] As String In steps
+                Dim method As Reflection.MethodInfo = text.GetType().GetMethod([step], Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                method.Invoke(text, If(method.GetParameters().Length = 0, Nothing, New Object() {True}))
+            Next
+        End Sub
 
     End Class
 
