@@ -230,6 +230,8 @@ System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, excp.Message)
                                    ByVal e As System.EventArgs) _
                                    Handles HistoryButton.Click
 
+        ' The saved product, as for the wizard: Show Output needs it before any comparison.
+        LoadDatas()
         ShowComparisonHistory(Nothing)
     End Sub
 

@@ -466,6 +466,7 @@ Module ModFunction
     'Find the corresponding HistoryWindow
     Function ShowComparisonHistory(Optional ByVal parent As Object = Nothing) As Boolean
         Dim historyDataSet As New DataSet()
+        If _logFileName = String.Empty Then _logFileName = ErrorLog.ActiveErrorLogWriter.ErrorLogFile
         Dim nshwindow As New HistoryWindow(_logFileName)
         Dim compareManager As Pelvera.ReportAnalyzer.Manager = Nothing
 

@@ -28,6 +28,11 @@ Friend Class ExportDialog
                                  End Sub
         Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Left = 240, .Top = 133}
         Dim cancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Left = 321, .Top = 133}
+        ' OK stays off while the folder or the file name is empty.
+        Dim checkNames As EventHandler = Sub() ok.Enabled = _folderBox.TextLength > 0 AndAlso _fileBox.TextLength > 0
+        AddHandler _folderBox.TextChanged, checkNames
+        AddHandler _fileBox.TextChanged, checkNames
+        checkNames(Me, EventArgs.Empty)
         AcceptButton = ok
         CancelButton = cancel
         Controls.AddRange({New Label With {.Text = "Format:", .Left = 12, .Top = 15, .Width = 85}, _formatBox,

@@ -152,4 +152,39 @@ Public Class AnalyzerTests
         Assert.False(File.Exists(Path.Combine(data, "ComparedFilesList.xml")))
         Assert.Empty(Directory.GetFiles(Path.Combine(data, "Results")))
     End Sub
+
+    ''' <summary>
+    ''' A2: History on a host's strip, before any comparison of a new start, lists the run of an
+    ''' earlier start, and its Show Output reopens that run in the analyzer window.
+    ''' </summary>
+    <Fact>
+    Public Sub HistoryOfANewStartListsTheEarlierRunsAndReopensThem()
+        CompareDirectly(Prepare("CUSTOM"), "CUSTOM").MdiParent.Close()
+        ' A new start: no comparison has set the log file or the product yet.
+        UI_Management.ModFunction._logFileName = String.Empty
+        UI_Management.ModFunction.Product = Nothing
+        Dim host As New Form
+        Dim analyzer As New UI_Management.ARKAnalyzer(host)
+        host.Controls.Add(analyzer.analyzerStrip)
+        host.Show()
+        ' A message box instead of the reopened run is closed, so that the test fails.
+        Dim closer As New Timer With {.Interval = 500}
+        AddHandler closer.Tick, Sub() Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")?.Close()
+        closer.Start()
+        Try
+            analyzer.analyzerStrip.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "History").PerformClick()
+            Dim history As DataGridView = Application.OpenForms.OfType(Of UI_Management.HistoryWindow)().Single().dgHistory
+            Assert.Equal(1, history.Rows.Count)
+            GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(history,
+                {New DataGridViewCellEventArgs(history.Columns("Output_Link").Index, 0)})
+            Assert.Equal({"Blog|80|C:\sites\blog"}, Rows(Application.OpenForms.OfType(Of UI_Management.AnalyzerWindowfrm)().Single(Function(w) w.MdiParent Is Nothing).dgReportData))
+        Finally
+            closer.Dispose()
+            For Each window As Form In Application.OpenForms.OfType(Of Form)().Where(Function(f) TypeOf f Is UI_Management.HistoryWindow OrElse
+                                                                                             TypeOf f Is UI_Management.AnalyzerWindowfrm AndAlso f.MdiParent Is Nothing).ToList()
+                window.Close()
+            Next
+            host.Close()
+        End Try
+    End Sub
 End Class

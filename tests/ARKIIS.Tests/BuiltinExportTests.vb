@@ -209,6 +209,26 @@ Public Class BuiltinExportTests
         viewer.Close()
     End Sub
 
+    ''' <summary>M8: the export dialog's OK is off while its folder or its file name is empty.</summary>
+    <Fact>
+    Public Sub ExportDialogRefusesAnEmptyFolderOrFileName()
+        Dim okStates As New List(Of Boolean)
+        Click(main.ApplicationPoolToolStripMenuItem)
+        Answer("ExportDialog", Sub(dialog)
+                                   Dim ok As Button = dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK")
+                                   okStates.Add(ok.Enabled)
+                                   For Each box As TextBox In dialog.Controls.OfType(Of TextBox)()
+                                       Dim text As String = box.Text
+                                       box.Text = ""
+                                       okStates.Add(ok.Enabled)
+                                       box.Text = text
+                                   Next
+                                   dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick()
+                               End Sub)
+        Click(DirectCast(main.ActiveMdiChild, ApplicationPools).ExportIcon)
+        Assert.Equal({True, False, False}, okStates)
+    End Sub
+
     ''' <summary>
     ''' M9: Customize (toolbar, and Tools > Customize) asks for the active report's export folder,
     ''' file name and time-stamped sub-folder, and OK writes the report there as HTML. An empty file

@@ -231,6 +231,14 @@ Public Class MainProgramTests
                 Assert.True(Product.IsEvalPeriodExpired)
                 Assert.Equal(EvalTypeEnum.Expired, Product.EvalType)
                 Assert.False(EvalChecker.CheckEval(True, True))
+                ' Purchase: with nothing here that opens its address, the program goes on.
+                Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
+                Environment.SetEnvironmentVariable("PATH", dataFolder)
+                Try
+                    about.cmdUpgrade.PerformClick()
+                Finally
+                    Environment.SetEnvironmentVariable("PATH", searchPath)
+                End Try
                 about.Close()
 
                 Dim licence As New Dialogs.LicenseViewerDialog()

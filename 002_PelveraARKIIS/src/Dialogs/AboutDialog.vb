@@ -174,7 +174,15 @@ Friend Class AboutDialog
     Private Sub cmdUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpgrade.Click
         ' The Tag holds the URL, set in the designer or by LoadEvalDetails. Process.Start hands it
         ' to the shell to open.
-        Process.Start(cmdUpgrade.Tag)
+        Try
+            Process.Start(cmdUpgrade.Tag)
+        Catch
+            Try
+                ' Mono has no shell that opens an address: it is handed to xdg-open.
+                Process.Start("xdg-open", ControlChars.Quote & cmdUpgrade.Tag & ControlChars.Quote)
+            Catch
+            End Try
+        End Try
     End Sub
 
 End Class
