@@ -62,7 +62,8 @@ Public Class PowerExportTests
     ''' <summary>
     ''' Runs action while a timer answers each message box (Yes, else OK) and plays the steps in
     ''' turn, each once it is ready; returns the messages. A step is posted, so that the modal
-    ''' window it opens runs in its own loop.
+    ''' window it opens runs in its own loop. After 90 seconds the top modal window is closed, posted
+    ''' too, so that the question its closing asks is answered.
     ''' </summary>
     Private Shared Function Driving(ByVal action As Action, ByVal ParamArray steps As Tuple(Of Func(Of Boolean), Action)()) As List(Of String)
         Dim messages As New List(Of String), index As Integer = 0
@@ -80,7 +81,9 @@ Public Class PowerExportTests
                                        End If
                                    Next
                                    If Now > deadline Then
-                                       Application.OpenForms(Application.OpenForms.Count - 1).Close()
+                                       Dim last As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
+                                       If last IsNot Nothing Then poster.BeginInvoke(New Action(AddressOf last.Close))
+                                       deadline = Now.AddSeconds(10)
                                    ElseIf index < steps.Length AndAlso steps(index).Item1.Invoke() Then
                                        index += 1
                                        poster.BeginInvoke(steps(index - 1).Item2)
@@ -110,7 +113,7 @@ Public Class PowerExportTests
         Dim wizard As frmPowerExport = Nothing
         Dim atStep = Function(name As String) As Boolean
                          wizard = Open(Of frmPowerExport)()
-                         Return wizard IsNot Nothing AndAlso wizard.lblCount.Text = name AndAlso Open(Of frmPassword)() Is Nothing AndAlso
+                         Return wizard IsNot Nothing AndAlso wizard.lblCount.Text = name AndAlso wizard.cmdNext.Enabled AndAlso Open(Of frmPassword)() Is Nothing AndAlso
                              Open(Of frmPowerExportFilter)() Is Nothing AndAlso Open(Of frmAdvancedFilter)() Is Nothing
                      End Function
         Dim messages As List(Of String) = Driving(
