@@ -5,8 +5,15 @@ Imports Xunit
 ' The analyzer keeps its settings, history and results beside its own assembly, so these tests
 ' work in the test output folder and start by clearing what an earlier test left there.
 Public Class AnalyzerTests
+    Implements IDisposable
 
     Private Shared ReadOnly AppFolder As String = My.Application.Info.DirectoryPath
+    ''' <summary>The window a direct comparison shows the analyzer window in, closed after each test.</summary>
+    Private ReadOnly host As New Form With {.IsMdiContainer = True}
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        host.Dispose()
+    End Sub
 
     ''' <summary>Two report folders, the WebSites report registered for the product.</summary>
     Private Shared Function Prepare(ByVal product As String) As String
@@ -22,6 +29,10 @@ Public Class AnalyzerTests
         File.WriteAllLines(Path.Combine(folder, "Compared", "WebSites.csv"), {"Web Sites,WEB02,12/14/2026", "Site Name,Port,Physical Path",
             "Default Web Site,80,C:\inetpub\wwwroot", "Intranet,8081,C:\sites\intranet", "Blog,80,C:\sites\blog"})
         ErrorLog.CreateErrorLogWriter(LogFileType.Normal).ErrorLogPath = Path.Combine(folder, "Log")
+        ' The analyzer's data folder and log file are process-wide, and another test's comparison
+        ' (ComparisonTests) leaves its own, deleted, data folder there.
+        UI_Management.ModFunction.ApplicationUACPath = AppFolder
+        UI_Management.ModFunction._logFileName = ErrorLog.ActiveErrorLogWriter.ErrorLogFile
         Dim analyzer As New UI_Management.ARKAnalyzer(Nothing)
         analyzer.InitializeComparisonSettingsFile(AppFolder)
         analyzer.SetReportInfo(1, "WebSites", New List(Of String) From {"Site Name"}, AppFolder, product, "Web Server", "Web Sites")
@@ -33,8 +44,7 @@ Public Class AnalyzerTests
     End Function
 
     ''' <summary>Compares the folders as StartDirectcomparision does and selects the report.</summary>
-    Private Shared Function CompareDirectly(ByVal folder As String, ByVal product As String) As UI_Management.AnalyzerWindowfrm
-        Dim host As New Form With {.IsMdiContainer = True}
+    Private Function CompareDirectly(ByVal folder As String, ByVal product As String) As UI_Management.AnalyzerWindowfrm
         host.Show()
         Dim analyzer As New UI_Management.ARKAnalyzer(host)
         analyzer.StartDirectcomparision(host, New List(Of String) From {"WebSites"}, Path.Combine(folder, "Reference"),
@@ -112,21 +122,24 @@ Public Class AnalyzerTests
         Dim browser As New ARK_Analyzer_Library.BrowserDialog()
         browser.Show()
         Application.DoEvents()
-        Dim tree As TreeView = browser.FolderTreeView
-        Dim network As TreeNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Entire Network")
-        tree.SelectedNode = network
-        Application.DoEvents()
-        network.Expand()
-        tree.SelectedNode = network.Nodes(0)
-        Application.DoEvents()
-        Assert.Equal({"WEB01", "WEB02"}, network.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
-        Dim server As TreeNode = network.Nodes(0).Nodes(0)
-        network.Nodes(0).Expand()
-        tree.SelectedNode = server
-        Application.DoEvents()
-        Assert.Equal({"C$", "D$"}, server.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
-        Assert.Equal("\\WEB01\C$", server.Nodes(0).Tag)
-        browser.Close()
+        Try
+            Dim tree As TreeView = browser.FolderTreeView
+            Dim network As TreeNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Entire Network")
+            tree.SelectedNode = network
+            Application.DoEvents()
+            network.Expand()
+            tree.SelectedNode = network.Nodes(0)
+            Application.DoEvents()
+            Assert.Equal({"WEB01", "WEB02"}, network.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Dim server As TreeNode = network.Nodes(0).Nodes(0)
+            network.Nodes(0).Expand()
+            tree.SelectedNode = server
+            Application.DoEvents()
+            Assert.Equal({"C$", "D$"}, server.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Assert.Equal("\\WEB01\C$", server.Nodes(0).Tag)
+        Finally
+            browser.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -26,9 +26,11 @@ Public Class ComparisonTests
     Private ReadOnly failures As New List(Of Exception)
     Private ReadOnly watcher As New Timer With {.Interval = 100}
     Private ReadOnly startFolder As String = Environment.CurrentDirectory
-    ' The analyzer keeps the log file of its last comparison (this test's, deleted at the end).
+    ' The analyzer keeps the log file and data folder of its last comparison (this test's,
+    ' deleted at the end).
     Private ReadOnly analyzerLog As FieldInfo = GetType(UI_Management.ARKAnalyzer).Assembly.GetType("UI_Management.ModFunction").GetField("_logFileName")
     Private ReadOnly lastLog As Object = analyzerLog.GetValue(Nothing)
+    Private ReadOnly lastAnalyzerData As String = UI_Management.ModFunction.ApplicationUACPath
 
     Public Sub New()
         writer = ErrorLog.CreateErrorLogWriter(LogFileType.Debug)
@@ -91,6 +93,7 @@ Public Class ComparisonTests
         Environment.SetEnvironmentVariable("ARKIIS_IIS_ROOT", Nothing)
         Environment.CurrentDirectory = startFolder
         analyzerLog.SetValue(Nothing, lastLog)
+        UI_Management.ModFunction.ApplicationUACPath = lastAnalyzerData
         ErrorLog.CloseErrorLogWriter(writer)
         File.Delete(InstallStateFile)
         Directory.Delete(dataFolder, True)
