@@ -22,6 +22,8 @@ Public Class CleanupWizardTests
         Dim dataFolder As String = NewDataFolder("cleanup")
         Dim tasksFile As String = dataFolder & "-tasks.xml"
         Dim writer As IErrorLogWriter = Nothing
+        ' The cleanup makes the desktop the current folder; the tests after this one get theirs back.
+        Dim startFolder As String = Environment.CurrentDirectory
         Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", tasksFile)
         Try
             ' The data folder comes from the installer's saved state beside the program.
@@ -60,6 +62,7 @@ Public Class CleanupWizardTests
             File.Delete(InstallStateFile)
             File.Delete(tasksFile)
             Environment.SetEnvironmentVariable("ARKIIS_SCHEDULER_TASKS", Nothing)
+            Environment.CurrentDirectory = startFolder
         End Try
     End Sub
 
