@@ -168,23 +168,26 @@ Public Class AnalyzerTests
 
     ''' <summary>
     ''' A2: History on a host's strip, before any comparison of a new start, lists the run of an
-    ''' earlier start, and its Show Output reopens that run in the analyzer window.
+    ''' earlier start, and its Show Output reopens that run in the analyzer window. The history's
+    ''' empty first row is told by its date as an en-US Windows writes it ("12:00:00 AM").
     ''' </summary>
     <Fact>
     Public Sub HistoryOfANewStartListsTheEarlierRunsAndReopensThem()
-        CompareDirectly(Prepare("CUSTOM"), "CUSTOM").MdiParent.Close()
-        ' A new start: no comparison has set the log file or the product yet.
-        UI_Management.ModFunction._logFileName = String.Empty
-        UI_Management.ModFunction.Product = Nothing
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Dim host As New Form
-        Dim analyzer As New UI_Management.ARKAnalyzer(host)
-        host.Controls.Add(analyzer.analyzerStrip)
-        host.Show()
         ' A message box instead of the reopened run is closed, so that the test fails.
         Dim closer As New Timer With {.Interval = 500}
         AddHandler closer.Tick, Sub() Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")?.Close()
         closer.Start()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         Try
+            CompareDirectly(Prepare("CUSTOM"), "CUSTOM").MdiParent.Close()
+            ' A new start: no comparison has set the log file or the product yet.
+            UI_Management.ModFunction._logFileName = String.Empty
+            UI_Management.ModFunction.Product = Nothing
+            Dim analyzer As New UI_Management.ARKAnalyzer(host)
+            host.Controls.Add(analyzer.analyzerStrip)
+            host.Show()
             analyzer.analyzerStrip.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "History").PerformClick()
             Dim history As DataGridView = Application.OpenForms.OfType(Of UI_Management.HistoryWindow)().Single().dgHistory
             Assert.Equal(1, history.Rows.Count)
@@ -198,6 +201,7 @@ Public Class AnalyzerTests
                 window.Close()
             Next
             host.Close()
+            Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
 End Class
