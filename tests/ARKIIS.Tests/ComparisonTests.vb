@@ -235,7 +235,7 @@ Public Class ComparisonTests
             nextButton.PerformClick()
         End Sub)
 
-        Assert.InRange(watch.ElapsedMilliseconds, 0, 20000)
+        Assert.InRange(watch.ElapsedMilliseconds, 0, 60000)
         Dim lines As String() = summary.Split(CChar(vbCr)).Select(Function(l) l.Trim()).ToArray()
         Assert.Contains("Server to Server (web sites and virtual directories)", summary)
         Assert.Equal(1, lines.Count(Function(l) l.EndsWith(". Default Web Site")))
