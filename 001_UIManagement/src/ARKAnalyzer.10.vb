@@ -45,16 +45,16 @@ Partial Public Class ARKAnalyzer
             ' end, which the loop skips by stopping at Length - 2. For example, "a^&@*#b^&@*#"
             ' splits into {"a", "b", ""}, so the loop covers 0 to 1. Reference and compared values
             ' are paired by position.
-            For intmodifiedrows = 0 To strrefstream.Length - 2
+            For intmodifiedrows = 0 To System.Math.Max(strrefstream.Length, strcomparedstream.Length) - 2
                 modifiedDatarow = Nothing
                 modifiedDatarow = tblmodifiedrecords.NewRow
                 modifiedDatarow("Properties") = colname
 
                 ' Empty values are not written, so the cell stays DBNull instead of holding an
                 ' empty string.
-                If strrefstream(intmodifiedrows) <> "" Then _
+                If intmodifiedrows < strrefstream.Length AndAlso strrefstream(intmodifiedrows) <> "" Then _
                     modifiedDatarow("Reference" + Space(1) + objreportSelectionInfo.CompareResource) = strrefstream(intmodifiedrows)
-                If strcomparedstream(intmodifiedrows) <> "" Then _
+                If intmodifiedrows < strcomparedstream.Length AndAlso strcomparedstream(intmodifiedrows) <> "" Then _
                     modifiedDatarow("Compared" + Space(1) + objreportSelectionInfo.CompareResource) = strcomparedstream(intmodifiedrows)
                 tblmodifiedrecords.Rows.Add(modifiedDatarow)
             Next
@@ -200,19 +200,19 @@ System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, excp.Message)
         Dim modifiedDatarow As DataRow = Nothing
         Try
             GetCorrespondingRowvaluesExtraColumn(colname, strrefstream, strcomparedstream, stramscolumn, strcompcolumn, resultinfo)
-            For intmodifiedrows = 0 To strrefstream.Length - 2
+            For intmodifiedrows = 0 To System.Math.Max(strrefstream.Length, strcomparedstream.Length) - 2
                 modifiedDatarow = Nothing
                 modifiedDatarow = tblmodifiedrecords.NewRow
                 modifiedDatarow("Properties") = colname
 
-                If strrefstream(intmodifiedrows) <> "" Then _
+                If intmodifiedrows < strrefstream.Length AndAlso strrefstream(intmodifiedrows) <> "" Then _
                     modifiedDatarow("Reference" + Space(1) + objreportSelectionInfo.CompareResource) = strrefstream(intmodifiedrows)
-                If strcomparedstream(intmodifiedrows) <> "" Then _
+                If intmodifiedrows < strcomparedstream.Length AndAlso strcomparedstream(intmodifiedrows) <> "" Then _
                     modifiedDatarow("Compared" + Space(1) + objreportSelectionInfo.CompareResource) = strcomparedstream(intmodifiedrows)
 
                 ' This index assumes the reference column array has at least as many entries as
                 ' the reference value array, because both are built in the same branch.
-                If stramscolumn(intmodifiedrows) <> "" Then _
+                If intmodifiedrows < stramscolumn.Length AndAlso stramscolumn(intmodifiedrows) <> "" Then _
                     modifiedDatarow(objreportSelectionInfo.CompareResource + "(s)") = stramscolumn(intmodifiedrows)
                 tblmodifiedrecords.Rows.Add(modifiedDatarow)
             Next

@@ -347,20 +347,19 @@ Partial Public Class AnalyzerWindowfrm
             GetCorrespondingRowvalues(colname, valuesRefrence, valuesCompared, resultinfo)
 
             ' Stops one short of the end, so the trailing element from the split never becomes a
-            ' row. valuesCompared is read at the same index, so it needs at least as many elements
-            ' as this loop visits.
-            For i = 0 To valuesRefrence.Length - 2
+            ' row. The longer side sets the count; a side with fewer values leaves its cell empty.
+            For i = 0 To System.Math.Max(valuesRefrence.Length, valuesCompared.Length) - 2
                 dr = Nothing
                 dr = tblmodifiedrecords.NewRow()
                 dr.Item("Properties") = colname
 
                 ' An empty value leaves the cell DBNull. HighlightDifference later turns it into
                 ' "".
-                If Not valuesRefrence(i) = "" Then
+                If i < valuesRefrence.Length AndAlso Not valuesRefrence(i) = "" Then
                     dr.Item("Reference" & Space(1) & SetComparedResource) = valuesRefrence(i)
                 End If
 
-                If Not valuesCompared(i) = "" Then
+                If i < valuesCompared.Length AndAlso Not valuesCompared(i) = "" Then
                     dr.Item("Compared" & Space(1) & SetComparedResource) = valuesCompared(i)
                 End If
 

@@ -54,21 +54,21 @@ Partial Public Class AnalyzerWindowfrm
         Dim CompColumn() As String = Nothing
         Try
             GetCorrespondingRowvaluesExtraColumn(colname, RefHeader, CompHeader, RefColumn, CompColumn, resultinfo)
-            ' Length - 2 skips the trailing empty element. If RefHeader was left as Nothing, or
-            ' the compared side has fewer entries, the exception is caught and logged, and rows
-            ' added before it stay in the table.
-            For index As Integer = 0 To RefHeader.Length - 2
+            ' Length - 2 skips the trailing empty element. The longer side sets the count; a side
+            ' with fewer entries leaves its cells empty. If RefHeader was left as Nothing, the
+            ' exception is caught and logged.
+            For index As Integer = 0 To System.Math.Max(RefHeader.Length, CompHeader.Length) - 2
                 Dim HeaderRow As DataRow = Nothing
                 HeaderRow = tblmodifiedrecords.NewRow()
                 HeaderRow.Item("Properties") = colname
                 ' Empty values are not written, so those cells keep their default.
-                If RefHeader(index) <> "" Then
+                If index < RefHeader.Length AndAlso RefHeader(index) <> "" Then
                     HeaderRow.Item("Reference" & " " & SetComparedResource) = RefHeader(index)
                 End If
-                If CompHeader(index) <> "" Then
+                If index < CompHeader.Length AndAlso CompHeader(index) <> "" Then
                     HeaderRow.Item("Compared" & " " & SetComparedResource) = CompHeader(index)
                 End If
-                If RefColumn(index) <> "" Then
+                If index < RefColumn.Length AndAlso RefColumn(index) <> "" Then
                     HeaderRow.Item(SetComparedResource & "(s)") = RefColumn(index)
                 End If
                 tblmodifiedrecords.Rows.Add(HeaderRow)
