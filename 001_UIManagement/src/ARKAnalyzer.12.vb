@@ -199,7 +199,7 @@ Partial Public Class ARKAnalyzer
                             selected.filterDataset.Tables(_MODIFIED_TYPE).Rows.Clear()
 
                             For Each selectedrow In modifiedfilDR
-                                activeAnalyzerForm.ReportSelectionInfoObject.filterdataset.Tables(_MODIFIED_TYPE).Rows.Add(selectedrow.ItemArray)
+                                selected.filterDataset.Tables(_MODIFIED_TYPE).Rows.Add(selectedrow.ItemArray)
                             Next
                             activeAnalyzerForm.dgReportData.DataSource = selected.filterDataset.Tables(_MODIFIED_TYPE)
                             Exit For
@@ -240,7 +240,7 @@ Partial Public Class ARKAnalyzer
                 iscontrolfromcancel = True
             End If
         Catch ex As Exception
-
+            Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, Reflection.MethodBase.GetCurrentMethod().Name, New Object() {Err.Number, Err.Description})
         End Try
     End Sub
     Private Sub ProcessStatusUpdater_ProcessStart(ByVal sender As Object, _
@@ -286,7 +286,7 @@ Partial Public Class ARKAnalyzer
                 iscontrolfromcancel = True
             End If
         Catch ex As Exception
-
+            Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog(Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, Reflection.MethodBase.GetCurrentMethod().Name, New Object() {Err.Number, Err.Description})
         End Try
     End Sub
     Private Sub status_ProcessStart(ByVal sender As Object, _
