@@ -212,7 +212,7 @@ Partial Public Class ARKAnalyzer
                         ' Every tab except TabPage3 is removed here, and TabPage3 is selected at
                         ' the end of this method.
                         Removetabs(ChildWindow)
-                        ApplyRecordsToActiveWindowGrid(item, sourceModule.RecordTypeComboBox.SelectedItem = _EXPORTALL_TYPE, ChildWindow)
+                        ApplyRecordsToActiveWindowGrid(item, CStr(sourceModule.RecordTypeComboBox.SelectedItem), ChildWindow)
                         ' The record type combo is reset to its first entry after the grid is
                         ' filled. GetItemsSelected below therefore reads that first entry, not the
                         ' user's choice.
