@@ -64,9 +64,8 @@ Partial Public Class ARKAnalyzer
                         compared_Records_Table.Rows.Add(
                         "ADDED RECORDS")
                         compared_Records_Table.Rows.Add("")
-                        ' File names are shortened and counts are taken only when no filter query
-                        ' is set. With a filter, rows are copied as they are and the counts passed
-                        ' to the summary stay at zero.
+                        ' File names are shortened only when no filter query is set. With a
+                        ' filter, rows are copied as they are and counted for the summary.
                         If objreportSelectionInfo.QueryToAddedRecords Is Nothing Or objreportSelectionInfo.QueryToAddedRecords = "" Then
                             For Each row As DataRow In resultInfo.Compareddataset.Tables(_ADDED_TYPE).rows
 
@@ -87,6 +86,7 @@ Partial Public Class ARKAnalyzer
                                 ' ItemArray is added by position, so the filtered table must have
                                 ' the same column order as the report table.
                                 compared_Records_Table.Rows.Add(row.ItemArray)
+                                added_Records_Count += 1
                             Next
                         End If
                     End If
@@ -110,6 +110,7 @@ Partial Public Class ARKAnalyzer
                             count_changes_records = compared_Records_Table.Rows.Count - 1
                             For Each row As DataRow In resultInfo.compareddataset.tables(_DELETED_TYPE).select(objreportSelectionInfo.QueryToAddedRecords)
                                 compared_Records_Table.Rows.Add(row.ItemArray)
+                                deleted_Records_Count += 1
                             Next
                         End If
                     End If
@@ -131,6 +132,7 @@ Partial Public Class ARKAnalyzer
                             nextModifiedRecords = compared_Records_Table.Rows.Count - 1
                             For Each row As DataRow In resultInfo.compareddataset.tables(_MODIFIED_TYPE).select(objreportSelectionInfo.QueryToAddedRecords)
                                 compared_Records_Table.Rows.Add(row.ItemArray)
+                                modified_Records_Count += 1
                             Next
                         End If
                     End If
