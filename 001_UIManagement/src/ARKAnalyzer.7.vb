@@ -299,12 +299,12 @@ Partial Public Class ARKAnalyzer
                         ' Nothing and also skips it.
                         CompareARKIISData(objreportStorageInfo, objreportSelectionInfo)
 
+                        ' This is assigned only when a comparison ran. When it was skipped
+                        ' the caller receives Nothing.
+                        Compareddataset = objreportSelectionInfo.ComparedDataset
+                    Else
+                        Compareddataset = Nothing
                     End If
-
-                    ' This is assigned whether or not a comparison ran, so when it was skipped
-                    ' the caller receives whatever ComparedDataset the selection object
-                    ' already held.
-                    Compareddataset = objreportSelectionInfo.ComparedDataset
                 Else
                     ' The message box is modal and blocks the calling thread until it is
                     ' dismissed, even though the wizard stays hidden. Compareddataset is left
@@ -319,10 +319,11 @@ Partial Public Class ARKAnalyzer
 
         Catch ex As Exception
             ' Err.Number and Err.Description are filled from the caught exception. The
-            ' exception is logged and not rethrown, so if it is raised before the dataset is
-            ' assigned, the caller only sees Compareddataset unchanged.
+            ' exception is logged and the caller receives Nothing, so no earlier dataset passes
+            ' for the result of this call.
             Call ErrorLog.ActiveErrorLogWriter.WriteToLog(Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, _
                                                       Reflection.MethodBase.GetCurrentMethod.Name, Err.Number, Err.Description)
+            Compareddataset = Nothing
         Finally
 
         End Try
@@ -393,18 +394,20 @@ Partial Public Class ARKAnalyzer
                     ' This version uses CompareArchiveData, and the result is then reduced to
                     ' file names below.
                     CompareArchiveData(objreportStorageInfo, objreportSelectionInfo)
+                    ' After this the first column of tables 0 to 2 holds bare file names, not full
+                    ' paths. When the comparison was skipped the caller receives Nothing.
+                    FormatComparedPath(objreportSelectionInfo.ComparedDataset)
+                    Compareddataset = objreportSelectionInfo.ComparedDataset
+                Else
+                    Compareddataset = Nothing
                 End If
-                ' Runs even when the comparison was skipped, and does nothing for a Nothing
-                ' dataset. After this the first column of tables 0 to 2 holds bare file names,
-                ' not full paths.
-                FormatComparedPath(objreportSelectionInfo.ComparedDataset)
-                Compareddataset = objreportSelectionInfo.ComparedDataset
             Else
                 MessageBox.Show("Please select a product to compare the reports.", "ARK Analyzer Tool", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Catch ex As Exception
             Call ErrorLog.ActiveErrorLogWriter.WriteToLog(Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, _
                                                       Reflection.MethodBase.GetCurrentMethod.Name, Err.Number, Err.Description)
+            Compareddataset = Nothing
         Finally
 
         End Try
@@ -476,16 +479,19 @@ Partial Public Class ARKAnalyzer
                 If objreportStorageInfo.StoreReport.Count > 0 AndAlso _
                  objreportStorageInfo.AbsoluteReport IsNot Nothing Then
                     CompareArchiveData(objreportStorageInfo, objreportSelectionInfo)
+                    ' Assigned only when a comparison ran; when it was skipped the caller
+                    ' receives Nothing.
+                    Compareddataset = objreportSelectionInfo.ComparedDataset
+                Else
+                    Compareddataset = Nothing
                 End If
-                ' Assigned even when the comparison was skipped, so an earlier result can be
-                ' returned.
-                Compareddataset = objreportSelectionInfo.ComparedDataset
             Else
                 MessageBox.Show("Please select a product to compare the reports.", "ARK Analyzer Tool", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Catch ex As Exception
             Call ErrorLog.ActiveErrorLogWriter.WriteToLog(Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, _
                                                       Reflection.MethodBase.GetCurrentMethod.Name, Err.Number, Err.Description)
+            Compareddataset = Nothing
         Finally
 
         End Try
