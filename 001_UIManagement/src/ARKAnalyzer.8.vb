@@ -142,6 +142,7 @@ Partial Public Class ARKAnalyzer
             objCompareModule.ExportRadioButton.Checked = True
             If ExportCombined Then
                 'Set the Export All Records if combined export is selected
+                objCompareModule.ExportEachFolderCheckBox.Checked = False
                 objCompareModule.RecordTypeComboBox.SelectedItem = recordsType
                 'Set the Export Format
                 objCompareModule.FormatComboBox.SelectedItem = ExportFormat
@@ -518,6 +519,7 @@ Partial Public Class ARKAnalyzer
         Dim EachCSVFilesProgressValue As Int64 = 1
         Dim ModifiedMatrixTable As New DataTable
         Dim AddCount As Boolean = True
+        Dim objTemplateInfo As ReportSelectionInfo = objreportSelectionInfo
 
         Try
             ' This local variable hides the processIndexMax field, so the field is not updated by
@@ -537,6 +539,13 @@ Partial Public Class ARKAnalyzer
 
             For Each ReportName As String In objreportStorageinfo.StoreReport
                 If Not statusUpdaterObject.IsCancelRequested Then
+                    objreportSelectionInfo = New ReportSelectionInfo
+                    objreportSelectionInfo.CompareResource = objTemplateInfo.CompareResource
+                    objreportSelectionInfo.IsHorizontalView = objTemplateInfo.IsHorizontalView
+                    objreportSelectionInfo.IsExtraColumnNeeded = objTemplateInfo.IsExtraColumnNeeded
+                    objreportSelectionInfo.AbsoluteReferenceFile = objTemplateInfo.AbsoluteReferenceFile
+                    objreportSelectionInfo.AbsoluteTargetFile = objTemplateInfo.AbsoluteTargetFile
+                    objreportSelectionInfo.SetTargetFolder(New List(Of String)(objTemplateInfo.GetTargetFolder))
                     objreportSelectionInfo.Productname = objreportStorageinfo.Productname
                     objreportSelectionInfo.AbsoluteReport = ReportName
                     objreportSelectionInfo.Iscanceled = False
