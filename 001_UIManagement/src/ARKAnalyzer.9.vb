@@ -59,7 +59,7 @@ Partial Public Class ARKAnalyzer
             End If
             If Not csvDataSet Is Nothing Then
                 csvDataSet.Dispose()
-                If m_boolStatus = False Then
+                If m_boolStatus = False AndAlso csvDataSet.Tables.Count > 0 Then
                     csvDataSet.Tables(0).Rows.Clear()
                 End If
             End If
