@@ -330,6 +330,8 @@ Partial Public Class ARKAnalyzer
 
                 End If
 
+                If analyzerWindow Is Nothing Then Continue For
+
                 reportParentName = String.Empty
 
                 reportParentName = Getparent(objEachComparedReports.AbsoluteReport)
@@ -380,12 +382,12 @@ Partial Public Class ARKAnalyzer
             If selectedItem.ToString() = _EXPORTALL_TYPE Then
                 selectedItem = "Show All"
             End If
-            ' This loop only unchecks items that don't match and leaves the matching item as it
-            ' was. The second loop sets exactly one item checked.
+            ' This loop unchecks items that don't match and checks the matching item. The second
+            ' loop sets exactly one item checked in the other menu.
             For Each [each] As Object In objComparedWindow.ShowResultsToolStripMenuItem.DropDownItems
 
                 If [each].ToString() = selectedItem.ToString() Then
-
+                    [each].checked = True
                 Else
                     ' Late-bound on Object, so any drop-down item without a Checked property, such
                     ' as a separator, throws here. The exception is logged and the function
