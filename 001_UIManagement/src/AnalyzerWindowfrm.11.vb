@@ -130,6 +130,7 @@ Partial Public Class AnalyzerWindowfrm
                                 Dim files() As String = Directory.GetFiles(_targetFolders(_numberOfTargetFileCount))
 
 
+                                _targetFile = Nothing
                                 For count = 0 To files.Length - 1
                                     Dim filename As String = files(count)
                                     Dim StrLowerFileName As String = LCase(filename)
@@ -143,7 +144,8 @@ Partial Public Class AnalyzerWindowfrm
 
                                     ' This is a case-insensitive substring match, and the first
                                     ' hit wins. Directory.GetFiles does not guarantee any order.
-                                    ' If no name matches, _targetFile is left unchanged.
+                                    ' If no name matches, _targetFile stays Nothing and the folder
+                                    ' is not compared.
                                     If StrLowerFileName.Contains(LCase(objReportSelectionInfo.AbsoluteReport)) Then
                                         _targetFile = Nothing
                                         _targetFile = filename
@@ -158,7 +160,9 @@ Partial Public Class AnalyzerWindowfrm
 
                             reportSelInfo.GetOutputfile = Nothing
                             '' Development 447 (11-19-2012)
-                            reportSelInfo.GetOutputfile = CompareFiles(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
+                            If _targetFile IsNot Nothing Then
+                                reportSelInfo.GetOutputfile = CompareFiles(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
+                            End If
 
                             ' When Iscanceled is set, CancelProcess runs. The folder loop ends
                             ' only if _IsProcessedCanceled became True; otherwise the next folder
@@ -387,6 +391,7 @@ Partial Public Class AnalyzerWindowfrm
                                 Dim files() As String = Directory.GetFiles(_targetFolders(_numberOfTargetFileCount))
 
 
+                                _targetFile = Nothing
                                 For count = 0 To files.Length - 1
                                     Dim filename As String = files(count)
                                     Dim StrLowerFileName As String = LCase(filename)
@@ -411,7 +416,9 @@ Partial Public Class AnalyzerWindowfrm
 
                             '' development 447 11-19-2012
                             reportSelInfo.GetOutputfile = Nothing
-                            reportSelInfo.GetOutputfile = CompareFiles_CustomCompare(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
+                            If _targetFile IsNot Nothing Then
+                                reportSelInfo.GetOutputfile = CompareFiles_CustomCompare(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
+                            End If
 
                             If reportSelInfo.Iscanceled = False Then
                                 If reportSelInfo.GetOutputfile IsNot Nothing Then
