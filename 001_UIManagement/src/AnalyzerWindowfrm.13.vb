@@ -257,9 +257,9 @@ Partial Public Class AnalyzerWindowfrm
 
     Private Sub DisplayAddedRecords()
         Try
-            ' Only when the current page is not already "Added Records" is the tab strip cut to
-            ' that single page and the Added table bound here.
-            If Not (Me Is Nothing) AndAlso Not (tabFilters Is Nothing) AndAlso tabFilters.TabPages(tabFilters.SelectedIndex).Text <> "Added Records" Then
+            ' Only when a report is selected and the current page is not already "Added Records"
+            ' is the tab strip cut to that single page and the Added table bound here.
+            If Not (Me Is Nothing) AndAlso Not (tabFilters Is Nothing) AndAlso Not (objReportSelectionInfo Is Nothing) AndAlso tabFilters.TabPages(tabFilters.SelectedIndex).Text <> "Added Records" Then
                 tabFilters.TabPages.Clear()
                 tabFilters.TabPages.Add("Added Records")
                 tabDescriptionLbl.Text = _ADDED_TAB_DESCRIPTION_LABEL
@@ -297,8 +297,8 @@ Partial Public Class AnalyzerWindowfrm
                 ' Both branches end by reloading through GetSelectedTabRecords.
                 GetSelectedTabRecords()
             Else
-                ' The Added page is already current, so only the single-page tab strip and
-                ' description are rebuilt before the reload.
+                ' The Added page is already current or no report is selected, so only the
+                ' single-page tab strip and description are rebuilt before the reload.
                 tabFilters.TabPages.Clear()
                 tabFilters.TabPages.Add("Added Records")
                 tabDescriptionLbl.Text = _ADDED_TAB_DESCRIPTION_LABEL
