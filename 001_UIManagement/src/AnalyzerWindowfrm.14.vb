@@ -303,7 +303,7 @@ Partial Public Class AnalyzerWindowfrm
 
                 If Filterdialogue.blnClearFilterApplied Then
 
-                    If Filterdialogue.blnFilterApplied Then
+                    If Not Filterdialogue.blnFilterApplied Then
                         For Each dtTable As DataTable In ReportSelectionInfoObject.compareddataset.tables
                             ' Only the compared table whose name plus " Records" matches the
                             ' selected tab is rebound unfiltered. The filter tables keep their
@@ -410,7 +410,7 @@ Partial Public Class AnalyzerWindowfrm
                     End If
 
 
-                    ExportPath = ExportPath + "\ " + objexportparam.txtfilename.Text + ".html"
+                    ExportPath = ExportPath + "\" + objexportparam.txtfilename.Text + ".html"
 
                 Else
                     ExportPath = Nothing
@@ -521,6 +521,7 @@ Partial Public Class AnalyzerWindowfrm
             FileClose(icfilenum)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" & System.Reflection.MethodInfo.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodInfo.GetCurrentMethod().Name, Err.Number, ex.Message)
+            FileClose(icfilenum)
         End Try
     End Sub
 
