@@ -13,8 +13,8 @@ Partial Public Class AnalyzerWindowfrm
     Implements TrackFilterClass, IProcessingDialog
 
     Public Sub ExportAsHtml(ByVal ExportPath As String, ByVal reportname As String, ByVal exportformat As String)
+        Dim FileId As Integer
         Try
-            Dim FileId As Integer
             Dim FilePath As String = String.Empty
             FileId = FreeFile()
             FilePath = ExportPath & "\" & reportname & exportformat
@@ -78,6 +78,7 @@ Partial Public Class AnalyzerWindowfrm
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" & (MethodBase.GetCurrentMethod.ReflectedType.FullName), (MethodBase.GetCurrentMethod.Name), Err.Number, ex.Message)
+            If FileId <> 0 Then FileClose(FileId)
         End Try
 
     End Sub
@@ -112,9 +113,8 @@ Partial Public Class AnalyzerWindowfrm
         Dim reportheader As String
         Dim listItem As String
         With Me
+            Dim FileId As Integer
             Try
-
-                Dim FileId As Integer
                 Dim FilePath As String = String.Empty
                 FileId = FreeFile()
                 ' A non-interactive export treats Userexportpath as a folder and names the file
@@ -223,11 +223,13 @@ Partial Public Class AnalyzerWindowfrm
                 ' exportedpath is set only after the file has been closed, so on failure the
                 ' caller keeps whatever value it passed in.
                 exportedpath = FilePath
+                ExportInHtml = True
                 If isinteractiveexport Then
                     MessageBox.Show("Report exported Successfully", "ARK Analyzer Tool", MessageBoxButtons.OK)
                 End If
             Catch ex As Exception
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" & (MethodBase.GetCurrentMethod.ReflectedType.FullName), (MethodBase.GetCurrentMethod.Name), Err.Number, ex.Message)
+                If FileId <> 0 Then FileClose(FileId)
             End Try
         End With
     End Function
