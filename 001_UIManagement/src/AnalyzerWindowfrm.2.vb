@@ -350,7 +350,7 @@ Partial Public Class AnalyzerWindowfrm
                     End If
                 End If
             Else
-                Dim _fieldOperator As String = String.Empty
+                Dim _fieldOperator As String = selectedOperator
                 ' A wildcard is accepted only at the start or end, such as "*log" or "log*". Any
                 ' other wildcard clears the value, so the empty-value branch below runs.
                 If Not userValueToFilter Is String.Empty AndAlso userValueToFilter.Contains("*") Then
