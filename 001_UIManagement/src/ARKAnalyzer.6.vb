@@ -95,7 +95,7 @@ Partial Public Class ARKAnalyzer
                         compared_Records_Table.Rows.Add(
                         "DELETED RECORDS")
                         compared_Records_Table.Rows.Add("")
-                        If objreportSelectionInfo.QueryToAddedRecords Is Nothing Or objreportSelectionInfo.QueryToAddedRecords = "" Then
+                        If objreportSelectionInfo.queryToDeletedRecords Is Nothing Or objreportSelectionInfo.queryToDeletedRecords = "" Then
                             For Each row As DataRow In resultInfo.Compareddataset.Tables(_DELETED_TYPE).rows
                                 deleted_Records_Count = deleted_Records_Count + 1
                                 Dim addedFilename As String = row.Item(0)
@@ -108,7 +108,7 @@ Partial Public Class ARKAnalyzer
                             compared_Records_Table.Merge(resultInfo.ComparedDataset.Tables(_DELETED_TYPE))
                         Else
                             count_changes_records = compared_Records_Table.Rows.Count - 1
-                            For Each row As DataRow In resultInfo.compareddataset.tables(_DELETED_TYPE).select(objreportSelectionInfo.QueryToAddedRecords)
+                            For Each row As DataRow In resultInfo.compareddataset.tables(_DELETED_TYPE).select(objreportSelectionInfo.queryToDeletedRecords)
                                 compared_Records_Table.Rows.Add(row.ItemArray)
                                 deleted_Records_Count += 1
                             Next
@@ -119,7 +119,7 @@ Partial Public Class ARKAnalyzer
                         compared_Records_Table.Rows.Add(
                         "MODIFIED RECORDS")
                         compared_Records_Table.Rows.Add("")
-                        If objreportSelectionInfo.QueryToAddedRecords Is Nothing Or objreportSelectionInfo.QueryToAddedRecords = "" Then
+                        If objreportSelectionInfo.QueryToModifiedRecords Is Nothing Or objreportSelectionInfo.QueryToModifiedRecords = "" Then
                             For Each row As DataRow In resultInfo.Compareddataset.Tables(_MODIFIED_TYPE).rows
                                 modified_Records_Count += 1
                                 Dim addedFilename As String = row.Item(0)
@@ -130,7 +130,7 @@ Partial Public Class ARKAnalyzer
                             compared_Records_Table.Merge(resultInfo.ComparedDataset.Tables(_MODIFIED_TYPE))
                         Else
                             nextModifiedRecords = compared_Records_Table.Rows.Count - 1
-                            For Each row As DataRow In resultInfo.compareddataset.tables(_MODIFIED_TYPE).select(objreportSelectionInfo.QueryToAddedRecords)
+                            For Each row As DataRow In resultInfo.compareddataset.tables(_MODIFIED_TYPE).select(objreportSelectionInfo.QueryToModifiedRecords)
                                 compared_Records_Table.Rows.Add(row.ItemArray)
                                 modified_Records_Count += 1
                             Next

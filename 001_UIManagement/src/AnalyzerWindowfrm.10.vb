@@ -195,6 +195,8 @@ Partial Public Class AnalyzerWindowfrm
                     ElseIf applyFilterAlert = Windows.Forms.DialogResult.No Then
                         applyTrackFilter = False
                         objReportSelectionInfo.QueryToAddedRecords = Nothing
+                        objReportSelectionInfo.queryToDeletedRecords = Nothing
+                        objReportSelectionInfo.QueryToModifiedRecords = Nothing
                         objReportSelectionInfo.filterDataset.Tables.Clear()
                     End If
 

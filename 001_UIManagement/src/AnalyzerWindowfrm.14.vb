@@ -290,6 +290,8 @@ Partial Public Class AnalyzerWindowfrm
                 Else
 
                     objReportSelectionInfo.QueryToAddedRecords = Nothing
+                    objReportSelectionInfo.queryToDeletedRecords = Nothing
+                    objReportSelectionInfo.QueryToModifiedRecords = Nothing
                     ' Applying a filter with no conditions removes the filter tables rather than
                     ' emptying them. FilterStart recreates them from the compared schema the next
                     ' time it runs.
@@ -314,6 +316,8 @@ Partial Public Class AnalyzerWindowfrm
                                 objReportSelectionInfo.filterDataset.Tables("Modified").Columns.Clear()
                                 objReportSelectionInfo.filterDataset.Tables("ShowAllChanges").Columns.Clear()
                                 objReportSelectionInfo.QueryToAddedRecords = Nothing
+                                objReportSelectionInfo.queryToDeletedRecords = Nothing
+                                objReportSelectionInfo.QueryToModifiedRecords = Nothing
                                 dgReportData.DataSource = dtTable
                                 If tabFilters.SelectedTab.Text = "Added Records" Then
                                     objReportSelectionInfo.QueryToAddedRecords = Nothing

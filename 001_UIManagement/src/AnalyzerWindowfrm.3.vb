@@ -197,12 +197,12 @@ Partial Public Class AnalyzerWindowfrm
                         End If
                     End If
                     If (objReportSelectionInfo.ComparedDataset.Tables("Deleted").Rows.Count > 0) = True Then
-                        If objReportSelectionInfo.QueryToAddedRecords Is Nothing Or objReportSelectionInfo.QueryToAddedRecords = "" Then
+                        If objReportSelectionInfo.queryToDeletedRecords Is Nothing Or objReportSelectionInfo.queryToDeletedRecords = "" Then
                             dtExportInfo.Rows.Add(New String() {""})
                             dtExportInfo.Rows.Add(New String() {"DELETED RECORDS"})
                             dtExportInfo.Rows.Add(New String() {""})
                         Else
-                            For Each drDeletedRecords In objReportSelectionInfo.ComparedDataset.Tables("Deleted").Select(objReportSelectionInfo.QueryToAddedRecords)
+                            For Each drDeletedRecords In objReportSelectionInfo.ComparedDataset.Tables("Deleted").Select(objReportSelectionInfo.queryToDeletedRecords)
                                 DeletedCount = DeletedCount + 1
                             Next drDeletedRecords
                             If (DeletedCount >= 1) = True Then
@@ -211,7 +211,7 @@ Partial Public Class AnalyzerWindowfrm
                                 dtExportInfo.Rows.Add(New String() {""})
                             End If
                         End If
-                        If (objReportSelectionInfo.QueryToAddedRecords Is Nothing Or objReportSelectionInfo.QueryToAddedRecords = "") = True Then
+                        If (objReportSelectionInfo.queryToDeletedRecords Is Nothing Or objReportSelectionInfo.queryToDeletedRecords = "") = True Then
                             ' This is the index of the blank row just before the first deleted
                             ' record. For example, after three heading rows, three added rows and
                             ' three deleted heading rows, the count is 9 and the position is 8.
@@ -219,18 +219,18 @@ Partial Public Class AnalyzerWindowfrm
                             dtExportInfo.Merge(objReportSelectionInfo.ComparedDataset.Tables("Deleted"))
                         Else
                             deletedPosition = dtExportInfo.Rows.Count() - 1
-                            For Each drDeletedRecords In objReportSelectionInfo.ComparedDataset.Tables("Deleted").Select(objReportSelectionInfo.QueryToAddedRecords)
+                            For Each drDeletedRecords In objReportSelectionInfo.ComparedDataset.Tables("Deleted").Select(objReportSelectionInfo.queryToDeletedRecords)
                                 dtExportInfo.Rows.Add(drDeletedRecords.ItemArray)
                             Next drDeletedRecords
                         End If
                     End If
                     If (objReportSelectionInfo.ComparedDataset.Tables("Modified").Rows.Count > 0) = True Then
-                        If objReportSelectionInfo.QueryToAddedRecords Is Nothing Or objReportSelectionInfo.QueryToAddedRecords = "" Then
+                        If objReportSelectionInfo.QueryToModifiedRecords Is Nothing Or objReportSelectionInfo.QueryToModifiedRecords = "" Then
                             dtExportInfo.Rows.Add(New String() {""})
                             dtExportInfo.Rows.Add(New String() {"MODIFIED RECORDS"})
                             dtExportInfo.Rows.Add(New String() {""})
                         Else
-                            For Each drModifiedRecords In objReportSelectionInfo.ComparedDataset.Tables("Modified").Select(objReportSelectionInfo.QueryToAddedRecords)
+                            For Each drModifiedRecords In objReportSelectionInfo.ComparedDataset.Tables("Modified").Select(objReportSelectionInfo.QueryToModifiedRecords)
                                 ModifiedCount = ModifiedCount + 1
                             Next drModifiedRecords
                             If (ModifiedCount >= 1) = True Then
@@ -239,12 +239,12 @@ Partial Public Class AnalyzerWindowfrm
                                 dtExportInfo.Rows.Add(New String() {""})
                             End If
                         End If
-                        If (objReportSelectionInfo.QueryToAddedRecords Is Nothing Or objReportSelectionInfo.QueryToAddedRecords = "") = True Then
+                        If (objReportSelectionInfo.QueryToModifiedRecords Is Nothing Or objReportSelectionInfo.QueryToModifiedRecords = "") = True Then
                             ModifiedPosition = dtExportInfo.Rows.Count() - 1
                             dtExportInfo.Merge(objReportSelectionInfo.ComparedDataset.Tables("Modified"))
                         Else
                             ModifiedPosition = dtExportInfo.Rows.Count() - 1
-                            For Each drModifiedRecords In objReportSelectionInfo.ComparedDataset.Tables("Modified").Select(objReportSelectionInfo.QueryToAddedRecords)
+                            For Each drModifiedRecords In objReportSelectionInfo.ComparedDataset.Tables("Modified").Select(objReportSelectionInfo.QueryToModifiedRecords)
                                 dtExportInfo.Rows.Add(drModifiedRecords.ItemArray)
                             Next drModifiedRecords
                         End If
