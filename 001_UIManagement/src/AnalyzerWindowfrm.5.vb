@@ -6,7 +6,7 @@ Partial Public Class AnalyzerWindowfrm
     Implements TrackFilterClass, ARK_Data_Management.IProcessingDialog
 
 #Region "Variables Declaration"
-
+    Private _highlightFont As Font
 #End Region
 #Region "Get values of a specific fields from all modified records"
 
@@ -302,13 +302,16 @@ Partial Public Class AnalyzerWindowfrm
                 ' Column layout depends on which collector filled the table. The standard layout
                 ' puts reference and compared at 1 and 2. The extra layout adds a resource column
                 ' at 1, which pushes them to 2 and 3. IsExtraColumn must match the collector used.
+                If _highlightFont Is Nothing Then
+                    _highlightFont = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                End If
                 If Not IsExtraColumn Then
                     For i = 0 To dgReportData.RowCount - 1
                         If dgReportData.Rows(i).Cells(1).Value <> dgReportData.Rows(i).Cells(2).Value Then
                             dgReportData.Rows(i).Cells(1).Style.ForeColor = Color.Red
                             dgReportData.Rows(i).Cells(2).Style.ForeColor = Color.Red
-                            dgReportData.Rows(i).Cells(1).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
-                            dgReportData.Rows(i).Cells(2).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                            dgReportData.Rows(i).Cells(1).Style.Font = _highlightFont
+                            dgReportData.Rows(i).Cells(2).Style.Font = _highlightFont
                         End If
                     Next
                 Else
@@ -316,8 +319,8 @@ Partial Public Class AnalyzerWindowfrm
                         If dgReportData.Rows(i).Cells(2).Value <> dgReportData.Rows(i).Cells(3).Value Then
                             dgReportData.Rows(i).Cells(2).Style.ForeColor = Color.Red
                             dgReportData.Rows(i).Cells(3).Style.ForeColor = Color.Red
-                            dgReportData.Rows(i).Cells(2).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
-                            dgReportData.Rows(i).Cells(3).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                            dgReportData.Rows(i).Cells(2).Style.Font = _highlightFont
+                            dgReportData.Rows(i).Cells(3).Style.Font = _highlightFont
                         End If
                     Next
                 End If
