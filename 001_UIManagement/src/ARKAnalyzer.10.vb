@@ -149,7 +149,7 @@ System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, excp.Message)
         End Try
     End Sub
 
-    Private Sub GetCorrespondingRowvaluesExtraColumn(ByVal name As String, ByRef streamsRefrence() As String, ByRef stremasCompared() As String, ByRef RefColumn() As String, ByVal CompColumn() As String, ByVal resultinfo As Object)
+    Private Sub GetCorrespondingRowvaluesExtraColumn(ByVal name As String, ByRef streamsRefrence() As String, ByRef stremasCompared() As String, ByRef RefColumn() As String, ByRef CompColumn() As String, ByVal resultinfo As Object)
         Dim strRef As String = String.Empty
         Dim strCompare As String = String.Empty
         Dim strRefColumn As String = String.Empty

@@ -11,7 +11,7 @@ Partial Public Class AnalyzerWindowfrm
     ''' it returns, in row order, the values of column name and of the third column. The ByRef
     ''' arrays are assigned only when that table has rows; otherwise they stay as passed.
     ''' </summary>
-    Private Sub GetCorrespondingRowvaluesExtraColumn(ByVal name As String, ByRef streamsRefrence As String(), ByRef stremasCompared As String(), ByRef RefColumn As String(), ByVal CompColumn As String(), ByVal resultinfo As Object)
+    Private Sub GetCorrespondingRowvaluesExtraColumn(ByVal name As String, ByRef streamsRefrence As String(), ByRef stremasCompared As String(), ByRef RefColumn As String(), ByRef CompColumn As String(), ByVal resultinfo As Object)
         Dim StrRef As String = String.Empty
         Dim StrComp As String = String.Empty
         Dim StrTempRef As String = String.Empty
@@ -83,7 +83,7 @@ Partial Public Class AnalyzerWindowfrm
     ''' Same split as GetCorrespondingRowvaluesExtraColumn, but over the given table instead of the
     ''' "Modified" table.
     ''' </summary>
-    Private Sub GetRowvaluesCompareAllExtraColumn(ByVal name As String, ByRef streamsRefrence As String(), ByRef stremasCompared As String(), ByRef ReferenceCol As String(), ByVal ComparedCol As String(), ByVal ComparedFolder As String, ByVal tableforprocessing As DataTable)
+    Private Sub GetRowvaluesCompareAllExtraColumn(ByVal name As String, ByRef streamsRefrence As String(), ByRef stremasCompared As String(), ByRef ReferenceCol As String(), ByRef ComparedCol As String(), ByVal ComparedFolder As String, ByVal tableforprocessing As DataTable)
         Dim StrRef As String = String.Empty
         Dim StrComp As String = String.Empty
         Dim StrTempRef As String = String.Empty
