@@ -74,7 +74,7 @@ Partial Public Class AnalyzerWindowfrm
                     ' With no filter query, each whole table is merged in. With a query, only rows
                     ' matching it are copied.
                     If resultInfo.ComparedDataset.Tables("Added").Rows.Count > 0 AndAlso resultInfo.querytoAddedRecords Is Nothing Then
-                        For Each row As DataRow In objReportSelectionInfo.ComparedDataset.Tables("Added").Rows
+                        For Each row As DataRow In resultInfo.ComparedDataset.Tables("Added").Rows
                             addedrecordcount = addedrecordcount + 1
                             Dim strFolderPath As String = row(0)
                             ' This writes into the source rows, so the compared dataset keeps the
@@ -90,7 +90,7 @@ Partial Public Class AnalyzerWindowfrm
                         summarytable.Rows.Add(New String() {"ADDED RECORDS"})
                         ' The same QueryToAddedRecords expression filters the Deleted and Modified
                         ' tables below.
-                        For Each tcodeRow As DataRow In objReportSelectionInfo.ComparedDataset.Tables("Added").Select(objReportSelectionInfo.QueryToAddedRecords)
+                        For Each tcodeRow As DataRow In resultInfo.ComparedDataset.Tables("Added").Select(resultInfo.QueryToAddedRecords)
                             addedrecord = addedrecord + 1
                             exist = True
                             Dim strFolderPath As Object = tcodeRow(0)
@@ -99,7 +99,7 @@ Partial Public Class AnalyzerWindowfrm
                         Next
                     End If
                     If resultInfo.ComparedDataset.Tables("Deleted").Rows.Count > 0 AndAlso resultInfo.querytoAddedRecords Is Nothing Then
-                        For Each row As DataRow In objReportSelectionInfo.ComparedDataset.Tables("Deleted").Rows
+                        For Each row As DataRow In resultInfo.ComparedDataset.Tables("Deleted").Rows
                             deletedrecordcount = deletedrecordcount + 1
                             Dim strFolderPath As String = row(0)
                             row("Compared Folder Name") = Path.GetFileName(strFolderPath)
@@ -113,7 +113,7 @@ Partial Public Class AnalyzerWindowfrm
                     ElseIf resultInfo.filterdataset.Tables.contains("Deleted") AndAlso resultInfo.filterDataset.tables("Deleted").rows.count > 0 Then
                         summarytable.Rows.Add(New String() {"DELETED RECORDS"})
                         index = summarytable.Rows.Count - 1
-                        For Each tcodeRow As DataRow In resultInfo.compareddataset.tables("Deleted").select(objReportSelectionInfo.QueryToAddedRecords)
+                        For Each tcodeRow As DataRow In resultInfo.compareddataset.tables("Deleted").select(resultInfo.QueryToAddedRecords)
                             deletedrecord = deletedrecord + 1
                             exist = True
                             Dim strFolderPath As String = tcodeRow(0)
@@ -122,7 +122,7 @@ Partial Public Class AnalyzerWindowfrm
                         Next
                     End If
                     If resultInfo.ComparedDataset.Tables("Modified").Rows.Count > 0 AndAlso resultInfo.querytoAddedRecords Is Nothing Then
-                        For Each row As DataRow In objReportSelectionInfo.ComparedDataset.Tables("Modified").Rows
+                        For Each row As DataRow In resultInfo.ComparedDataset.Tables("Modified").Rows
                             modifiedrecordcount = modifiedrecordcount + 1
                             Dim strFolderPath As String = String.Empty
                             Dim strNewFolderName As String = row(0)
@@ -134,7 +134,7 @@ Partial Public Class AnalyzerWindowfrm
                     ElseIf resultInfo.filterdataset.tables.contains("Modified") AndAlso resultInfo.filterDataset.tables("Modified").rows.count > 0 Then
                         summarytable.Rows.Add(New String() {"MODIFIED RECORDS"})
                         modificationstartindex = summarytable.Rows.Count - 1
-                        For Each tcodeRow As DataRow In resultInfo.compareddataset.tables("Modified").select(objReportSelectionInfo.QueryToAddedRecords)
+                        For Each tcodeRow As DataRow In resultInfo.compareddataset.tables("Modified").select(resultInfo.QueryToAddedRecords)
                             modifiedrecord = modifiedrecord + 1
                             exist = True
 
@@ -216,6 +216,7 @@ Partial Public Class AnalyzerWindowfrm
                         End If
                     End If
                 End If
+                CollectAllChangesComparedRecords = True
             End If
         Catch ex As Exception
             ' The log source is the class's full name with a prefix, plus the method name.
