@@ -177,10 +177,11 @@ Partial Public Class AnalyzerWindowfrm
                         GetSummaryTabValues(addedrecord, deletedrecord, modifiedrecord)
                         dgReportData.DataSource = objReportSelectionInfo.SummaryDataTable
                     End If
-                    ' The table is created on first use. Later calls merge into the same table.
+                    ' The table is created on first use. Later calls replace its rows.
                     If Not objReportSelectionInfo.ComparedDataset.Tables.Contains("Show All Changes") Then
                         objReportSelectionInfo.ComparedDataset.Tables.Add("Show All Changes")
                     End If
+                    objReportSelectionInfo.ComparedDataset.Tables("Show All Changes").Rows.Clear()
                     objReportSelectionInfo.ComparedDataset.Tables("Show All Changes").Merge(summarytable)
                     If Not dgReportData.Columns Is Nothing Then
                         If exist = True Then

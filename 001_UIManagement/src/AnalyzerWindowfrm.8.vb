@@ -226,9 +226,10 @@ Partial Public Class AnalyzerWindowfrm
                             objReportSelectionInfo.ComparedDataset.Tables.Add("Show All Changes")
                         End If
 
-                        ' Merge appends, and no rows are removed first, so every call adds another
-                        ' copy of the combined rows to "Show All Changes". Merging happens before
+                        ' Merge appends, so the earlier rows are removed first and each call leaves
+                        ' one copy of the combined rows in "Show All Changes". Merging happens before
                         ' the Finally disposes resultDs.
+                        objReportSelectionInfo.ComparedDataset.Tables("Show All Changes").Rows.Clear()
                         objReportSelectionInfo.ComparedDataset.Tables("Show All Changes").Merge(resultDs)
 
                         If Not dgReportData.Columns Is Nothing Then
