@@ -377,8 +377,11 @@ Partial Public Class AnalyzerWindowfrm
                         If dgReportData.Rows(row).Cells(column).Value <> dgReportData.Rows(row + 1).Cells(column).Value Then
                             dgReportData.Rows(row).Cells((column)).Style.ForeColor = Color.Red
                             dgReportData.Rows(row + 1).Cells((column)).Style.ForeColor = Color.Red
-                            dgReportData.Rows(row).Cells((column)).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
-                            dgReportData.Rows(row + 1).Cells((column)).Style.Font = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                            If _highlightFont Is Nothing Then
+                                _highlightFont = New Font(dgReportData.DefaultCellStyle.Font, FontStyle.Bold Or FontStyle.Underline)
+                            End If
+                            dgReportData.Rows(row).Cells((column)).Style.Font = _highlightFont
+                            dgReportData.Rows(row + 1).Cells((column)).Style.Font = _highlightFont
                         End If
                     Next
                 Next
