@@ -69,6 +69,6 @@ Public Class CustomView
     End Sub
 
     Private Sub CustomView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-
+        txtfilename_TextChanged(Me, System.EventArgs.Empty)
     End Sub
 End Class
