@@ -385,7 +385,7 @@ Public Class HistoryWindow
             For currentRowScndIndex = 0 To dgHistory.Rows.Count - 1
                 dgHistory.Rows(currentRowScndIndex).Cells(3).ToolTipText = dgHistory.Rows(currentRowScndIndex).Cells(3).Value
                 scndstrval = IO.Path.GetDirectoryName(dgHistory.Rows(currentRowScndIndex).Cells(3).Value)
-                dgHistory.Rows(currentRowScndIndex).Cells(1).Tag = scndstrval
+                dgHistory.Rows(currentRowScndIndex).Cells(3).Tag = scndstrval
                 scndstrval = Mid(scndstrval, InStrRev(scndstrval, "\") + 1)
                 dgHistory.Rows(currentRowScndIndex).Cells(3).Value = scndstrval
             Next
