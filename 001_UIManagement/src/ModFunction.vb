@@ -483,6 +483,7 @@ Module ModFunction
                     ' is logged.
                     nshwindow.MdiParent = CType(parent, Form)
                     nshwindow.Show()
+                    Return True
                 End If
             Else
                 MessageBox.Show("There are no compared results available. Use Comparison wizard to compare reports.", _productLongName, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -771,6 +772,10 @@ Module ModFunction
         Catch ex As Exception
             isSuccess = False
             ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" + MethodBase.GetCurrentMethod().ReflectedType.FullName, MethodBase.GetCurrentMethod().Name, Err.Number, ex.Message)
+        Finally
+            If (compareManager IsNot Nothing) Then
+                compareManager.Dispose()
+            End If
         End Try
     End Function
     'Get parent of a report
