@@ -55,6 +55,7 @@ Partial Public Class ApplicationPools
         Finally
             System.Windows.Forms.Cursor.Current = Cursors.Default
             DB = Nothing
+            DirectCast(SM, IDisposable).Dispose()
             SM = Nothing
             ApplicationPool = Nothing
             oAllDefaultNodes = Nothing
@@ -184,6 +185,7 @@ Partial Public Class ApplicationPools
                 AppPoolRecycleTab.Visible = True
                 ' A saved bottom tab (the one the user picked) is selected again; else "General".
                 If Not _bottomTabTag = -1 Then
+                    AppPoolRecycleTab.SelectTab(_bottomTabTag)
                     _bottomSelectedTabName = AppPoolRecycleTab.TabPages(_bottomTabTag).Text
                     AppPoolRecycleTab.SelectTab(_bottomTabTag)
                 Else
@@ -450,7 +452,7 @@ Partial Public Class ApplicationPools
                 MainForm.ToolstripMenuEnable(False)
                 ' Clearing the data source keeps the previous server's rows from showing behind
                 ' the no-data panel.
-                AppPoolDataGrid.DataSource = ""
+                AppPoolDataGrid.DataSource = Nothing
                 AppPoolTab.Visible = False
                 AppPoolRecycleTab.Visible = False
             End If
