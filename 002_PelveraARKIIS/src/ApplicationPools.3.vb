@@ -99,7 +99,7 @@ Partial Public Class ApplicationPools
                         Next
                         ' The i = 0 term compares Gen with itself and always holds. The trailing "
                         ' AND " is completed by the server-name condition appended below.
-                        For i = 0 To UBound(tables)
+                        For i = 0 To UBound(strarr)
                             advfilter = advfilter & tables(0) & ".[Application Pool Name] = " & tables(i) & ".[Application Pool Name]" & " AND "
                         Next
                         ' Cuts the trailing ", ". For example, "Gen.a, Gen.b, " becomes "Gen.a,

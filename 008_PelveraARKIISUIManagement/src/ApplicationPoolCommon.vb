@@ -764,9 +764,8 @@ Public Class ApplicationPoolCommon
                             Next
                         Next
 
-                        For reportIndex As Integer = 0 To UBound(report)
-                            ' The join always names all three aliases, so fieldName needs all
-                            ' three groups for each alias to appear in the FROM list. The first
+                        For reportIndex As Integer = 0 To UBound(selectedFields)
+                            ' The join names the aliases in the FROM list. The first
                             ' term compares Gen with itself. The trailing AND is completed by the
                             ' server condition when the query is assembled.
                             commonPart = commonPart & report(0) & ".[Application Pool Name] = " & report(reportIndex) & ".[Application Pool Name] AND "
