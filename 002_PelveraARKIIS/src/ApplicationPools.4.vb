@@ -44,8 +44,7 @@ Partial Public Class ApplicationPools
             If (cmbSelectedOperators.Text = SELECT_OPERATOR) Then
                 Exit Sub
             End If
-            ' Any field type not listed below leaves QuickFilterQuery as the previous run set it
-            ' and ConvertedFilterCondition empty, so nothing is saved for that run.
+            ' Any field type not listed below exits without running or saving a filter.
             FieldType = VB6.GetItemData(cmbSelectedField, cmbSelectedField.SelectedIndex)
 
             Select Case FieldType
@@ -74,6 +73,8 @@ Partial Public Class ApplicationPools
 
                     QuickFilterQuery = SavedFilterCondition.PrepareFilterConditionforNumeric(cmbSelectedField.Text, cmbSelectedOperators.Text, txtEnteredValue.Text)
                     ConvertedFilterCondition = DBase.MakeQuickFilterCondition(cmbSelectedField.Text, cmbSelectedOperators.Text, txtEnteredValue.Text)
+                Case Else
+                    Exit Sub
             End Select
 
             ResultQuery = ""
@@ -107,6 +108,8 @@ Partial Public Class ApplicationPools
             End If
 
         Catch ex As Exception
+            cmdGo.Enabled = True
+            cmdClear.Enabled = True
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Application Pools", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Description)
         Finally
             DBase = Nothing
@@ -332,6 +335,7 @@ Partial Public Class ApplicationPools
             Dim objSiteCollection As SiteCollection
             ' Len returns a nonzero length, which VB converts to True.
             If Len(serverName) Then
+                objServerManager.Dispose()
                 objServerManager = ServerManager.OpenRemote(serverName)
                 objSiteCollection = objServerManager.Sites
                 IsValidServer = True
@@ -352,6 +356,8 @@ Partial Public Class ApplicationPools
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Application Pool", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
             IsValidServer = False
+        Finally
+            objServerManager.Dispose()
         End Try
     End Function
 

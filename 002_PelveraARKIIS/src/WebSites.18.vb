@@ -43,7 +43,8 @@ Partial Public Class WebSites
                     End If
                     QuickFilterQuery = objSavedFilter.PrepareFilterConditionforNumeric(cmbSelectedField.Text, cmbSelectedOperators.Text, txtEnteredValue.Text)
                     FilterCondition = objDB.MakeQuickFilterCondition(cmbSelectedField.Text, cmbSelectedOperators.Text, txtEnteredValue.Text)
-
+                Case Else
+                    Exit Sub
             End Select
             ResultQuery = ""
             If frm.CurrentQuery.ToString.Contains("where") Then
@@ -66,6 +67,8 @@ Partial Public Class WebSites
             End If
             frm.ResultQuery = ResultQuery
         Catch ex As System.Exception
+            cmdGo.Enabled = True
+            cmdClear.Enabled = True
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Web Sites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
             objDB = Nothing

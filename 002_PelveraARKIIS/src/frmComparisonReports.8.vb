@@ -256,6 +256,7 @@ Partial Public Class frmComparisonReports
                 MsgBox("Please enter server name.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly)
                 Exit Function
             End If
+            objServer.Dispose()
             objServer = ServerManager.OpenRemote(serverName)
             ' Reading Sites makes the remote configuration load. An unreachable or refused server
             ' therefore fails here and lands in the Catch below, before this returns True.
@@ -279,6 +280,8 @@ Partial Public Class frmComparisonReports
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmcomparisonReports", System.Reflection.MethodInfo.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
             Return False
+        Finally
+            objServer.Dispose()
         End Try
     End Function
 
