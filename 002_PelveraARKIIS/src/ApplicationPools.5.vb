@@ -111,13 +111,13 @@ Partial Public Class ApplicationPools
                         For Each Columns In dataSet.Tables(0).Columns
                             value = Rows(Columns).ToString
                             whereCondition1 = db.ParseFilterQuery(Trim(value))
-                            ' The test is on the raw condition. A condition with neither "AND "
-                            ' nor "OR " gets " AND ( " in front, and that bracket is closed by the
-                            ' ")" added when the final query is built.
-                            index = InStr(value, "AND ")
-                            If index = 0 Then
-                                index = InStr(value, "OR ")
-                                If index = 0 Then
+                            ' The test is on the raw condition. A condition that begins with
+                            ' neither "AND " nor "OR " gets " AND ( " in front, and that bracket is
+                            ' closed by the ")" added when the final query is built.
+                            index = InStr(Trim(value), "AND ")
+                            If index <> 1 Then
+                                index = InStr(Trim(value), "OR ")
+                                If index <> 1 Then
                                     whereCondition1 = " AND ( " & whereCondition1
                                 End If
                             End If
@@ -169,6 +169,7 @@ Partial Public Class ApplicationPools
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod.Name, exception.Message)
             DisplayAdvancedFilterCondition = String.Empty
         Finally
+            If connection IsNot Nothing Then connection.Dispose()
             db = Nothing
 
         End Try
