@@ -17,8 +17,8 @@ Public Class ConnectServer
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Dim objDatabase As New DataBase
         Try
-            ' With ShowDialog, setting this alone ends the dialog once the handler returns. OK is
-            ' then returned even if the save below throws.
+            ' With ShowDialog, setting this alone ends the dialog once the handler returns. If the
+            ' save below throws, it is reset so the dialog stays open.
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Dim tmp As List(Of String) = New List(Of String)
             Dim item As String
@@ -52,6 +52,7 @@ Public Class ConnectServer
             End If
             Me.Close()
         Catch ex As Exception
+            Me.DialogResult = Windows.Forms.DialogResult.None
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Connect Server", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
             objDatabase = Nothing
@@ -80,6 +81,8 @@ Public Class ConnectServer
             Try
                 ' Reading Sites makes the probe actually access the remote configuration. Any
                 ' exception here means the server is not added.
+                m_svrManger.Dispose()
+                m_svrManger = Nothing
                 m_svrManger = Microsoft.Web.Administration.ServerManager.OpenRemote(servername)
                 Dim sites As Microsoft.Web.Administration.SiteCollection
                 sites = m_svrManger.Sites
