@@ -180,7 +180,7 @@ Public Class CustomFields
                 txtColumnValue.Focus()
             ElseIf rdoDateandTime.Checked = True Then
                 If cmbDateFormat.Text = "<Use default>" Then
-                    selectedDate = dateValue.ToString(dtpDateSelection.Text)
+                    selectedDate = dtpDateSelection.Text
                 Else
                     selectedDate = dateValue.ToString(cmbDateFormat.Text)
                 End If
