@@ -60,7 +60,10 @@ Public Class Filter
                 ' This replaces rather than merges, because the rows for this server and tab pair
                 ' were just deleted. The list as shown becomes the whole stored filter. An empty
                 ' list, reachable through ClearAll, leaves no stored rows.
-                UpdateFilterRecord()
+                If UpdateFilterRecord() = False Then
+                    MsgBox("The filter could not be saved.")
+                    Exit Sub
+                End If
                 ' display the WebSites based on the filter
                 If childForm._webSiteSetting = True Then
                     childForm.DisplayWebSitesProperties()
@@ -575,8 +578,8 @@ Public Class Filter
                     oledbAdapter.InsertCommand.ExecuteNonQuery()
                 Next
                 oledbAdapter = Nothing
+                UpdateFilterRecord = True
             End If
-            UpdateFilterRecord = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Filter", MethodBase.GetCurrentMethod.Name, ex.Message)
             UpdateFilterRecord = False
