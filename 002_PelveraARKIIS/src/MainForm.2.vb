@@ -254,6 +254,7 @@ Partial Public Class MainForm
                 objCustomView.BringToFront()
             End If
             Cursor.Current = Cursors.Default
+            objCustomView.Dispose()
             objCustomView = Nothing
             activechildMDI = Nothing
         Catch ex As Exception
@@ -404,6 +405,7 @@ Partial Public Class MainForm
             ErrorLog.ActiveErrorLogWriter.WriteToLog("MainForm", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
             database = Nothing
+            objBuiltinReportMSExcel.Dispose()
             objBuiltinReportMSExcel = Nothing
         End Try
     End Sub
@@ -436,6 +438,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("MainForm", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objBuiltinReportMSExcel.Dispose()
             objBuiltinReportMSExcel = Nothing
             database = Nothing
         End Try
@@ -471,6 +474,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("MainForm", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objBuiltinReportMSExcel.Dispose()
             objBuiltinReportMSExcel = Nothing
             database = Nothing
         End Try
