@@ -93,7 +93,6 @@ Partial Public Class MainForm
           ' A runner task with no row in tblSchedule is removed, using the full trimmed name
           ' including .job, so the scheduler stays in step with the database.
           theJobSchedule.DeleteTask(strTaskName)
-          IsTaskExists = False
         End If
       End If
     Next i
@@ -149,6 +148,7 @@ Partial Public Class MainForm
         frmConnectServer.ShowDialog()
         frmConnectServer.BringToFront()
         _ServerName = frmConnectServer._serverName
+        frmConnectServer.Dispose()
         frmConnectServer = Nothing
         ' In Visual Basic a string equals Nothing when it is empty too, so a cancelled connect
         ' dialog ends here without opening the export wizard.
@@ -162,6 +162,7 @@ Partial Public Class MainForm
                                 System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
     Finally
       ObjDataBase = Nothing
+      ObjfrmPowerExport.Dispose()
       ObjfrmPowerExport = Nothing
     End Try
   End Sub
@@ -222,7 +223,10 @@ Partial Public Class MainForm
       iSplitter = _panelWidth
       reportSplitter.SplitPosition = iSplitter
       ' The strip is removed and the flag reset, so hiding again builds a fresh strip.
+      Dim reportFont As System.Drawing.Font = toolStripReportButton.Font
       Me.Controls.Remove(reportstatusStrip)
+      reportstatusStrip.Dispose()
+      reportFont.Dispose()
       reportstatusStrip = Nothing
       _blnautoHide = False
     Catch ex As Exception
@@ -256,6 +260,7 @@ Partial Public Class MainForm
     Catch ex As Exception
       ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", _
                                 System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+      LockWindowUpdate(IntPtr.Zero)
     Finally
       objDBSupport = Nothing
     End Try
@@ -403,7 +408,7 @@ Partial Public Class MainForm
               objDBSupport.BuiltinReportsGeneration(strBuiltinRepName)
             End If
           End If
-          If e.Node.Tag = "Web Site Standard Reports" Or e.Node.Tag = "AppPool Standard Reports" Then
+          If IsItemClicked AndAlso (e.Node.Tag = "Web Site Standard Reports" Or e.Node.Tag = "AppPool Standard Reports") Then
             ' The tab tags and server name are set before Show. Redraw is locked while the child
             ' appears and released right after.
             intTopTabTag = objDBSupport.GetReportIDforTabPages(Parentname, childName, varSubChildtree, IsSubChildForm, IsParentForm)
