@@ -24,6 +24,7 @@ Partial Public Class MainForm
             ' Only the exception message is logged, under the name of the current method.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objfrmComparisonReports.Dispose()
             objfrmComparisonReports = Nothing
         End Try
 
@@ -51,6 +52,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objeditcustomreport.Dispose()
             objeditcustomreport = Nothing
         End Try
 
@@ -69,6 +71,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objeditcustomreport.Dispose()
             objeditcustomreport = Nothing
         End Try
     End Sub
@@ -90,6 +93,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objeditcustomreport.Dispose()
             objeditcustomreport = Nothing
             strCustomreportsname = Nothing
         End Try
@@ -149,6 +153,7 @@ Partial Public Class MainForm
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Mainform", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            objPowerExport.Dispose()
             objPowerExport = Nothing
             objReportManagement = Nothing
         End Try
