@@ -39,7 +39,7 @@ Partial Class Readme
         '
         'txtReadme
         '
-        Me.txtReadme.ForeColor = System.Drawing.SystemColors.Window
+        Me.txtReadme.ForeColor = System.Drawing.SystemColors.WindowText
         Me.txtReadme.Location = New System.Drawing.Point(12, 12)
         Me.txtReadme.Multiline = True
         Me.txtReadme.Name = "txtReadme"
