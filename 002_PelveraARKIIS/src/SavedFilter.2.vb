@@ -94,7 +94,7 @@ ErrHandler:
             If CBool(objRS.State) Then
 
                 If Not objRS.EOF Then
-                    ReDim varSavedFilters(objRS.RecordCount - 1)
+                    ReDim varSavedFilters(objRS.RecordCount - 1, 1)
                     blnReturnValue = True
                 End If
 
