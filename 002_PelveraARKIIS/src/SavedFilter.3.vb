@@ -61,7 +61,7 @@ ERR_LABEL:
         If Err.Number <> 0 Then
             ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Description)
             blnStatus = False
-            Resume Next
+            Return False
         End If
     End Function
     Private Function GetFilterConditions(ByVal strDBName As String, ByVal strFilterName As String, ByVal strLookupFieldValue As String, ByVal LookupField As SavedFilterLookupField, ByVal ReportType As ReportTypeEnum, ByRef varFilterCondition As Object, ByVal DesiredFormat As FilterConditionOutputFormatEnum, ByVal iFilterConditionProcessingFlags As Int16) As Boolean
@@ -154,7 +154,7 @@ ERR_LABEL:
         If Err.Number <> 0 Then
             ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Description)
             blnStatus = False
-            Resume Next
+            Return False
         End If
     End Function
 #End Region
