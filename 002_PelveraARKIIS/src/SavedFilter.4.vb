@@ -120,7 +120,7 @@ Partial Public Class SavedFilter
                         Do While objRS.EOF = False
                             ' NULL values are skipped, so a column that is all NULL gives an empty
                             ' list but still returns True.
-                            If Not IsDBNull(objRS.Fields(0)) Then
+                            If Not IsDBNull(objRS.Fields(0).Value) Then
                                 objCombo.Items.Add(objRS.Fields(0).Value)
                             End If
                             objRS.MoveNext()
