@@ -11,10 +11,10 @@ Partial Public Class SavedFilter
 #Region "Private Functions"
 
     Private Sub SaveFilterColumnsList(ByVal strDBName As String, ByVal strFilterName As String, ByRef strTableName As String, ByRef objFieldsListCombo As ComboBox, Optional ByVal strReportID As String = "", Optional ByVal ReportTypeValue As ReportTypeEnum = ReportTypeEnum.ReportTypeUnknown)
+        Dim objConnection As Object = Nothing
+        Dim objRecordset As Object = Nothing
         Try
             Dim shtCount As Short
-            Dim objConnection As Object
-            Dim objRecordset As Object
             Dim strFields As String
 
             objRecordset = Nothing
@@ -30,7 +30,7 @@ Partial Public Class SavedFilter
                     ' Rows are keyed by filter name, report type, report ID and table name;
                     ' deleting the match first keeps one column-list row per key. 128 runs the
                     ' statement without returning records.
-                    objConnection.Execute("Delete * from [tblSavedFilterColumnsList] where [Filter Name] = " & Quotes(strFilterName) & " and [Report Type] = " & ReportTypeValue & " and [Report ID] = " & Quotes(strReportID) & " and [Table Name] = " & Quotes(strTableName),  , 128)
+                    objConnection.Execute("Delete * from [tblSavedFilterColumnsList] where [Filter Name] = " & Quotes(strFilterName) & " and [Report Type] = " & ReportTypeValue & " and " & IIf(Len(Trim(strReportID)) > 0, "[Report ID] = " & Quotes(strReportID), "([Report ID] Is Null Or [Report ID] = " & Quotes(strReportID) & ")") & " and [Table Name] = " & Quotes(strTableName),  , 128)
                 End If
 
                 ' save the fields lists
@@ -94,6 +94,13 @@ Partial Public Class SavedFilter
             ' The error is logged and not rethrown, so the caller cannot tell whether the save
             ' happened.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod().Name, Err.Description)
+            objRecordset = Nothing
+            If Not objConnection Is Nothing Then
+                If objConnection.State Then
+                    objConnection.Close()
+                End If
+                objConnection = Nothing
+            End If
         End Try
     End Sub
 

@@ -307,8 +307,8 @@ Partial Public Class SavedFilter
            cmd.ActiveConnection = cnADODB
            ' A table name cannot be a parameter, so strSQLTable is joined into the text. It must
            ' be one of the fixed table names the callers pass. A row is removed only when all
-           ' four columns match.
-           cmd.CommandText = "Delete * from [" & strSQLTable & "] where [Filter Name] = ? and [Report Type] = ? and [Report ID] = ? and [Table Name] = ?"
+           ' four columns match; a blank report ID also matches the NULL the save methods store.
+           cmd.CommandText = "Delete * from [" & strSQLTable & "] where [Filter Name] = ? and [Report Type] = ? and " & IIf(Len(Trim(strReportID)) > 0, "[Report ID] = ?", "([Report ID] Is Null Or [Report ID] = ?)") & " and [Table Name] = ?"
            ' 202 is adVarWChar and 1 is adParamInput. The size is the length plus one, so an
            ' empty value still gets a nonzero size. Appending "" turns a Nothing string into an
            ' empty one before it is bound.
