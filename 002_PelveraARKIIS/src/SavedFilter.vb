@@ -527,6 +527,7 @@ L1:
             ' Save Filter
             If Me.IsSavedFilterExists(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, strLookupFieldValue, LookupField, ReportTypeValue) = True Then
                 MsgBox("A saved filter called " & Quotes(strFilterName) & " already exists.", MsgBoxStyle.Exclamation, MsgBoxCaption)
+                SaveFilter = False
                 Exit Function
             End If
 
@@ -549,7 +550,7 @@ L0:
 
     ''' <summary>
     ''' This works like SaveFilter but takes the columns and conditions as values instead of list
-    ''' controls. The rename path below has no second duplicate check before the header row is
+    ''' controls. The rename path below checks again for a duplicate before the header row is
     ''' written.
     ''' </summary>
     Public Function SaveFilterFromArray(ByVal strFilterName As String, ByRef varFilterConditions As Object, _
@@ -585,7 +586,7 @@ L0:
         End If
 
         ' If the filter name is not given, display a message and return back
-        If IsNothing(strFilterName) Then
+        If ISEmpty(strFilterName) Then
             MsgBox("Filter name cannot be empty.", MsgBoxStyle.Exclamation, MsgBoxCaption)
             Exit Function
         End If
@@ -617,6 +618,11 @@ L0:
         If (Mode = SavedFilterModeEnum.SavedFilterModeNew Or LCase(mstrSavedFilterName) <> LCase(strFilterName)) Then
 
             ' Save Filter
+            If Me.IsSavedFilterExists(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, strLookupFieldValue, LookupField, ReportTypeValue) = True Then
+                MsgBox("A saved filter called " & Quotes(strFilterName) & " already exists.", MsgBoxStyle.Exclamation, MsgBoxCaption)
+                SaveFilterFromArray = False
+                Exit Function
+            End If
             Me.SaveFilterInDB(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, mstrReportTableName, "02.10.00", mstrReportID, ReportTypeValue, FilterTypeValue, False)
 
         End If
