@@ -25,7 +25,7 @@ Partial Public Class WebSites
     ''' either way.
     ''' </summary>
     Private Sub CollectVirDirBrowsingData(ByVal selectedWebsiteID As String)
-        Dim serverManager As ServerManager = New ServerManager()
+        Dim serverManager As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appCount As Integer
         Dim sectionCount As Integer
@@ -41,7 +41,7 @@ Partial Public Class WebSites
 
         ' OpenRemote sits outside the Try, so a failure to reach the server is not logged here and
         ' propagates to the caller.
-        serverManager = serverManager.OpenRemote(_serverName)
+        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -58,9 +58,10 @@ Partial Public Class WebSites
                     If database.OpenConnection(webConnection, _mdbPath) Then
                         For Each appRow As Application In siteData.Applications
                             ' Divisor for the progress report: the application's directory count
-                            ' minus one for the root. The counter it divides starts at 1 and runs
-                            ' across all applications of the site, not per application.
+                            ' minus one for the root. The counter it divides restarts at 1 for
+                            ' each application.
                             virCountInWebsite = appRow.VirtualDirectories.Count - 1
+                            sectionCount = 1
                             For Each virRow As VirtualDirectory In appRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 ' The application root "/" is not reported, but the cancel check
@@ -69,11 +70,11 @@ Partial Public Class WebSites
                                     ' Keeps only the last path segment. For example, "/media/img"
                                     ' gives InStrRev = 7 and Mid from position 8, so "img".
                                     virtualPath = Mid(virtualPath, InStrRev(virtualPath, "/", -1, CompareMethod.Binary) + 1)
-                                    ' Site name followed by the full directory path, e.g. "Shop" &
-                                    ' "/media/img" = "Shop/media/img". It is used to read the
-                                    ' configuration and is also handed to dataCollector.
+                                    ' Site name followed by the directory path, e.g. "Shop" &
+                                    ' "/media/img" = "Shop/media/img", handed to dataCollector. The
+                                    ' configuration is read with the application path between them.
                                     Dim virtuallPath As String = siteData.Name & virRow.Path
-                                    config = serverManager.GetWebConfiguration(virtuallPath)
+                                    config = serverManager.GetWebConfiguration(siteData.Name & appRow.Path.TrimEnd("/"c) & virRow.Path)
                                     section = config.GetSection("system.webServer/directoryBrowse")
                                     ' data is declared As Object, so getDirectoryBrowsing is bound
                                     ' late and a wrong member name fails only at run time.
@@ -92,6 +93,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        database.CloseConnection(webConnection)
                                         Return
                                     End If
                                 End If
@@ -104,6 +106,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    database.CloseConnection(webConnection)
                                     Return
                                 End If
                             End If
@@ -124,6 +127,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             section = Nothing
+            serverManager.Dispose()
             serverManager = Nothing
             database = Nothing
         End Try
@@ -138,7 +142,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirtualDirectorySize(ByVal selectedWebsiteID As String)
 
-        Dim serverMgr As ServerManager = New ServerManager()
+        Dim serverMgr As ServerManager = Nothing
         Dim database As DataBase = Nothing
         Dim vectionRowCount As Integer
         Dim vectionRowCount1 As Integer
@@ -150,7 +154,7 @@ Partial Public Class WebSites
         Dim virtualPath As String = String.Empty
         Dim webConnection As Object = Nothing
 
-        serverMgr = serverMgr.OpenRemote(_serverName)
+        serverMgr = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             vectionRowCount = 1
@@ -166,6 +170,7 @@ Partial Public Class WebSites
                         For Each vectionRow As Application In siteData.Applications
 
                             virCountInWebsite = vectionRow.VirtualDirectories.Count - 1
+                            vectionRowCount = 1
                             For Each virRow As VirtualDirectory In vectionRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 If virtualPath <> "/" Then
@@ -176,8 +181,8 @@ Partial Public Class WebSites
                                     info = New dataCollector(virRow, _serverName, websiteName, websiteID, True, vsPath, virtualPath, False, False, False, False)
                                     info.GetWebSiteOrVirtualDirectoriesSize(webConnection)
                                     ' Same progress arithmetic as the browsing collector: the
-                                    ' counter starts at 1 and spans all applications, while the
-                                    ' divisor is per application.
+                                    ' counter restarts at 1 for each application, like the
+                                    ' divisor.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing '" & virtualPath & "'", CInt((vectionRowCount / virCountInWebsite) * 100))
                                     vectionRowCount = vectionRowCount + 1
                                     info = Nothing
@@ -187,6 +192,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        database.CloseConnection(webConnection)
                                         Return
                                     End If
                                 End If
@@ -196,6 +202,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    database.CloseConnection(webConnection)
                                     Return
                                 End If
                             End If
@@ -214,6 +221,7 @@ Partial Public Class WebSites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirSize", ex.Message)
             database.CloseConnection(webConnection)
         Finally
+            serverMgr.Dispose()
             serverMgr = Nothing
             database = Nothing
         End Try
@@ -225,7 +233,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirErrorPageData(ByVal selectedWebsiteID As String)
 
-        Dim serverManager As ServerManager = New ServerManager()
+        Dim serverManager As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appCount As Integer
         Dim sectionCount As Integer
@@ -240,7 +248,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverManager = serverManager.OpenRemote(_serverName)
+        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -254,12 +262,13 @@ Partial Public Class WebSites
                     If database.OpenConnection(webConnection, _mdbPath) Then
                         For Each appRow As Application In siteData.Applications
                             virCountInWebsite = appRow.VirtualDirectories.Count - 1
+                            sectionCount = 1
                             For Each virRow As VirtualDirectory In appRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 If virtualPath <> "/" Then
                                     virtualPath = Mid(virtualPath, InStrRev(virtualPath, "/", -1, CompareMethod.Binary) + 1)
                                     Dim virtuallPath As String = siteData.Name & virRow.Path
-                                    config = serverManager.GetWebConfiguration(virtuallPath)
+                                    config = serverManager.GetWebConfiguration(siteData.Name & appRow.Path.TrimEnd("/"c) & virRow.Path)
                                     ' Each directory gets its own configuration read, so its
                                     ' httpErrors values reflect that path.
                                     section = config.GetSection("system.webServer/httpErrors")
@@ -273,6 +282,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        database.CloseConnection(webConnection)
                                         Return
                                     End If
                                 End If
@@ -282,6 +292,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    database.CloseConnection(webConnection)
                                     Return
                                 End If
                             End If
@@ -299,6 +310,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             section = Nothing
+            serverManager.Dispose()
             serverManager = Nothing
             database = Nothing
         End Try
@@ -311,7 +323,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirFailedRequestData(ByVal selectedWebsiteID As String)
 
-        Dim serverManager As ServerManager = New ServerManager()
+        Dim serverManager As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appCount As Integer
         Dim sectionCount As Integer
@@ -326,7 +338,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverManager = serverManager.OpenRemote(_serverName)
+        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -340,12 +352,13 @@ Partial Public Class WebSites
                     If database.OpenConnection(webConnection, _mdbPath) Then
                         For Each appRow As Application In siteData.Applications
                             virCountInWebsite = appRow.VirtualDirectories.Count - 1
+                            sectionCount = 1
                             For Each virRow As VirtualDirectory In appRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 If virtualPath <> "/" Then
                                     virtualPath = Mid(virtualPath, InStrRev(virtualPath, "/", -1, CompareMethod.Binary) + 1)
                                     Dim virtuallPath As String = siteData.Name & virRow.Path
-                                    config = serverManager.GetWebConfiguration(virtuallPath)
+                                    config = serverManager.GetWebConfiguration(siteData.Name & appRow.Path.TrimEnd("/"c) & virRow.Path)
                                     section = config.GetSection("system.webServer/tracing/traceFailedRequests")
                                     data = New dataCollector(section, _serverName, websiteName, websiteId, True, virtuallPath, virtualPath, False, False, False, False)
                                     ' Late bound like the other collectors, so
@@ -360,6 +373,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        database.CloseConnection(webConnection)
                                         Return
                                     End If
                                 End If
@@ -369,6 +383,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    database.CloseConnection(webConnection)
                                     Return
                                 End If
                             End If
@@ -386,6 +401,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             section = Nothing
+            serverManager.Dispose()
             serverManager = Nothing
             database = Nothing
         End Try
@@ -428,12 +444,13 @@ Partial Public Class WebSites
                     If database.OpenConnection(webConnection, _mdbPath) Then
                         For Each vectionRow As Application In siteData.Applications
                             subSiteFolderID = vectionRow.VirtualDirectories.Count - 1
+                            vdsRowCount = 1
                             For Each virRow As VirtualDirectory In vectionRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 If virtualPath <> "/" Then
                                     virtualPath = Mid(virtualPath, InStrRev(virtualPath, "/", -1, CompareMethod.Binary) + 1)
                                     Dim virtuallPath As String = siteData.Name & virRow.Path
-                                    configObj = serverMgr.GetWebConfiguration(virtuallPath)
+                                    configObj = serverMgr.GetWebConfiguration(siteData.Name & vectionRow.Path.TrimEnd("/"c) & virRow.Path)
                                     sectionColl = configObj.GetSection("system.webServer/handlers")
                                     info = New dataCollector(sectionColl, _serverName, websiteName, websiteID, True, virtuallPath, virtualPath, False, False, False, False)
                                     info.getHandlerMappingProperties(webConnection)
@@ -447,6 +464,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        database.CloseConnection(webConnection)
                                         Return
                                     End If
                                 End If
@@ -456,6 +474,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    database.CloseConnection(webConnection)
                                     Return
                                 End If
                             End If

@@ -80,7 +80,7 @@ Partial Public Class [WebSites]
                                     ' the configuration at that location, so inherited values
                                     ' are read as they apply there.
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
-                                    struGlobalAuth = objServerManager.GetWebConfiguration(strWebSiteVirPath)
+                                    struGlobalAuth = objServerManager.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
 
                                     ' Added asp tag support
                                     collGlobalAuth = struGlobalAuth.GetSection("system.webServer/asp")
@@ -176,7 +176,7 @@ Partial Public Class [WebSites]
                                     ' becomes "secure".
                                     strVirPath = Mid(strVirPath, InStrRev(strVirPath, "/") + 1)
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
-                                    struGlobalAuth = objServerManager.GetWebConfiguration(strWebSiteVirPath)
+                                    struGlobalAuth = objServerManager.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
                                     ' This constructor takes no configuration section and one
                                     ' fewer trailing flag than the other collectors.
                                     MyStage = New dataCollector(_serverName, websiteName, websiteIDCount, True, strWebSiteVirPath, strVirPath, False, False, False)
@@ -259,7 +259,7 @@ Partial Public Class [WebSites]
                                     ' progress and stored with the row.
                                     strVirPath = Mid(strVirPath, InStrRev(strVirPath, "/") + 1)
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
-                                    struGlobalAuth = objServerManager.GetWebConfiguration(strWebSiteVirPath)
+                                    struGlobalAuth = objServerManager.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
 
                                     ' Added cgi tag support
                                     collGlobalAuth = struGlobalAuth.GetSection("system.webServer/cgi")
@@ -347,9 +347,9 @@ Partial Public Class [WebSites]
                                 If Not strVirPath = "/" Then
                                     strVirPath = Mid(strVirPath, InStrRev(strVirPath, "/") + 1)
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
-                                    ' Configuration read at "site name + virtual path", so the
-                                    ' values reflect what applies at that directory.
-                                    struGlobalCompression = objServerManager.GetWebConfiguration(strWebSiteVirPath)
+                                    ' Configuration read at "site name + application path + virtual
+                                    ' path", so the values reflect what applies at that directory.
+                                    struGlobalCompression = objServerManager.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
 
                                     ' Added urlCompression tag support
                                     collGlobalCompression = struGlobalCompression.GetSection("system.webServer/urlCompression")
@@ -436,7 +436,7 @@ Partial Public Class [WebSites]
                                     ' becomes "help".
                                     strVirPath = Mid(strVirPath, InStrRev(strVirPath, "/") + 1)
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
-                                    struGlobalAuthDefaultDoc = objServerManagerDefaultDoc.GetWebConfiguration(strWebSiteVirPath)
+                                    struGlobalAuthDefaultDoc = objServerManagerDefaultDoc.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
                                     ' Added default document Tag Settings
                                     collGlobalAuthDefaultDoc = struGlobalAuthDefaultDoc.GetSection("system.webServer/defaultDocument")
                                     ' Added defaultdocument tags

@@ -151,7 +151,7 @@ Partial Public Class Common
                                         If universalVirDir <> "/" Then
                                             universalVirDir = Mid(universalVirDir, InStrRev(universalVirDir, "/") + 1)
                                             applicationDefaultDocNameNew = matchWebsiteName & currentVirtualDirectory.Path
-                                            appHostConfig = mgr.GetWebConfiguration(applicationDefaultDocNameNew)
+                                            appHostConfig = mgr.GetWebConfiguration(matchWebsiteName & currentApplication.Path.TrimEnd("/"c) & currentVirtualDirectory.Path)
                                             Try
                                                 sectionName = appHostConfig.GetSection("system.webServer/defaultDocument")
                                                 dataCollectorObj = New dataCollector(sectionName, _serverName, matchWebsiteName, matchWebsiteID, True, applicationDefaultDocNameNew, universalVirDir, False, False, False, False)
@@ -294,7 +294,7 @@ Partial Public Class Common
                                         If universalVirDir <> "/" Then
                                             universalVirDir = Mid(universalVirDir, InStrRev(universalVirDir, "/") + 1)
                                             applicationDefaultDocNameNew = matchWebsiteName & currentVirtualDirectory.Path
-                                            appHostConfig = mgr.GetWebConfiguration(applicationDefaultDocNameNew)
+                                            appHostConfig = mgr.GetWebConfiguration(matchWebsiteName & currentApplication.Path.TrimEnd("/"c) & currentVirtualDirectory.Path)
                                             Try
                                                 sectionName = appHostConfig.GetSection("system.webServer/directoryBrowse")
                                                 dataCollectorObj = New dataCollector(sectionName, _serverName, matchWebsiteName, matchWebsiteID, True, applicationDefaultDocNameNew, universalVirDir, False, False, False, False)

@@ -112,7 +112,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         ' Built from the virtual directory's own Path joined to
                                         ' the site name.
                                         format = website.Name + virtualDirectory.Path
-                                        webconfig = iisMgr.GetWebConfiguration(format)
+                                        webconfig = iisMgr.GetWebConfiguration(website.Name + application.Path.TrimEnd("/"c) + virtualDirectory.Path)
                                         Try
                                             MbTraceEnabledSection = webconfig.GetSection("system.webServer/httpErrors")
                                             dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
@@ -243,7 +243,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     If appPath <> "/" Then
                                         appPath = Mid(appPath, InStrRev(appPath, "/") + 1)
                                         format = website.Name + virtualDirectory.Path
-                                        webconfig = iisMgr.GetWebConfiguration(format)
+                                        webconfig = iisMgr.GetWebConfiguration(website.Name + application.Path.TrimEnd("/"c) + virtualDirectory.Path)
                                         Try
                                             ' Failed request tracing rules for this virtual
                                             ' directory path.
@@ -369,7 +369,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     If appPath <> "/" Then
                                         appPath = Mid(appPath, InStrRev(appPath, "/") + 1)
                                         format = website.Name + virtualDirectory.Path
-                                        webconfig = iisMgr.GetWebConfiguration(format)
+                                        webconfig = iisMgr.GetWebConfiguration(website.Name + application.Path.TrimEnd("/"c) + virtualDirectory.Path)
                                         Try
                                             ' Handler mappings as seen at this virtual directory
                                             ' path.

@@ -135,7 +135,7 @@ Partial Public Class Common
                                     If (applicationName <> "/") Then
                                         quickPath = Mid(applicationName, InStrRev(applicationName, "/") + 1)
                                         config_location = objWebSite.Name + objVirtualDirectory.Path
-                                        objConfig = objserverManager.GetWebConfiguration(config_location)
+                                        objConfig = objserverManager.GetWebConfiguration(objWebSite.Name + objApplication.Path.TrimEnd("/"c) + objVirtualDirectory.Path)
                                         objDataCollector = New dataCollector(_serverName, siteName, siteID, True, config_location, quickPath, False, False, False)
                                         objDataCollector.getHTTPHeadersProperties(objConfig, objdb)
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & quickPath & "'", ((virtualDirectoryCounter / totalVirtualDirectories) * 100))
@@ -286,7 +286,7 @@ Partial Public Class Common
                                     If (applicationName <> "/") Then
                                         quickPath = Mid(applicationName, InStrRev(applicationName, "/") + 1)
                                         config_location = objWebSite.Name + objVirtualDirectory.Path
-                                        objConfig = objserverManager.GetWebConfiguration(config_location)
+                                        objConfig = objserverManager.GetWebConfiguration(objWebSite.Name + objApplication.Path.TrimEnd("/"c) + objVirtualDirectory.Path)
                                         ' A failure reading or saving one virtual directory is
                                         ' logged and the loop continues. A failure in
                                         ' GetWebConfiguration above still ends the run.
@@ -448,7 +448,7 @@ Partial Public Class Common
                                     If (applicationName <> "/") Then
                                         quickPath = Mid(applicationName, InStrRev(applicationName, "/") + 1)
                                         config_location = objWebSite.Name + objVirtualDirectory.Path
-                                        objConfig = objserverManager.GetWebConfiguration(config_location)
+                                        objConfig = objserverManager.GetWebConfiguration(objWebSite.Name + objApplication.Path.TrimEnd("/"c) + objVirtualDirectory.Path)
                                         ' A failure for one virtual directory is logged and the
                                         ' loop continues. GetWebConfiguration stays outside this
                                         ' Try.

@@ -116,7 +116,7 @@ Partial Public Class Common
                                 If strVirtualDirPath <> "/" Then
                                     strVirtualDirPath = Mid(strVirtualDirPath, InStrRev(strVirtualDirPath, "/") + 1)
                                     Dim AppName As String = site.Name & v_dir.Path
-                                    config = objServerManager.GetWebConfiguration(AppName)
+                                    config = objServerManager.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & v_dir.Path)
                                     Try
                                         configSection = config.GetSection("system.webServer/caching")
                                         objDataCollector = New dataCollector(configSection, _serverName, WebsiteName, WebsiteID, True, AppName, strVirtualDirPath, False, False, False, False)

@@ -150,7 +150,7 @@ Partial Public Class Common
                                         If dirName = sApid Then
 
                                             'Go through all virtuals of current Application and retrieve the data navigating through every configuration file
-                                            sourcefileconfig = iisManager.GetWebConfiguration(sAppName)
+                                            sourcefileconfig = iisManager.GetWebConfiguration(oCurrentSite.Name + oCurrentApp.Path.TrimEnd("/"c) + oCurrentVirtualDirectory.Path)
                                             oConfigSection = sourcefileconfig.GetSection("system.web/compilation")
                                             oReportsData = New dataCollector(oConfigSection, _serverName, sWebsiteName, sWebsiteId, True, sAppName, sApid, True, False, False, False)
                                             oReportsData.getCompilationProperties(objDataBaseConnection)
@@ -339,7 +339,7 @@ Partial Public Class Common
                                         If dirName = sApid Then
 
                                             'Go through all virtuals of current Application and retrieve the data navigating through every configuration file
-                                            sourcefileconfig = iisManager.GetWebConfiguration(sAppName)
+                                            sourcefileconfig = iisManager.GetWebConfiguration(oCurrentSite.Name + oCurrentApp.Path.TrimEnd("/"c) + oCurrentVirtualDirectory.Path)
                                             oConfigSection = sourcefileconfig.GetSection("system.web/globalization")
                                             oReportsData = New dataCollector(oConfigSection, _serverName, sWebsiteName, sWebsiteId, True, sAppName, sApid, True, False, False, False)
                                             oReportsData.getGlobalizationProperties(objDataBaseConnection)
@@ -521,7 +521,7 @@ Partial Public Class Common
                                         If dirName = sApid Then
 
                                             'Go through all virtuals of current Application and retrieve the data navigating through every configuration file
-                                            sourcefileconfig = iisManager.GetWebConfiguration(sAppName)
+                                            sourcefileconfig = iisManager.GetWebConfiguration(oCurrentSite.Name + oCurrentApp.Path.TrimEnd("/"c) + oCurrentVirtualDirectory.Path)
                                             oConfigSection = sourcefileconfig.GetSection("system.web/profile")
                                             oReportsData = New dataCollector(oConfigSection, _serverName, sWebsiteName, sWebsiteId, True, sAppName, sApid, True, False, False, False)
                                             oReportsData.getProfileProperties(objDataBaseConnection)

@@ -173,7 +173,7 @@ Partial Public Class Common
 
 
                                             ' Get the configuration details of the virtual directory
-                                            objConfiguration = manager.GetWebConfiguration(locationpath)
+                                            objConfiguration = manager.GetWebConfiguration(site.Name + app.Path.TrimEnd("/"c) + vDir.Path)
 
                                             sectionFH = objConfiguration.GetSection("system.web/trust")
 
@@ -397,7 +397,7 @@ Partial Public Class Common
 
 
                                             ' Get the configuration details of the virtual directory
-                                            objConfiguration = manager.GetWebConfiguration(locationpath)
+                                            objConfiguration = manager.GetWebConfiguration(site.Name + app.Path.TrimEnd("/"c) + vDir.Path)
 
                                             sectionFH = objConfiguration.GetSection("appSettings")
 
@@ -612,7 +612,7 @@ Partial Public Class Common
 
 
                                             ' Get the configuration details of the virtual directory
-                                            objConfiguration = manager.GetWebConfiguration(locationpath)
+                                            objConfiguration = manager.GetWebConfiguration(site.Name + app.Path.TrimEnd("/"c) + vDir.Path)
 
                                             ' Same section as the application branch, read at the
                                             ' directory's location instead.

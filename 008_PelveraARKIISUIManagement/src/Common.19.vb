@@ -139,7 +139,7 @@ Partial Public Class Common
                                         ' the application's path is not part of it.
                                         Dim webAPPpath As String = webSite.Name & vd.Path
                                         If dirName = webAPPname Then
-                                            srvConfig = serverManager.GetWebConfiguration(webAPPpath)
+                                            srvConfig = serverManager.GetWebConfiguration(webSite.Name & objapp.Path.TrimEnd("/"c) & vd.Path)
                                             clientConfigurationSection = srvConfig.GetSection("system.web/machineKey")
                                             dc = New dataCollector(clientConfigurationSection, _serverName, strOldWebsiteID, strWebsiteID, True, webAPPpath, webAPPname, True, False, False, False)
                                             dc.getMachineKeyProperties(conStr)
@@ -303,7 +303,7 @@ Partial Public Class Common
                                         webAPPname = StripStartTags(webAPPname)
                                         Dim webAPPpath As String = webSite.Name & vd.Path
                                         If dirName = webAPPname Then
-                                            srvConfig = serverManager.GetWebConfiguration(webAPPpath)
+                                            srvConfig = serverManager.GetWebConfiguration(webSite.Name & objapp.Path.TrimEnd("/"c) & vd.Path)
                                             clientConfigurationSection = srvConfig.GetSection("system.web/pages")
                                             dc = New dataCollector(clientConfigurationSection, _serverName, strOldWebsiteID, strWebsiteID, True, webAPPpath, webAPPname, True, False, False, False)
                                             dc.getPagesProperties(conStr)
@@ -457,7 +457,7 @@ Partial Public Class Common
                                         webAPPname = StripStartTags(webAPPname)
                                         Dim webAPPpath As String = webSite.Name & vd.Path
                                         If dirName = webAPPname Then
-                                            srvConfig = serverManager.GetWebConfiguration(webAPPpath)
+                                            srvConfig = serverManager.GetWebConfiguration(webSite.Name & objapp.Path.TrimEnd("/"c) & vd.Path)
                                             ' The directory branch differs from the application
                                             ' branch only in the fourth and eighth arguments.
                                             dc = New dataCollector(_serverName, strOldWebsiteID, strWebsiteID, True, webAPPpath, webAPPname, True, False, False)

@@ -138,7 +138,7 @@ Partial Public Class Common
                                         virDirPath = StripStartTags(virDirPath)
                                         fullPath = site.Name & virDirs.Path
                                         If dirName = virDirPath Then
-                                            webDirs = ServerManager.GetWebConfiguration(fullPath)
+                                            webDirs = ServerManager.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virDirs.Path)
                                             appSecObj = webDirs.GetSection("system.web/sessionState")
 
 
@@ -440,7 +440,7 @@ Partial Public Class Common
                                         virDirPath = StripStartTags(virDirPath)
                                         fullPath = site.Name & virDirs.Path
                                         If dirName = virDirPath Then
-                                            webDirs = ServerManager.GetWebConfiguration(fullPath)
+                                            webDirs = ServerManager.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virDirs.Path)
                                             appSecObj = webDirs.GetSection("system.webServer/asp")
 
 

@@ -132,7 +132,7 @@ Partial Public Class Common
                                         ' as for applications above.
                                         Dim webDirDisplayPath As String = objServerManager.Sites.Item(vdirNumber).Name + virDirCol.Path
                                         If dirName = urlpath Then
-                                            objConfig = objServerManager.GetWebConfiguration(webDirDisplayPath)
+                                            objConfig = objServerManager.GetWebConfiguration(objServerManager.Sites.Item(vdirNumber).Name + appcol.Path.TrimEnd("/"c) + virDirCol.Path)
                                             row = New dataCollector(_serverName, siteName, siteID, True, webDirDisplayPath, urlpath, False, False, False)
                                             row.getAuthenticationProperties(objConfig, connection)
                                         End If
@@ -271,7 +271,7 @@ Partial Public Class Common
                                         urlpath = StripStartTags(urlpath)
                                         Dim webDirDisplayPath As String = objServerManager.Sites.Item(vdirNumber).Name + virDirCol.Path
                                         If dirName = urlpath Then
-                                            objConfig = objServerManager.GetWebConfiguration(webDirDisplayPath)
+                                            objConfig = objServerManager.GetWebConfiguration(objServerManager.Sites.Item(vdirNumber).Name + appcol.Path.TrimEnd("/"c) + virDirCol.Path)
                                             section = objConfig.GetSection("system.webServer/cgi")
                                             row = New dataCollector(section, _serverName, siteName, siteID, True, webDirDisplayPath, urlpath, False, False, False, False)
                                             row.getCGIProperties(connection)
@@ -408,7 +408,7 @@ Partial Public Class Common
                                         urlpath = StripStartTags(urlpath)
                                         Dim webDirDisplayPath As String = objServerManager.Sites.Item(vdirNumber).Name + virDirCol.Path
                                         If dirName = urlpath Then
-                                            objConfig = objServerManager.GetWebConfiguration(webDirDisplayPath)
+                                            objConfig = objServerManager.GetWebConfiguration(objServerManager.Sites.Item(vdirNumber).Name + appcol.Path.TrimEnd("/"c) + virDirCol.Path)
                                             section = objConfig.GetSection("system.webServer/urlCompression")
                                             row = New dataCollector(section, _serverName, siteName, siteID, True, webDirDisplayPath, urlpath, False, False, False, False)
                                             row.getCompressionProperties(connection)

@@ -127,7 +127,7 @@ Partial Public Class Common
                                         vdpath = StripStartTags(vdpath)
                                         vdname = site.Name & virdir.Path
                                         If dirName = vdpath Then
-                                            config = sm.GetWebConfiguration(vdname)
+                                            config = sm.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                             documentsSection = config.GetSection("system.webServer/defaultDocument")
                                             'VVTCVS 21770 Size difference
                                             dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, True, vdname, vdpath, False, False, False, False)
@@ -287,7 +287,7 @@ Partial Public Class Common
                                         vdpath = StripStartTags(vdpath)
                                         vdname = site.Name & virdir.Path
                                         If dirName = vdpath Then
-                                            config = sm.GetWebConfiguration(vdname)
+                                            config = sm.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                             documentsSection = config.GetSection("system.webServer/directoryBrowse")
                                             'VVTCVS 21770 Size difference
 

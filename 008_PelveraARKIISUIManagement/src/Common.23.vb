@@ -140,7 +140,7 @@ Partial Public Class Common
                                         ' path; the application path is not added.
                                         siteName1 = websiteObject.Name + virtualdirectoryObject1.Path
                                         If dirName = path Then
-                                            webconfiguration = ServerManagerObject.GetWebConfiguration(siteName1)
+                                            webconfiguration = ServerManagerObject.GetWebConfiguration(websiteObject.Name + applicationObject.Path.TrimEnd("/"c) + virtualdirectoryObject1.Path)
                                             HttpErrorsSection = webconfiguration.GetSection("system.webServer/httpErrors")
                                             ' The fifth and tenth flags are set the other way from
                                             ' the application branch.
@@ -329,7 +329,7 @@ Partial Public Class Common
                                         path = mVariables.StripStartTags(path)
                                         siteName1 = websiteObject.Name + virtualdirectoryObject1.Path
                                         If dirName = path Then
-                                            webconfiguration = ServerManagerObject.GetWebConfiguration(siteName1)
+                                            webconfiguration = ServerManagerObject.GetWebConfiguration(websiteObject.Name + applicationObject.Path.TrimEnd("/"c) + virtualdirectoryObject1.Path)
                                             failedRequestConfigurationSection = webconfiguration.GetSection("system.webServer/tracing/traceFailedRequests")
                                             ' Same flag pattern as the error page
                                             ' virtual-directory branch.
@@ -511,7 +511,7 @@ Partial Public Class Common
                                         path = mVariables.StripStartTags(path)
                                         siteName1 = websiteObject.Name + virtualdirectoryObject1.Path
                                         If dirName = path Then
-                                            webconfiguration = ServerManagerObject.GetWebConfiguration(siteName1)
+                                            webconfiguration = ServerManagerObject.GetWebConfiguration(websiteObject.Name + applicationObject.Path.TrimEnd("/"c) + virtualdirectoryObject1.Path)
                                             handlermappingSection = webconfiguration.GetSection("system.webServer/handlers")
                                             ' Same flag pattern as the other virtual-directory
                                             ' branches.

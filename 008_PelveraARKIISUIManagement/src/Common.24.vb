@@ -152,7 +152,7 @@ Partial Public Class Common
                                         ' In this method, configuration is read for every
                                         ' non-root virtual directory, not only the one
                                         ' matching dirName.
-                                        oConfig = oServerManager.GetWebConfiguration(strPathName)
+                                        oConfig = oServerManager.GetWebConfiguration(oSite.Name + oApplication.Path.TrimEnd("/"c) + ovirtualdir.Path)
 
                                         ' Only the virtual directory whose stripped path
                                         ' equals dirName is written to the database.
@@ -350,7 +350,7 @@ Partial Public Class Common
                                         If dirName = ovirtualdirpath Then
                                             ' Here configuration is read only for the matching
                                             ' virtual directory.
-                                            oConfig = oServerManager.GetWebConfiguration(strPathName)
+                                            oConfig = oServerManager.GetWebConfiguration(oSite.Name + oApplication.Path.TrimEnd("/"c) + ovirtualdir.Path)
                                             oconfigSec = oConfig.GetSection("system.webServer/staticContent")
                                             vdataCollector = New Reporting.dataCollector(oconfigSec, _serverName, websiteName, websiteid, True, strPathName, ovirtualdirpath, False, False, False, False)
                                             vdataCollector.getMIMETypePropeties(mdbConn)
@@ -536,7 +536,7 @@ Partial Public Class Common
                                         Dim strPathName As String = oSite.Name + ovirtualdir.Path
 
                                         If dirName = ovirtualdirpath Then
-                                            oConfig = oServerManager.GetWebConfiguration(strPathName)
+                                            oConfig = oServerManager.GetWebConfiguration(oSite.Name + oApplication.Path.TrimEnd("/"c) + ovirtualdir.Path)
                                             ' Read only for the virtual directory whose stripped
                                             ' path equals dirName.
                                             oconfigSec = oConfig.GetSection("system.webServer/modules")

@@ -119,7 +119,7 @@ Partial Public Class Common
                                         strSelectedNode = mVariables.StripStartTags(strSelectedNode)
                                         Dim virDirPath As String = currentSite.Name & objvirtualDirectory.Path
                                         If dirName = strSelectedNode Then
-                                            oConfig = iisServerManager.GetWebConfiguration(virDirPath)
+                                            oConfig = iisServerManager.GetWebConfiguration(currentSite.Name & objApplication.Path.TrimEnd("/"c) & objvirtualDirectory.Path)
                                             cache = oConfig.GetSection("system.webServer/caching")
                                             dataCollObject = New Pelvera.ARKIIS.Reporting.dataCollector(cache, _serverName, WebsiteName, WebSiteID, True, virDirPath, strSelectedNode, False, False, False, False)
                                             dataCollObject.getCachingProperties(obj)

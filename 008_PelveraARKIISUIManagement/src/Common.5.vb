@@ -120,7 +120,7 @@ Partial Public Class Common
                                         strPath = Mid(strPath, InStrRev(strPath, "/") + 1)
                                         Dim strConfigPath As String
                                         strConfigPath = webSite.Name + dir.Path
-                                        config = serverMgr.GetWebConfiguration(strConfigPath)
+                                        config = serverMgr.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + dir.Path)
                                         Try
                                             compilationSection = config.GetSection("system.web/compilation")
 
@@ -272,7 +272,7 @@ Partial Public Class Common
                                         strPath = Mid(strPath, InStrRev(strPath, "/") + 1)
                                         Dim strConfigPath As String
                                         strConfigPath = webSite.Name + dir.Path
-                                        config = serverMgr.GetWebConfiguration(strConfigPath)
+                                        config = serverMgr.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + dir.Path)
                                         Try
                                             globalizationSection = config.GetSection("system.web/globalization")
 
@@ -417,7 +417,7 @@ Partial Public Class Common
                                         strPath = Mid(strPath, InStrRev(strPath, "/") + 1)
                                         Dim strConfigPath As String
                                         strConfigPath = webSite.Name + dir.Path
-                                        config = serverMgr.GetWebConfiguration(strConfigPath)
+                                        config = serverMgr.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + dir.Path)
                                         Try
                                             profileSection = config.GetSection("system.web/profile")
 

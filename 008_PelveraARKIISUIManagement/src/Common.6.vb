@@ -130,7 +130,7 @@ Partial Public Class Common
 
 									strTemp = Mid(strTemp, InStrRev(strTemp, "/") + 1)
 									Dim locationPath As String = temp.Name + tempVirDir.Path
-									appConfiguration = serverManager.GetWebConfiguration(locationPath)
+									appConfiguration = serverManager.GetWebConfiguration(temp.Name + tmpApplication.Path.TrimEnd("/"c) + tempVirDir.Path)
 
 									Try
 										defaultTrustElement = appConfiguration.GetSection("system.web/trust")
@@ -282,7 +282,7 @@ Partial Public Class Common
 
 									strTemp = Mid(strTemp, InStrRev(strTemp, "/") + 1)
 									Dim locationPath As String = temp.Name + tempVirDir.Path
-									appConfiguration = serverManager.GetWebConfiguration(locationPath)
+									appConfiguration = serverManager.GetWebConfiguration(temp.Name + tmpApplication.Path.TrimEnd("/"c) + tempVirDir.Path)
 
 									Try
 										defaultApplicationSettingsElement = appConfiguration.GetSection("appSettings")
@@ -426,7 +426,7 @@ Partial Public Class Common
 
 									strTemp = Mid(strTemp, InStrRev(strTemp, "/") + 1)
 									Dim locationPath As String = temp.Name + tempVirDir.Path
-									appConfiguration = serverManager.GetWebConfiguration(locationPath)
+									appConfiguration = serverManager.GetWebConfiguration(temp.Name + tmpApplication.Path.TrimEnd("/"c) + tempVirDir.Path)
 
 									Try
 										defaultConnectionStringsElement = appConfiguration.GetSection("connectionStrings")

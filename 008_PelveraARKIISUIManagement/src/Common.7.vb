@@ -133,7 +133,7 @@ Partial Public Class Common
 
                                         Dim virPath As String = website.Name + virDir.Path
 
-                                        Config = iis.GetWebConfiguration(virPath)
+                                        Config = iis.GetWebConfiguration(website.Name + app.Path.TrimEnd("/"c) + virDir.Path)
                                         Try
                                             objWebConfigSection = Config.GetSection("system.web/machineKey")
                                             ' Fifth argument True marks a virtual directory row,
@@ -288,7 +288,7 @@ Partial Public Class Common
 
                                         Dim virPath As String = website.Name + virDir.Path
 
-                                        Config = iis.GetWebConfiguration(virPath)
+                                        Config = iis.GetWebConfiguration(website.Name + app.Path.TrimEnd("/"c) + virDir.Path)
                                         Try
                                             objWebConfigSection = Config.GetSection("system.web/pages")
                                             objdataCollector = New dataCollector(objWebConfigSection, _serverName, websitename, websiteID, True, virPath, virdirname, True, False, False, False)
@@ -426,7 +426,7 @@ Partial Public Class Common
 
                                         Dim virPath As String = website.Name + virDir.Path
 
-                                        Config = iis.GetWebConfiguration(virPath)
+                                        Config = iis.GetWebConfiguration(website.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                         ' Nine arguments, with no section. The fourth flag after
                                         ' virPath is False here and True in the application call.

@@ -114,7 +114,7 @@ Partial Public Class Common
                                     If CStr(virDpath) <> "/" Then
                                         virDpath = Mid(virDpath, InStrRev(virDpath, "/") + 1)
                                         path = currentSite.Name & virdir.Path
-                                        config = sm.GetWebConfiguration(path)
+                                        config = sm.GetWebConfiguration(currentSite.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                         Try
                                             section = config.GetSection("system.web/sessionState")
                                             SessionStateProperties = New dataCollector(section, _serverName, websiteName, websiteID, True, path, virDpath, True, False, False, False)
@@ -354,7 +354,7 @@ Partial Public Class Common
                                         path = currentSite.Name & virdir.Path
                                         ' Outside the inner Try, as in the application branch,
                                         ' so a failure here reaches the outer Catch.
-                                        config = sm.GetWebConfiguration(path)
+                                        config = sm.GetWebConfiguration(currentSite.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                         Try
                                             section = config.GetSection("system.webServer/asp")
                                             aspSettingocl = New dataCollector(section, _serverName, websiteName, websiteID, True, path, virDpath, False, False, False, False)

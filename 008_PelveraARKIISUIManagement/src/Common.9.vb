@@ -110,7 +110,7 @@ Partial Public Class Common
                                     If VDirPhyPath <> "/" Then
                                         VDirPhyPath = Mid(VDirPhyPath, InStrRev(VDirPhyPath, "/") + 1)
                                         SiteNewName = objSite.Name & objVirtualdir.Path
-                                        Config = oServerMgr.GetWebConfiguration(SiteNewName)
+                                        Config = oServerMgr.GetWebConfiguration(objSite.Name & objApplication.Path.TrimEnd("/"c) & objVirtualdir.Path)
                                         mobjdataCollector = New dataCollector(_serverName, mySiteName, mySiteId, True, SiteNewName, VDirPhyPath, False, False, False)
                                         mobjdataCollector.getAuthenticationProperties(Config, oDBConnection)
                                         ' vdirCount is not reset per application, so it keeps
@@ -245,7 +245,7 @@ Partial Public Class Common
                                         VDirPhyPath = Mid(VDirPhyPath, InStrRev(VDirPhyPath, "/") + 1)
                                         SiteNewName = objSite.Name & objVirtualdir.Path
 
-                                        Config = oServerMgr.GetWebConfiguration(SiteNewName)
+                                        Config = oServerMgr.GetWebConfiguration(objSite.Name & objApplication.Path.TrimEnd("/"c) & objVirtualdir.Path)
 
                                         Try
                                             oConfigSection = Config.GetSection("system.webServer/cgi")
@@ -377,7 +377,7 @@ Partial Public Class Common
                                         VDirPhyPath = Mid(VDirPhyPath, InStrRev(VDirPhyPath, "/") + 1)
                                         SiteNewName = objSite.Name & objVirtualdir.Path
 
-                                        Config = oServerMgr.GetWebConfiguration(SiteNewName)
+                                        Config = oServerMgr.GetWebConfiguration(objSite.Name & objApplication.Path.TrimEnd("/"c) & objVirtualdir.Path)
 
                                         Try
                                             oConfigSection = Config.GetSection("system.webServer/urlCompression")
