@@ -22,7 +22,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirHTTPHeadersData(ByVal selectedWebsiteID As String)
 
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim appconfig As Configuration = Nothing
         Dim urlCollectionCount, appCollectionCount As Integer
         Dim count As Integer
@@ -62,6 +62,7 @@ Partial Public Class WebSites
                         ' 67 and 100. An application whose only directory is "/" never reaches the
                         ' division, so a zero divisor is not used there.
                         urlCollectionCount = appObj.VirtualDirectories.Count - 1
+                        dataRowNumber = 1
                         Dim vDir As VirtualDirectory
                         For Each vDir In appObj.VirtualDirectories
 
@@ -73,13 +74,13 @@ Partial Public Class WebSites
                                 ' "/images/icons" becomes "icons".
                                 _virPath = Mid(_virPath, InStrRev(_virPath, "/") + 1)
 
-                                ' Joins the site name and the directory path into the
-                                ' configuration path, so "Default Web Site" and "/images" give
-                                ' "Default Web Site/images".
+                                ' Joins the site name and the directory path, so "Default Web Site"
+                                ' and "/images" give "Default Web Site/images". The configuration
+                                ' is read with the application path between them.
                                 Dim _DirPath As String = ws.Name + vDir.Path
 
                                 ''--------------------------Getting Web Configuration Object----------------------------------''
-                                appconfig = iisManager.GetWebConfiguration(_DirPath)
+                                appconfig = iisManager.GetWebConfiguration(ws.Name + appObj.Path.TrimEnd("/"c) + vDir.Path)
                                 ''--------------------------------------------------------------------------------------------''
 
                                 ce_virtualDirectory = New name.dataCollector(_serverName, strSiteName, selectedWebsiteMetabaseID, True, _DirPath, _virPath, False, False, False)
@@ -87,8 +88,8 @@ Partial Public Class WebSites
                                 ' other passes hand it a single section.
                                 ce_virtualDirectory.getHTTPHeadersProperties(appconfig, connObject)
 
-                                ' dataRowNumber counts directories across all applications of the
-                                ' site and is not reset for each application.
+                                ' dataRowNumber counts directories within the current application
+                                ' and is reset for each application.
                                 processStatusUpdater.OnProcessStatusUpdate("Processing '" + _virPath + "'", CInt(dataRowNumber / urlCollectionCount * 100))
                                 dataRowNumber += 1
                                 ce_virtualDirectory = Nothing
@@ -101,6 +102,7 @@ Partial Public Class WebSites
                                 ' on with the next directory.
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    dbConn.CloseConnection(connObject)
                                     Exit Sub
                                 End If
                             End If
@@ -111,6 +113,7 @@ Partial Public Class WebSites
                             processStatusUpdater.CancelProcess()
                             If isCanceled Then
                                 IscancelVirCollection = True
+                                dbConn.CloseConnection(connObject)
                                 Exit Sub
                             End If
                         End If
@@ -131,6 +134,7 @@ Partial Public Class WebSites
             dbConn.CloseConnection(connObject)
         Finally
             appconfig = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             dbConn = Nothing
         End Try
@@ -145,7 +149,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirMIMETypeData(ByVal selectedWebsiteID As String)
 
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim appconfig As Configuration = Nothing
         Dim urlCollectionCount, appCollectionCount As Integer
         Dim count As Integer
@@ -178,6 +182,7 @@ Partial Public Class WebSites
                         ' The divisor is one less than the count because the root "/" is skipped.
                         ' The worked numbers are at the same step in CollectVirDirHTTPHeadersData.
                         urlCollectionCount = appObj.VirtualDirectories.Count - 1
+                        dataRowNumber = 1
                         Dim vDir As VirtualDirectory
                         For Each vDir In appObj.VirtualDirectories
 
@@ -191,7 +196,7 @@ Partial Public Class WebSites
                                 Dim _DirPath As String = ws.Name + vDir.Path
 
                                 ''--------------------------Getting Web Configuration Object----------------------------------''
-                                appconfig = iisManager.GetWebConfiguration(_DirPath)
+                                appconfig = iisManager.GetWebConfiguration(ws.Name + appObj.Path.TrimEnd("/"c) + vDir.Path)
                                 ''--------------------------------------------------------------------------------------------''
                                 ''--------------------------Getting the configuration section-----------------------------------''
                                 targetSection = appconfig.GetSection("system.webServer/staticContent")
@@ -209,6 +214,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    dbConn.CloseConnection(connObject)
                                     Exit Sub
                                 End If
                             End If
@@ -217,6 +223,7 @@ Partial Public Class WebSites
                             processStatusUpdater.CancelProcess()
                             If isCanceled Then
                                 IscancelVirCollection = True
+                                dbConn.CloseConnection(connObject)
                                 Exit Sub
                             End If
                         End If
@@ -235,6 +242,7 @@ Partial Public Class WebSites
         Finally
             appconfig = Nothing
             targetSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             dbConn = Nothing
         End Try
@@ -249,7 +257,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirModuleData(ByVal selectedWebsiteID As String)
 
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim appconfig As Configuration = Nothing
         Dim urlCollectionCount, appCollectionCount As Integer
         Dim count As Integer
@@ -281,6 +289,7 @@ Partial Public Class WebSites
                         ' The divisor is one less than the count because the root "/" is skipped
                         ' and never reported.
                         urlCollectionCount = appObj.VirtualDirectories.Count - 1
+                        dataRowNumber = 1
                         Dim vDir As VirtualDirectory
                         For Each vDir In appObj.VirtualDirectories
 
@@ -294,7 +303,7 @@ Partial Public Class WebSites
                                 Dim _DirPath As String = ws.Name + vDir.Path
 
                                 ''--------------------------Getting Web Configuration Object----------------------------------''
-                                appconfig = iisManager.GetWebConfiguration(_DirPath)
+                                appconfig = iisManager.GetWebConfiguration(ws.Name + appObj.Path.TrimEnd("/"c) + vDir.Path)
                                 ''--------------------------------------------------------------------------------------------''
 
                                 ''--------------------------Getting the configuration section-----------------------------------''
@@ -312,6 +321,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    dbConn.CloseConnection(connObject)
                                     Exit Sub
                                 End If
                             End If
@@ -320,6 +330,7 @@ Partial Public Class WebSites
                             processStatusUpdater.CancelProcess()
                             If isCanceled Then
                                 IscancelVirCollection = True
+                                dbConn.CloseConnection(connObject)
                                 Exit Sub
                             End If
                         End If
@@ -337,6 +348,7 @@ Partial Public Class WebSites
         Finally
             appconfig = Nothing
             targetSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             dbConn = Nothing
         End Try
@@ -351,7 +363,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirCatchingData(ByVal selectedWebsiteID As String)
 
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim appconfig As Configuration = Nothing
         Dim urlCollectionCount, appCollectionCount As Integer
         Dim count As Integer
@@ -383,6 +395,7 @@ Partial Public Class WebSites
                         ' The divisor is one less than the count because the root "/" is skipped
                         ' and never reported.
                         urlCollectionCount = appObj.VirtualDirectories.Count - 1
+                        dataRowNumber = 1
                         Dim vDir As VirtualDirectory
                         For Each vDir In appObj.VirtualDirectories
 
@@ -396,7 +409,7 @@ Partial Public Class WebSites
                                 Dim _DirPath As String = ws.Name + vDir.Path
 
                                 ''--------------------------Getting Web Configuration Object----------------------------------''
-                                appconfig = iisManager.GetWebConfiguration(_DirPath)
+                                appconfig = iisManager.GetWebConfiguration(ws.Name + appObj.Path.TrimEnd("/"c) + vDir.Path)
                                 ''--------------------------------------------------------------------------------------------''
                                 targetSection = appconfig.GetSection("system.webServer/caching")
                                 ce_virtualDirectory = New name.dataCollector(targetSection, _serverName, strSiteName, selectedWebsiteMetabaseID, True, _DirPath, _virPath, False, False, False, False)
@@ -411,6 +424,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    dbConn.CloseConnection(connObject)
                                     Exit Sub
                                 End If
                             End If
@@ -419,6 +433,7 @@ Partial Public Class WebSites
                             processStatusUpdater.CancelProcess()
                             If isCanceled Then
                                 IscancelVirCollection = True
+                                dbConn.CloseConnection(connObject)
                                 Exit Sub
                             End If
                         End If
@@ -436,6 +451,7 @@ Partial Public Class WebSites
         Finally
             appconfig = Nothing
             targetSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             dbConn = Nothing
         End Try
