@@ -305,6 +305,7 @@ Partial Public Class ApplicationPools
             ' The window is shown only when every step above succeeded. Any exception leaves it
             ' hidden.
             objBuiltinReportsdata.Show()
+            DisplayAppPoolPropertiesforBuiltinReports = True
 
         Catch ex As Exception
             ' Errors are logged and not rethrown, so callers see no exception.

@@ -478,6 +478,7 @@ Partial Public Class WebSites
             ' The form is shown only when every step above succeeded. After an error it is logged
             ' with the method and tab name and stays hidden.
             objBuiltinReportsData.Show()
+            retVal = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("BuiltinReportsWebSiteSettings", System.Reflection.MethodBase.GetCurrentMethod.Name & "-" & BuiltinReportsTabName, ex.Message)
             LockWindowUpdate(IntPtr.Zero)
@@ -488,6 +489,7 @@ Partial Public Class WebSites
             progressForm = Nothing
             asp = Nothing
         End Try
+        Return retVal
     End Function
 
 #End Region

@@ -410,6 +410,7 @@ Partial Public Class WebSites
             ' The window is shown only after every step succeeds. Any exception before this skips
             ' showing it.
             objBuiltinReportsData.Show()
+            DisplayASPdotNETSettingsforBuiltinReports = True
         Catch ex As Exception
             ' Errors are logged and not rethrown.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)

@@ -412,6 +412,7 @@ Partial Public Class WebSites
             ' The window is shown only after every property above is set. An exception skips this,
             ' so the window may never appear.
             objBuiltinReportsData.Show()
+            DisplayWebSiteVirtualDirectoriesforBuiltinReports = True
 
         Catch ex As Exception
             ' Errors are logged and swallowed, and the function does not rethrow.

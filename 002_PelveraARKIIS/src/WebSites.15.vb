@@ -395,6 +395,7 @@ Partial Public Class WebSites
             ' Show comes last so the form appears only once the grid, text boxes and filter state
             ' are set. Any failure before this point leaves it hidden.
             objBuiltinReportsData.Show()
+            DisplayASPdotNETVirtualDirectoriesforBuiltinReports = True
 
 
         Catch ece As Exception

@@ -846,6 +846,7 @@ Public Class ApplicationPoolCommon
             ' currentDB is always the app pool database name, even under power export, where objDB
             ' was pointed at the export path.
             currentDB = _appPoolMDBName
+            DisplayAppPoolPropertiesforBuiltinReports = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common- ApplicationPoolsReportsforBuiltinReports", System.Reflection.MethodBase.GetCurrentMethod().Name(), ex.Message)
             objDB = Nothing

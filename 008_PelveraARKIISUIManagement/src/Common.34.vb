@@ -273,6 +273,7 @@ Partial Public Class Common
             advancedFilterWhereClause = advancedFilter
             resultQuery = _currentQuery
             currentDB = _webSiteMDBName
+            DisplayWebsiteSettingsforBuiltinReports = True
         Catch ex As Exception
             ' The tab name is added to the method name so the log shows which report failed.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("BuiltinReportsWebSiteSettings", MethodBase.GetCurrentMethod().Name & "-" & BuiltinReportsTabName, ex.Message)

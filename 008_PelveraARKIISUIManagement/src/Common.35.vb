@@ -322,6 +322,7 @@ Partial Public Class Common
             ' export.
             resultQuery = _currentQuery
             currentDB = _DotNetMDBName
+            DisplayASPdotNETSettingsforBuiltinReports = True
 
         Catch ex
             ' Errors are logged under "WebSites" and not rethrown. The ByRef outputs keep whatever

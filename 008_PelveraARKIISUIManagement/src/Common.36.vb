@@ -220,6 +220,7 @@ Partial Public Class Common
             advancedFilterWhereClause = temp1
             resultQuery = _currentQuery
             currentDB = _DotNetMDBName
+            DisplayASPdotNETVirtualDirectoriesforBuiltinReports = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             ' On failure the window update lock is cleared with a zero handle, so the form is not

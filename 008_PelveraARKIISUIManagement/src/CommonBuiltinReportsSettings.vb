@@ -255,6 +255,7 @@ Partial Public Class Common
             advancedFilterWhereClause = whereClause
             resultQuery = _currentQuery
             currentDB = _webSiteVirDirMDBName
+            DisplayWebSiteVirtualDirectoriesforBuiltinReports = True
         Catch ex As Exception
             ' Exceptions are logged and not rethrown; outputs not yet assigned keep the caller's
             ' values.
