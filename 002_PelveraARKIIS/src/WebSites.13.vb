@@ -121,10 +121,10 @@ Partial Public Class WebSites
                                 selectedFields = selectedFields & readArray(iReport) & "." & arrReportID(i) & ", "
                             Next
                         Next
-                        ' This joins all three aliases on [Site Index] whichever groups were
-                        ' chosen. It ends in "AND ", which the server-name condition appended to
+                        ' This joins the aliases of the chosen groups on [Site Index]. It ends in
+                        ' "AND ", which the server-name condition appended to
                         ' the query completes.
-                        For i = 1 To UBound(readArray)
+                        For i = 1 To UBound(arrReportName)
                             tempIndex1 = tempIndex1 & readArray(0) & ".[Site Index] = " & readArray(i) & ".[Site Index] AND "
                         Next
 
@@ -240,7 +240,7 @@ Partial Public Class WebSites
                                 selectedFields = selectedFields & readArray1(iReport) & "." & arrReportID(i) & ", "
                             Next
                         Next
-                        For i = 1 To UBound(readArray)
+                        For i = 1 To UBound(arrReportName)
                             tempIndex1 = tempIndex1 & readArray1(0) & ".[Site Index] = " & readArray1(i) & ".[Site Index] AND "
                         Next
                         selectedFields = selectedFields.Substring(0, selectedFields.LastIndexOf(","))

@@ -137,7 +137,7 @@ Partial Public Class Common
                         ' Joins every table to the first on Site Index, e.g. "Gen.[Site Index] =
                         ' Batch.[Site Index] AND Gen.[Site Index] = Behavior.[Site Index] AND ".
                         ' The trailing AND is closed by the server-name test in the query.
-                        For j = 1 To UBound(ColumnTitleArray)
+                        For j = 1 To UBound(Temparray)
                             Globalstr = Globalstr & ColumnTitleArray(0) & ".[Site Index] = " & ColumnTitleArray(j) & ".[Site Index] AND "
                         Next
 
@@ -248,9 +248,7 @@ Partial Public Class Common
 
                             Next
                         Next
-                        ' The bound comes from ColumnTitleArray. This only lines up because both
-                        ' arrays have three entries.
-                        For j = 1 To UBound(ColumnTitleArray)
+                        For j = 1 To UBound(Temparray)
                             Globalstr = Globalstr & TableTitleArray_ASP(0) & ".[Site Index] = " & TableTitleArray_ASP(j) & ".[Site Index] AND "
                         Next
 
