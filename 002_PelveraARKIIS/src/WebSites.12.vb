@@ -160,10 +160,8 @@ Partial Public Class WebSites
                                 allAspFields = allAspFields & aspNodeNames(tableIndex) & "." & selectedFieldsData(i) & ", "
                             Next
                         Next
-                        ' The join always names all six aliases against Behavior, so fieldName has
-                        ' to carry all six segments for every alias here to appear in the FROM
-                        ' list.
-                        For i = 1 To UBound(aspNodeNames)
+                        ' Each other alias in the FROM list is joined to Behavior on [Site Index].
+                        For i = 1 To UBound(reportFieldNames)
                             aspJoinFields = aspJoinFields & aspNodeNames(0) & ".[Site Index] = " & aspNodeNames(i) & ".[Site Index]" & " AND "
                         Next
                         ' Cutting at the last comma drops the trailing ", " left by the loop, so
@@ -221,10 +219,10 @@ Partial Public Class WebSites
                             Next
                         Next
                         'add criteria for auth report
-                        For i = 1 To UBound(authNodeNames)
+                        For i = 1 To UBound(reportFieldNames)
                             aspJoinFields = aspJoinFields & authNodeNames(0) & ".[Site Index] = " & authNodeNames(i) & ".[Site Index]" & " AND "
                         Next
-                        For i = 0 To UBound(authNodeNames)
+                        For i = 0 To UBound(reportFieldNames)
                             ' Unlike the ASP report, which filters on Behavior only, the server
                             ' name is matched on every authentication alias.
                             aspJoinTables = aspJoinTables & authNodeNames(i) & ".[Server name] = " & dataBaseContent.Quotes(_serverName) & " AND "

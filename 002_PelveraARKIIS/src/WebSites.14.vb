@@ -96,11 +96,11 @@ Partial Public Class WebSites
                                 selectedFields = selectedFields + aspSettings(i) + "." + strTableNames(j) + ", "
                             Next
                         Next
-                        ' Every other table is joined to aspSettings(0) on [Site Index], starting
+                        ' Every other listed table is joined to aspSettings(0) on [Site Index], starting
                         ' at 1 to skip a self-join. Each term ends in " AND ", so the server
                         ' condition must follow directly. Example: "Behavior.[Site Index] =
                         ' Debugging.[Site Index] AND ".
-                        For j = 1 To UBound(aspSettings)
+                        For j = 1 To UBound(columns)
                             isQuickFilter1 = isQuickFilter1 + aspSettings(0) + ".[Site Index] = " + aspSettings(j) + ".[Site Index]" + " AND "
                         Next
                         ' LastIndexOf(",") cuts the trailing ", " left by the loops.
@@ -150,11 +150,11 @@ Partial Public Class WebSites
                             Next
 
                         Next
-                        For j = 1 To UBound(authSettings)
+                        For j = 1 To UBound(columns)
                             isQuickFilter1 = isQuickFilter1 + authSettings(0) + ".[Site Index] = " + authSettings(j) + ".[Site Index]" + " AND "
                         Next
-                        For i = 0 To UBound(authSettings)
-                            ' Unlike the ASP case, every auth table is filtered by server name.
+                        For i = 0 To UBound(columns)
+                            ' Unlike the ASP case, every listed auth table is filtered by server name.
                             ' Length - 4 strips the final "AND " and leaves one trailing space.
                             strComidtion = strComidtion + authSettings(i) + ".[Server name] = " + objDB.Quotes(_serverName) + " AND "
                         Next

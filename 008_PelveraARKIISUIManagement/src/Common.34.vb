@@ -114,7 +114,7 @@ Partial Public Class Common
                         ' Starting at 1 keeps alias 0 from being compared with itself, so six
                         ' aliases give five conditions. Each condition ends in " AND ", which the
                         ' server-name test appended next completes.
-                        For j = 1 To UBound(aspChildNames)
+                        For j = 1 To UBound(splittedField)
                             siteIndexCheck = siteIndexCheck & aspChildNames(0) & ".[Site Index] = " & aspChildNames(j) & ".[Site Index] AND "
                         Next
 
@@ -160,12 +160,12 @@ Partial Public Class Common
                             Next
 
                         Next
-                        For j = 1 To UBound(authChildNames)
+                        For j = 1 To UBound(splittedField)
                             siteIndexCheck = siteIndexCheck & authChildNames(0) & ".[Site Index] = " & authChildNames(j) & ".[Site Index] AND "
                         Next
                         ' Unlike the ASP branch, every authentication alias is filtered by server
                         ' name, not only alias 0.
-                        For j = 0 To UBound(authChildNames)
+                        For j = 0 To UBound(splittedField)
                             serverNameCheck = serverNameCheck & authChildNames(j) & ".[Server name] = " & db.Quotes(_serverName) & " AND "
                         Next
                         ' Removes "AND " from the last clause. The space left behind sits at the

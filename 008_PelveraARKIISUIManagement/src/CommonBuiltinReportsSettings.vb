@@ -80,7 +80,7 @@ Partial Public Class Common
                     ' Starts at 1 so alias 0 is the anchor: every other alias is joined to
                     ' Behavior on [Site Index]. The text ends in "AND " so the server filter
                     ' appended below completes it.
-                    For Authenticationi = 1 To UBound(PowerexportOptions)
+                    For Authenticationi = 1 To UBound(splitVirASP)
                         AuthenticationfieldNamePrefix = AuthenticationfieldNamePrefix & PowerexportOptions(0) & ".[Site Index] = " & PowerexportOptions(Authenticationi) & ".[Site Index] AND "
                     Next
 
@@ -125,10 +125,10 @@ Partial Public Class Common
 
                         Next
                     Next
-                    For Authenticationi = 1 To UBound(ValueOptions)
+                    For Authenticationi = 1 To UBound(splitVirAuthentication)
                         AuthenticationfieldNamePrefix = AuthenticationfieldNamePrefix & ValueOptions(0) & ".[Site Index] = " & ValueOptions(Authenticationi) & ".[Site Index] AND "
                     Next
-                    For Authenticationi = 0 To UBound(ValueOptions)
+                    For Authenticationi = 0 To UBound(splitVirAuthentication)
                         ' Unlike the ASP report, every authentication alias gets its own server
                         ' filter.
                         fieldNamePrefix = fieldNamePrefix & ValueOptions(Authenticationi) & ".[Server name] = " & DB.Quotes(_serverName) & " AND "
