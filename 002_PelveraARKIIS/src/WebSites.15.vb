@@ -101,11 +101,12 @@ Partial Public Class WebSites
                                 currentWorkHeader = currentWorkHeader & HeaderArray(i) & "." & FieldNames(j) & ", "
                             Next
                         Next
-                        ' Starts at 1 to join each other alias to Gen on [Site Index], giving
+                        ' Starts at 1 to join each other alias in the FROM list to Gen on [Site Index];
+                        ' with three groups this gives
                         ' "Gen.[Site Index] = Batch.[Site Index] AND Gen.[Site Index] =
                         ' Behavior.[Site Index] AND ". The trailing AND is completed by the
                         ' server-name test in the query.
-                        For j = 1 To UBound(HeaderArray)
+                        For j = 1 To UBound(DBTable)
                             criteria = criteria & HeaderArray(0) & ".[Site Index] = " & HeaderArray(j) & ".[Site Index]" & " AND "
                         Next
                         ' Cuts at the last comma, which drops the trailing ", " from both lists.
@@ -219,8 +220,10 @@ Partial Public Class WebSites
 
                         currentWorkHeader = currentWorkHeader.Substring(0, currentWorkHeader.LastIndexOf(","))
                         queryTables = queryTables.Substring(0, queryTables.LastIndexOf(","))
-
-                        _currentQuery = "Select Distinct " & currentWorkHeader & " From " & queryTables & " where DotNetRoles.[Server name] = " & ObjDB.Quotes(_serverName)
+                        For j = 1 To UBound(DBTable)
+                            criteria = criteria & ProviderHeaderArray(0) & ".[Site Index] = " & ProviderHeaderArray(j) & ".[Site Index]" & " AND "
+                        Next
+                        _currentQuery = "Select Distinct " & currentWorkHeader & " From " & queryTables & " where " & criteria & "DotNetRoles.[Server name] = " & ObjDB.Quotes(_serverName)
                     Else
                         _currentQuery = "Select Distinct DotNetRoles.[Server name],DotNetRoles.[Web Site Name], DotNetRoles.[Site Index],DotNetRoles.[Provider Name],DotNetUsers.[Provider Name],DotNetProfile.[Provider Name] from tblVirDotNetRolesProvider DotNetRoles, tblVirDotNetUsersProvider DotNetUsers, tblVirDotNetProfileProvider DotNetProfile Group By DotNetRoles.[Server name],DotNetRoles.[Web Site Name], DotNetRoles.[Site Index],DotNetRoles.[Provider Name],DotNetUsers.[Provider Name],DotNetProfile.[Provider Name]"
                     End If

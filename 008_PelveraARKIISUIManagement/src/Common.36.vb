@@ -80,7 +80,10 @@ Partial Public Class Common
                         ' Gen.[B]".
                         tempfield = tempfield.Substring(0, tempfield.LastIndexOf(","))
                         field = field.Substring(0, field.LastIndexOf(","))
-                        _currentQuery = "Select Distinct " & tempfield & " From " & field & " where Gen.[Server name] = " & database.Quotes(_serverName)
+                        For k = 1 To UBound(fieldnames)
+                            compare &= dotnettables(0) & ".[Site Index] = " & dotnettables(k) & ".[Site Index] AND "
+                        Next
+                        _currentQuery = "Select Distinct " & tempfield & " From " & field & " where " & compare & "Gen.[Server name] = " & database.Quotes(_serverName)
                     Else
                         _currentQuery = "Select Distinct G.[Server name],G.[Web Site Name],G.[Site Index], G.[Code Sub Directories],G.[Default Language],Batch.[Batch Compilations], B.[Number of Recompiles], B.[VB DOT NET Strict Compile Option] from tblVirCompilationGeneral G, tblVirCompilationBatch Batch, tblVirCompilationBehaviour B Group By G.[Server name],G.[Web Site Name],G.[Site Index], G.[Code Sub Directories],G.[Default Language],Batch.[Batch Compilations], B.[Number of Recompiles], B.[VB DOT NET Strict Compile Option]"
 
@@ -166,7 +169,10 @@ Partial Public Class Common
                         Next
                         tempfield = tempfield.Substring(0, tempfield.LastIndexOf(","))
                         field = field.Substring(0, field.LastIndexOf(","))
-                        _currentQuery = "Select Distinct " & tempfield & " From " & field & " where DotNetRoles.[Server name] = " & database.Quotes(_serverName)
+                        For k = 1 To UBound(fieldnames)
+                            compare &= dotnetfields(0) & ".[Site Index] = " & dotnetfields(k) & ".[Site Index] AND "
+                        Next
+                        _currentQuery = "Select Distinct " & tempfield & " From " & field & " where " & compare & "DotNetRoles.[Server name] = " & database.Quotes(_serverName)
                     Else
                         _currentQuery = "Select Distinct DotNetRoles.[Server name],DotNetRoles.[Web Site Name], DotNetRoles.[Site Index],DotNetRoles.[Provider Name],DotNetUsers.[Provider Name],DotNetProfile.[Provider Name] from tblVirDotNetRolesProvider DotNetRoles, tblVirDotNetUsersProvider DotNetUsers, tblVirDotNetProfileProvider DotNetProfile Group By DotNetRoles.[Server name],DotNetRoles.[Web Site Name], DotNetRoles.[Site Index],DotNetRoles.[Provider Name],DotNetUsers.[Provider Name],DotNetProfile.[Provider Name]"
                     End If
