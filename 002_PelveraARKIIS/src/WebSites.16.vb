@@ -108,12 +108,12 @@ Partial Public Class WebSites
                             strFilter = record(column).ToString
                             filterName = DB.ParseFilterQuery(Trim(strFilter))
                             ' InStr is 1-based and returns 0 when the text is not found. A
-                            ' condition with no "AND " or "OR " is taken as the first one, and it
+                            ' condition not starting with "AND " or "OR " is taken as the first one, and it
                             ' gets " AND ( " so it opens the group that the trailing ")" closes.
-                            strPosition = InStr(strFilter, "AND ")
-                            If strPosition = 0 Then
-                                strPosition = InStr(strFilter, "OR ")
-                                If strPosition = 0 Then
+                            strPosition = InStr(Trim(strFilter), "AND ")
+                            If strPosition <> 1 Then
+                                strPosition = InStr(Trim(strFilter), "OR ")
+                                If strPosition <> 1 Then
                                     filterName = " AND ( " & filterName
                                 End If
                             End If
@@ -193,6 +193,10 @@ Partial Public Class WebSites
             ' Errors are only logged. The grid may already hold the new query while the status
             ' text still shows the old filter.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Web Sites", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+        Finally
+            If cnn IsNot Nothing Then
+                cnn.Dispose()
+            End If
         End Try
     End Sub
 

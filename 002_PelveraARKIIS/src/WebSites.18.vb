@@ -312,10 +312,10 @@ Partial Public Class WebSites
                             For Each Field In DsFilter.Tables(0).Columns
                                 FilterText = Row(Field).ToString
                                 FilterColumn = objDb.ParseFilterQuery(Trim(FilterText))
-                                FieldCount = InStr(FilterText, "AND ")
-                                If FieldCount = 0 Then
-                                    FieldCount = InStr(FilterText, "OR ")
-                                    If FieldCount = 0 Then
+                                FieldCount = InStr(Trim(FilterText), "AND ")
+                                If FieldCount <> 1 Then
+                                    FieldCount = InStr(Trim(FilterText), "OR ")
+                                    If FieldCount <> 1 Then
                                         FilterColumn = " AND ( " & FilterColumn
                                     End If
                                 End If

@@ -276,11 +276,11 @@ Public Class frmAdvancedFilter
 
                             strFilterQuery = row(column).ToString
                             strCriteria = mydb.ParseFilterQuery(Trim(strFilterQuery))
-                            intPos = InStr(strFilterQuery, "AND ")
+                            intPos = InStr(Trim(strFilterQuery), "AND ")
 
-                            If intPos = 0 Then
-                                intPos = InStr(strFilterQuery, "OR ")
-                                If intPos = 0 Then
+                            If intPos <> 1 Then
+                                intPos = InStr(Trim(strFilterQuery), "OR ")
+                                If intPos <> 1 Then
                                     strCriteria = " AND ( " & strCriteria
 
                                 End If

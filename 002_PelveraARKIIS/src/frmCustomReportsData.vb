@@ -129,7 +129,7 @@ Public Class frmCustomReportsData
             End If
             For Each row As DataRow In rows.Rows
                 condition = db.ParseFilterQuery(Trim(row(0).ToString))
-                If InStr(row(0).ToString, "AND ") = 0 And InStr(row(0).ToString, "OR ") = 0 Then condition = " AND ( " & condition
+                If InStr(Trim(row(0).ToString), "AND ") <> 1 And InStr(Trim(row(0).ToString), "OR ") <> 1 Then condition = " AND ( " & condition
                 conditions = conditions & condition
             Next
             If conditions <> String.Empty Then conditions = " where " & conditions.Trim.Substring(IIf(conditions.Trim.StartsWith("AND"), 3, 2)) & ")"

@@ -1533,15 +1533,13 @@ Public Class frmSchedule
                                 tempQuery = ConditionLIst.Item(valueConditions).ToString
                                 newFilterquery = objDataBase.ParseFilterQuery(Trim(tempQuery))
                                 ' Only the first saved condition is expected to lack a leading
-                                ' connector. A condition whose raw text has neither "AND " nor "OR
-                                ' " anywhere gets " AND ( " put in front of it, and the ")" added
-                                ' after the loop closes that group. The search covers the whole
-                                ' text, not just its start, so a value such as 'BRAND X' already
-                                ' counts as having a connector and gets no prefix.
-                                commonStart = InStr(tempQuery, "AND ")
-                                If commonStart = reportidValue Then
-                                    commonStart = InStr(tempQuery, "OR ")
-                                    If commonStart = reportidValue Then
+                                ' connector. A condition whose text starts with neither "AND " nor
+                                ' "OR " gets " AND ( " put in front of it, and the ")" added after
+                                ' the loop closes that group.
+                                commonStart = InStr(Trim(tempQuery), "AND ")
+                                If commonStart <> 1 Then
+                                    commonStart = InStr(Trim(tempQuery), "OR ")
+                                    If commonStart <> 1 Then
                                         newFilterquery = " AND ( " & newFilterquery
                                     End If
                                 End If
@@ -1681,14 +1679,14 @@ Public Class frmSchedule
                                 tempQuery = ConditionLIst.Item(valueConditions).ToString
                                 newFilterquery = objDataBase.ParseFilterQuery(Trim(tempQuery))
                                 ' Same grouping rule as the virtual directory version: a condition
-                                ' with neither "AND " nor "OR " in its raw text opens " AND ( ",
+                                ' starting with neither "AND " nor "OR " opens " AND ( ",
                                 ' and the ")" appended after the loop closes it. Later conditions
                                 ' must carry their own AND/OR, because nothing is inserted between
                                 ' them.
-                                commonStart = InStr(tempQuery, "AND ")
-                                If commonStart = reportidValue Then
-                                    commonStart = InStr(tempQuery, "OR ")
-                                    If commonStart = reportidValue Then
+                                commonStart = InStr(Trim(tempQuery), "AND ")
+                                If commonStart <> 1 Then
+                                    commonStart = InStr(Trim(tempQuery), "OR ")
+                                    If commonStart <> 1 Then
                                         newFilterquery = " AND ( " & newFilterquery
                                     End If
                                 End If

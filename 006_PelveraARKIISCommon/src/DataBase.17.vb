@@ -416,14 +416,14 @@ Partial Public Class DataBase
                                         For Each Insearchcolumn As Object In objDataSet.Tables(0).Columns
                                             filterstr = condition(Insearchcolumn).ToString
                                             strInputValue = objDataBase.ParseFilterQuery(Trim(filterstr))
-                                            ' A condition that has neither "AND " nor "OR " is
+                                            ' A condition that starts with neither "AND " nor "OR " is
                                             ' taken as the first one. It gets " AND ( ", whose
                                             ' parenthesis is closed by the ")" added when the
                                             ' result query is built.
-                                            startpos = InStr(filterstr, "AND ")
-                                            If startpos = 0 Then
-                                                startpos = InStr(filterstr, "OR ")
-                                                If startpos = 0 Then
+                                            startpos = InStr(Trim(filterstr), "AND ")
+                                            If startpos <> 1 Then
+                                                startpos = InStr(Trim(filterstr), "OR ")
+                                                If startpos <> 1 Then
                                                     strInputValue = " AND ( " & strInputValue
                                                 End If
                                             End If

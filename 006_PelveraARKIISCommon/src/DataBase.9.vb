@@ -505,13 +505,14 @@ End Function
         Try
             strFilterCondition = String.Empty
             intPos = InStr(strFilterValue, "AND ")
-            If intPos Then
+            If intPos = 1 Then
                 strConditionBefore = "AND "
             Else
                 intPos = InStr(strFilterValue, "OR ")
-                If intPos Then
+                If intPos = 1 Then
                     strConditionBefore = "OR "
                 Else
+                    intPos = 0
                     strConditionBefore = ""
                 End If
             End If

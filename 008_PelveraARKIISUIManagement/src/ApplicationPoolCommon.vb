@@ -1078,12 +1078,12 @@ Public Class ApplicationPoolCommon
                         For Each columnValue In advancedFilterConditions.Tables(0).Columns
                             filterConditions = rowValue(columnValue).ToString
                             filterGroup = objDB.ParseFilterQuery(Trim(filterConditions))
-                            filtercnt = InStr(filterConditions, "AND ")
-                            If filtercnt = 0 Then
-                                filtercnt = InStr(filterConditions, "OR ")
-                                If filtercnt = 0 Then
+                            filtercnt = InStr(Trim(filterConditions), "AND ")
+                            If filtercnt <> 1 Then
+                                filtercnt = InStr(Trim(filterConditions), "OR ")
+                                If filtercnt <> 1 Then
                                     ' "AND (" is added only in front of a saved condition whose
-                                    ' raw text contains neither "AND " nor "OR " (case-sensitive).
+                                    ' raw text starts with neither "AND " nor "OR " (case-sensitive).
                                     ' Later conditions are expected to begin with their own
                                     ' connector. A single ")" is appended after the loop, so
                                     ' exactly one stored condition per filter should lack a

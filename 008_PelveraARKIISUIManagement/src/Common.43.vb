@@ -153,11 +153,11 @@ Partial Public Class Common
                             strAdvancedConditionVariable = dr(col).ToString()
                             strAdvancedCond = objDataBase.ParseFilterQuery(Trim(strAdvancedConditionVariable))
                             ' The raw stored text is searched, not the parsed one. A condition
-                            ' with no "AND " or "OR " anywhere gets " AND ( " prepended.
-                            andpos = InStr(strAdvancedConditionVariable, "AND ")
-                            If andpos = 0 Then
-                                andpos = InStr(strAdvancedConditionVariable, "OR ")
-                                If andpos = 0 Then
+                            ' starting with neither "AND " nor "OR " gets " AND ( " prepended.
+                            andpos = InStr(Trim(strAdvancedConditionVariable), "AND ")
+                            If andpos <> 1 Then
+                                andpos = InStr(Trim(strAdvancedConditionVariable), "OR ")
+                                If andpos <> 1 Then
                                     strAdvancedCond = " AND ( " + strAdvancedCond
                                 End If
                             End If
