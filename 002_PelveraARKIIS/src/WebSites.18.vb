@@ -201,7 +201,11 @@ Partial Public Class WebSites
                     If fullStringPosition <> 1 Then
                         conditionQuery = tableName & conditionQuery
                     End If
-                    finalQuery = currentQuery & " AND (" & conditionQuery & ")"
+                    If currentQuery.Contains("where") Then
+                        finalQuery = currentQuery & " AND (" & conditionQuery & ")"
+                    Else
+                        finalQuery = currentQuery & " where (" & conditionQuery & ")"
+                    End If
                 Else
                     objDB.IsAdvancedFilterApplied(reportID, reportType, isAdvancedFilterApplied, filterName)
                     If isAdvancedFilterApplied = True Then
@@ -265,7 +269,7 @@ Partial Public Class WebSites
         Dim FinalQuery As String
         Dim dbPath As String
         Dim FieldName As String
-        Dim DaFilter As OleDbDataAdapter
+        Dim DaFilter As OleDbDataAdapter = Nothing
         Dim Field As Object
         Dim Row As Object
         Dim FieldCount As Integer
@@ -281,7 +285,11 @@ Partial Public Class WebSites
             Else
                 dbPath = Product.GetApplicationStartupPath.TrimEnd("\") & "\SavedFilters.src"
                 SavedFilterCondition = currentQuery
-                SavedFilterCondition = Mid(SavedFilterCondition, InStr(SavedFilterCondition, "where"))
+                If InStr(1, SavedFilterCondition, "where", CompareMethod.Text) > 0 Then
+                    SavedFilterCondition = Mid(SavedFilterCondition, InStr(1, SavedFilterCondition, "where", CompareMethod.Text))
+                Else
+                    SavedFilterCondition = "where 1=1"
+                End If
                 Query = "Select count ([Filter Name]) from tblSavedFilterColumnsList where [Report ID] = " & objDb.Quotes(reportID) & " AND [Report Type] = " & (reportType)
                 If objDb.NumberOfRecords(Query, "SavedFilters.src") = 0 Then Return FinalQuery
                 Query = "Select count ([Field]) from tblSavedFilterColumnsList where [Report ID] = " & objDb.Quotes(reportID) & " AND [Report Type] = " & (reportType) & " AND [Filter Name] = " & objDb.Quotes(advancedFilterName)
@@ -348,6 +356,11 @@ Partial Public Class WebSites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Return String.Empty
         Finally
+            If DaFilter IsNot Nothing Then DaFilter.Dispose()
+            If ConStr IsNot Nothing Then
+                ConStr.Close()
+                ConStr.Dispose()
+            End If
             objDb = Nothing
         End Try
     End Function
@@ -394,8 +407,10 @@ Partial Public Class WebSites
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             _isSavedGroup = False
+            _objCreateFrmFavorites.Dispose()
             _objCreateFrmFavorites = Nothing
         Finally
+            If _objCreateFrmFavorites IsNot Nothing Then _objCreateFrmFavorites.Dispose()
             _objCreateFrmFavorites = Nothing
         End Try
     End Sub
