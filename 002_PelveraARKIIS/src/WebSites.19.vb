@@ -89,6 +89,7 @@ Partial Public Class WebSites
         Catch ex As Exception
             ActiveErrorLogWriter.WriteToLog("Web Sites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            If favoriteGroup IsNot Nothing Then favoriteGroup.Dispose()
             favoriteGroup = Nothing
             _isSavedGroup = False
             db = Nothing
@@ -195,6 +196,7 @@ Partial Public Class WebSites
             ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             _isSavedGroup = False
         Finally
+            favoriteGroup.Dispose()
             favoriteGroup = Nothing
         End Try
     End Sub
@@ -356,6 +358,7 @@ Partial Public Class WebSites
             ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
             dbc = Nothing
+            LockWindowUpdate(IntPtr.Zero)
         End Try
     End Sub
     Private Sub tvwFavorites_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles tvwFavorites.NodeMouseClick
