@@ -139,7 +139,7 @@ Partial Public Class WebSites
             LockWindowUpdate(IntPtr.Zero)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "WebSites_Load", ex.Message)
-            If MainForm.MdiChildren.Length > 1 Then LockWindowUpdate(IntPtr.Zero)
+            LockWindowUpdate(IntPtr.Zero)
             _isFormLoading = True
         Finally
             Cursor.Current = Cursors.Default
@@ -212,6 +212,7 @@ Partial Public Class WebSites
             If Len(serverName) = 0 Then GoTo end_proc
             ' Reading Sites makes the remote configuration be read, so an unreachable server fails
             ' inside this Try rather than later.
+            sm.Dispose()
             sm = ServerManager.OpenRemote(serverName)
             Dim sts As SiteCollection = sm.Sites
             Return True
@@ -225,6 +226,8 @@ Partial Public Class WebSites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
             Return False
+        Finally
+            If sm IsNot Nothing Then sm.Dispose()
         End Try
 end_proc:
         Return False
