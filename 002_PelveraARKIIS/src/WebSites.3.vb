@@ -200,7 +200,7 @@ Partial Public Class WebSites
 
             objCommon.DisplayWebSitesProperties(Me, _serverName, _topSelectedTabName, _bottomSelectedTabName, _webSiteMDBName, strSelTable, DataGrid, CurrentQuery, ResultQuery, TableNameforSelectedField, CurrentDBName, ReportID, RefreshServerName, advancedFilterWhereClause, _BottomTabvisible, "")
 
-            Me.Text = "Web Sites Report" & " - " & "Web Sites Settings" & " - " & "Group Name (" & _groupName & ")"
+            Me.Text = "Web Sites Report" & " - " & "Web Sites Settings" & " - " & "Group Name (" & groupNamereturn & ")"
 
 
         ElseIf (treeviewimagekey1 = "Server" And _webSiteSetting = True) Then
@@ -560,7 +560,6 @@ Partial Public Class WebSites
                     _bottomSelectedTabName = ""
                     bottomTab.SelectedTab.Text = ""
             End Select
-            Me.Text = "Web Sites Report" & " - " & "ASP.NET Settings" & " - " & "Group Name (" & _groupName & ")"
 
             TreeviewImageKey = treeviewimagekey1
 
@@ -572,6 +571,7 @@ Partial Public Class WebSites
                 groupNamereturn = _groupName.Trim
                 bIsExists = True
             End If
+            Me.Text = "Web Sites Report" & " - " & "ASP.NET Settings" & " - " & "Group Name (" & groupNamereturn & ")"
 
             objCommon.GetSelectedProperties(TreeviewImageKey, _webSiteSetting, _dotNetSetting, False, _SelectedWebSiteID, bIsExists, groupNamereturn, True)
 
@@ -790,6 +790,8 @@ Partial Public Class WebSites
         ' If another MDI child became active while the grid loaded, the field list and filter
         ' controls are left alone. They belong to the active report.
         If Not (Ctl.Name = Me.Name) Then
+            LockWindowUpdate(IntPtr.Zero)
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             TopTab.Enabled = True
             Exit Sub
         End If
