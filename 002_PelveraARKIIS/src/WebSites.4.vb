@@ -103,7 +103,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
                 Next
@@ -181,7 +181,7 @@ Partial Public Class WebSites
                         _dataSection = Nothing
                         _eachSite = Nothing
                         _clsdataCollector = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
 
@@ -257,7 +257,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
                 Next
@@ -332,7 +332,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
                 Next
@@ -414,7 +414,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
 
@@ -489,7 +489,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
                 Next
@@ -563,7 +563,7 @@ Partial Public Class WebSites
                         _clsdataCollector = Nothing
                         _dataSection = Nothing
                         _eachSite = Nothing
-                        _sourceServerManagerRemote.Dispose()
+                        If _sourceServerManagerRemote IsNot Nothing Then _sourceServerManagerRemote.Dispose()
                         _sourceServerManagerRemote = Nothing
                     End Try
                 Next

@@ -87,7 +87,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         site = Nothing
                         section = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -155,7 +155,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         section = Nothing
                         site = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -221,7 +221,7 @@ Partial Public Class Common
                         section = Nothing
                         site = Nothing
                         DataCollector = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -286,7 +286,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         section = Nothing
                         site = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -353,7 +353,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         section = Nothing
                         site = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -424,7 +424,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         section = Nothing
                         site = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
@@ -489,7 +489,7 @@ Partial Public Class Common
                         DataCollector = Nothing
                         section = Nothing
                         site = Nothing
-                        mngerloc.Dispose()
+                        If mngerloc IsNot Nothing Then mngerloc.Dispose()
                         mngerloc = Nothing
                     End Try
                 Next
