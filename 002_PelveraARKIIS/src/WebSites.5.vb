@@ -35,7 +35,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -101,7 +101,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -132,7 +132,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -180,7 +180,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -207,7 +207,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -256,7 +256,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -283,7 +283,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -328,7 +328,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -354,7 +354,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -400,7 +400,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -426,7 +426,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -472,7 +472,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next
@@ -498,7 +498,7 @@ Partial Public Class WebSites
         Dim siteCount As Integer
         Dim connectionMDB As Object = Nothing
         Dim count As Integer
-        Dim serverMgr As New ServerManager
+        Dim serverMgr As ServerManager
         Dim sitesCollection As SiteCollection
         Dim currentSite As Site
         Dim strSiteName As String : strSiteName = String.Empty
@@ -544,7 +544,7 @@ Partial Public Class WebSites
                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strSiteName & "'", CInt((count / siteCount * 100)))
                         dcObj = Nothing
                         blockObj = Nothing : currentSite = Nothing
-                        svrMgr.Dispose()
+                        If svrMgr IsNot Nothing Then svrMgr.Dispose()
                         svrMgr = Nothing
                     End Try
                 Next

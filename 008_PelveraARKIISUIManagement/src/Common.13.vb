@@ -396,7 +396,7 @@ Partial Public Class Common
                     objDataCollector = Nothing
                     configSection = Nothing
                     siteobject = Nothing
-                    serverManagerObj.Dispose()
+                    If serverManagerObj IsNot Nothing Then serverManagerObj.Dispose()
                     serverManagerObj = Nothing
                 End Try
             End If
@@ -472,7 +472,7 @@ Partial Public Class Common
                     objDataCollector = Nothing
                     siteobject = Nothing
                     config = Nothing
-                    serverManagerObj.Dispose()
+                    If serverManagerObj IsNot Nothing Then serverManagerObj.Dispose()
                     serverManagerObj = Nothing
                 End Try
             End If
@@ -545,7 +545,7 @@ Partial Public Class Common
                     objDataCollector = Nothing
                     siteobject = Nothing
                     configSection = Nothing
-                    serverManagerObj.Dispose()
+                    If serverManagerObj IsNot Nothing Then serverManagerObj.Dispose()
                     serverManagerObj = Nothing
                 End Try
             End If

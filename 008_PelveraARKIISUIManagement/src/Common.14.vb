@@ -89,7 +89,7 @@ Partial Public Class Common
                     mySection = Nothing
                     currentSite = Nothing
                     SectionInfo = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -161,7 +161,7 @@ Partial Public Class Common
                     mySection = Nothing
                     currentSite = Nothing
                     SectionInfo = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -232,7 +232,7 @@ Partial Public Class Common
                     mySection = Nothing
                     SectionInfo = Nothing
                     currentSite = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -302,7 +302,7 @@ Partial Public Class Common
                     SectionInfo = Nothing
                     currentSite = Nothing
                     mySection = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -373,7 +373,7 @@ Partial Public Class Common
                     mySection = Nothing
                     SectionInfo = Nothing
                     currentSite = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -443,7 +443,7 @@ Partial Public Class Common
                     mySection = Nothing
                     SectionInfo = Nothing
                     currentSite = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If
@@ -518,7 +518,7 @@ Partial Public Class Common
                     mySection = Nothing
                     SectionInfo = Nothing
                     currentSite = Nothing
-                    mySectionSM.Dispose()
+                    If mySectionSM IsNot Nothing Then mySectionSM.Dispose()
                     mySectionSM = Nothing
                 End Try
             End If

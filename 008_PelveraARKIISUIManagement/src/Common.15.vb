@@ -107,7 +107,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -199,7 +199,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -282,7 +282,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -364,7 +364,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -449,7 +449,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -532,7 +532,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If
@@ -614,7 +614,7 @@ Partial Public Class Common
                     dataCollect = Nothing
                     oSection = Nothing
                     inputSite = Nothing
-                    oManager.Dispose()
+                    If oManager IsNot Nothing Then oManager.Dispose()
                     oManager = Nothing
                 End Try
             End If

@@ -101,7 +101,7 @@ Partial Public Class Common
                     siteObj = Nothing
                     ' This is disposed in Finally, so the second remote connection is released
                     ' whether or not the section was read.
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
                 End Try
             End If
@@ -181,7 +181,7 @@ Partial Public Class Common
                     Ds = Nothing
                     X2 = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
                 End Try
             End If
@@ -254,7 +254,7 @@ Partial Public Class Common
                     ds = Nothing
                     x2 = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
                 End Try
             End If
@@ -329,7 +329,7 @@ Partial Public Class Common
                     x2 = Nothing
                     mackch = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
 
                 End Try
@@ -404,7 +404,7 @@ Partial Public Class Common
                     ds = Nothing
                     x2 = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
 
                 End Try
@@ -485,7 +485,7 @@ Partial Public Class Common
                     ds = Nothing
                     x2 = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
                 End Try
             End If
@@ -561,7 +561,7 @@ Partial Public Class Common
                     ds = Nothing
                     x2 = Nothing
                     siteObj = Nothing
-                    Sman.Dispose()
+                    If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
 
                 End Try

@@ -117,7 +117,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -213,7 +213,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -308,7 +308,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -402,7 +402,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -494,7 +494,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -586,7 +586,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 
@@ -679,7 +679,7 @@ Partial Public Class Common
                         sSection = Nothing
 
                         eachSite = Nothing
-                        tempManager.Dispose()
+                        If tempManager IsNot Nothing Then tempManager.Dispose()
                         tempManager = Nothing
                     End Try
 

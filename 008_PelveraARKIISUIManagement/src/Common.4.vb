@@ -102,7 +102,7 @@ Partial Public Class Common
                         applicationSettings = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 
@@ -178,7 +178,7 @@ Partial Public Class Common
                         connectionStrings = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 
@@ -253,7 +253,7 @@ Partial Public Class Common
                         machineKey = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 
@@ -328,7 +328,7 @@ Partial Public Class Common
                         pages = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 
@@ -408,7 +408,7 @@ Partial Public Class Common
                         provider = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 
@@ -483,7 +483,7 @@ Partial Public Class Common
                         sessionState = Nothing
                         appSettConfSection = Nothing
                         oSite = Nothing
-                        siteSerMgr.Dispose()
+                        If siteSerMgr IsNot Nothing Then siteSerMgr.Dispose()
                         siteSerMgr = Nothing
                     End Try
 

@@ -339,7 +339,7 @@ Partial Public Class Common
                         objdataCollector = Nothing
                         aspSection = Nothing
                         s = Nothing
-                        serverManagerASP.Dispose()
+                        If serverManagerASP IsNot Nothing Then serverManagerASP.Dispose()
                         serverManagerASP = Nothing
                     End Try
                 Next
@@ -418,7 +418,7 @@ Partial Public Class Common
                         objdataCollector = Nothing
                         s = Nothing
                         aspSection = Nothing
-                        serverManageAuthentication.Dispose()
+                        If serverManageAuthentication IsNot Nothing Then serverManageAuthentication.Dispose()
                         serverManageAuthentication = Nothing
                     End Try
                 Next
@@ -490,7 +490,7 @@ Partial Public Class Common
                         objdataCollector = Nothing
                         s = Nothing
                         cgiSection = Nothing
-                        serverManagerCGI.Dispose()
+                        If serverManagerCGI IsNot Nothing Then serverManagerCGI.Dispose()
                         serverManagerCGI = Nothing
                     End Try
                 Next
@@ -565,7 +565,7 @@ Partial Public Class Common
                         objdataCollector = Nothing
                         s = Nothing
                         compressionSection = Nothing
-                        serverManagerCompression.Dispose()
+                        If serverManagerCompression IsNot Nothing Then serverManagerCompression.Dispose()
                         serverManagerCompression = Nothing
                     End Try
                 Next
