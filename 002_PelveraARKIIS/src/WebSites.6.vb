@@ -87,7 +87,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                         datObj = Nothing
                         objConnectionStringsInfo = Nothing
                         objSite = Nothing
-                        objServerManager1.Dispose()
+                        If objServerManager1 IsNot Nothing Then objServerManager1.Dispose()
                         objServerManager1 = Nothing
                     End Try
                 Next
@@ -155,7 +155,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                         datObj = Nothing
                         objMachineKeyInfo = Nothing
                         objSite = Nothing
-                        objServerManager1.Dispose()
+                        If objServerManager1 IsNot Nothing Then objServerManager1.Dispose()
                         objServerManager1 = Nothing
                     End Try
                 Next
@@ -222,7 +222,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                         datObj = Nothing
                         objPagesInfo = Nothing
                         objSite = Nothing
-                        objServerManager1.Dispose()
+                        If objServerManager1 IsNot Nothing Then objServerManager1.Dispose()
                         objServerManager1 = Nothing
                     End Try
                 Next
@@ -291,7 +291,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                         datObj = Nothing
                         objProviderInfo = Nothing
                         objSite = Nothing
-                        objServerManager1.Dispose()
+                        If objServerManager1 IsNot Nothing Then objServerManager1.Dispose()
                         objServerManager1 = Nothing
                     End Try
                 Next
@@ -358,7 +358,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                         datObj = Nothing
                         objSessionStateInfo = Nothing
                         objSite = Nothing
-                        objServerManager1.Dispose()
+                        If objServerManager1 IsNot Nothing Then objServerManager1.Dispose()
                         objServerManager1 = Nothing
                     End Try
                 Next
@@ -412,6 +412,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
 
                             For Each objApplication As Microsoft.Web.Administration.Application In .Applications
                                 iCount = objApplication.VirtualDirectories.Count - 1
+                                currentCount = 1
                                 For Each objVirDir As VirtualDirectory In objApplication.VirtualDirectories
 
                                     virDirName = objVirDir.Path
@@ -421,13 +422,13 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                                         ' Keeps the text after the last "/". For example,
                                         ' "/img/icons" becomes "icons".
                                         virDirName = Mid(virDirName, InStrRev(virDirName, "/") + 1)
-                                        ' Builds the configuration path from the site name
+                                        ' Builds the directory's path from the site name
                                         ' followed by the directory path. For example, site "Shop"
-                                        ' and path "/img" give "Shop/img", which
-                                        ' GetWebConfiguration takes.
+                                        ' and path "/img" give "Shop/img". GetWebConfiguration
+                                        ' takes the application path between them.
                                         virDirPropPath = .Name & objVirDir.Path
 
-                                        objConfiguration = objServerManager.GetWebConfiguration(virDirPropPath)
+                                        objConfiguration = objServerManager.GetWebConfiguration(.Name & objApplication.Path.TrimEnd("/"c) & objVirDir.Path)
                                         objVirInfo = objConfiguration.GetSection("system.web/compilation")
                                         ' Virtual directory form of the call: True, followed by
                                         ' the configuration path and the short directory name.
@@ -445,6 +446,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            objDatabase.CloseConnection(objsDataAdapter)
                                             Exit Sub
                                         End If
                                     End If
@@ -453,6 +455,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(objsDataAdapter)
                                         Exit Sub
                                     End If
                                 End If
@@ -475,6 +478,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
         Finally
             objConfiguration = Nothing
             objVirInfo = Nothing
+            objServerManager.Dispose()
             objServerManager = Nothing
             objDatabase = Nothing
         End Try
@@ -510,6 +514,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
                 ' DataAdapter.Update. Each call inserts a new row, so calling twice with the same
                 ' values stores the row twice.
                 tempVirDiradapter.InsertCommand.ExecuteNonQuery()
+                blnVirDir = True
 
 
             End If
