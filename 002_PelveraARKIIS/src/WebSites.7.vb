@@ -35,7 +35,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirGlobalizationData(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim webConfig As Configuration = Nothing
         Dim wsDataCollector As ConfigurationSection = Nothing
         Dim wsCount As Integer
@@ -83,6 +83,7 @@ Partial Public Class WebSites
                             ' 2 * 100 = 50 and 2 / 2 * 100 = 100. VB "/" divides as Double, so
                             ' nothing is truncated.
                             numOfApplications = (app.VirtualDirectories.Count - 1)
+                            count = 1
 
                             For Each virDir In app.VirtualDirectories
                                 Dim Path As String = virDir.Path
@@ -99,12 +100,13 @@ Partial Public Class WebSites
                                     ' returns 0 and Mid from 1 keeps the whole string.
                                     Path = Mid(Path, InStrRev(Path, "/") + 1)
                                     ' The site name followed by the virtual directory path is
-                                    ' passed both to GetWebConfiguration and to the collector
-                                    ' as the directory's identity, e.g. "Default Web Site" +
-                                    ' "/images".
+                                    ' passed to the collector as the directory's identity, e.g.
+                                    ' "Default Web Site" + "/images". The configuration is read
+                                    ' with the application path (empty for the root application)
+                                    ' between them, as the directory's path is relative to it.
                                     Dim pathForDirectory As String = webSite.Name + virDir.Path
 
-                                    webConfig = objServerManager.GetWebConfiguration(pathForDirectory)
+                                    webConfig = objServerManager.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                     wsDataCollector = webConfig.GetSection("system.web/globalization")
                                     ' objDataCollector is declared As Object, so the
@@ -130,6 +132,7 @@ Partial Public Class WebSites
                                         ' methods only ever set it to True, so it stays True
                                         ' until cleared elsewhere.
                                         IscancelVirCollection = True
+                                        objDB.CloseConnection(oConnection)
                                         Return
                                     End If
                                 End If
@@ -141,6 +144,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    objDB.CloseConnection(oConnection)
                                     Return
                                 End If
                             End If
@@ -170,6 +174,7 @@ Partial Public Class WebSites
             wsDataCollector = Nothing
 
             'The ServerManager class creates ApplicationHostWritableAdminManager class that holds a lock on configuration files. Since we no longer need a lock, set this object to null.
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDB = Nothing
 
@@ -221,6 +226,7 @@ Partial Public Class WebSites
                         For Each app In webSite.Applications
 
                             numOfApplications = (app.VirtualDirectories.Count - 1)
+                            count = 1
 
                             For Each virDir In app.VirtualDirectories
                                 Dim Path As String = virDir.Path
@@ -231,7 +237,7 @@ Partial Public Class WebSites
                                     Path = Mid(Path, InStrRev(Path, "/") + 1)
                                     Dim pathForDirectory As String = webSite.Name + virDir.Path
 
-                                    webConfig = objServerManager.GetWebConfiguration(pathForDirectory)
+                                    webConfig = objServerManager.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                     ' The section name and the collector method must match.
                                     ' The section is read per directory, so inherited values
@@ -249,6 +255,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDB.CloseConnection(oConnection)
                                         Return
                                     End If
                                 End If
@@ -258,6 +265,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    objDB.CloseConnection(oConnection)
                                     Return
                                 End If
                             End If
@@ -330,6 +338,7 @@ Partial Public Class WebSites
                         For Each app In webSite.Applications
 
                             numOfApplications = (app.VirtualDirectories.Count - 1)
+                            count = 1
 
                             For Each virDir In app.VirtualDirectories
                                 Dim Path As String = virDir.Path
@@ -340,7 +349,7 @@ Partial Public Class WebSites
                                     Path = Mid(Path, InStrRev(Path, "/") + 1)
                                     Dim pathForDirectory As String = webSite.Name + virDir.Path
 
-                                    webConfig = objServerManager.GetWebConfiguration(pathForDirectory)
+                                    webConfig = objServerManager.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                     wsDataCollector = webConfig.GetSection("system.web/trust")
                                     objDataCollector = New dataCollector(wsDataCollector, _serverName, webSiteName, webSiteID, True, pathForDirectory, Path, True, False, False, False)
@@ -355,6 +364,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDB.CloseConnection(oConnection)
                                         Return
                                     End If
                                 End If
@@ -365,6 +375,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    objDB.CloseConnection(oConnection)
                                     Return
                                 End If
                             End If
@@ -438,6 +449,7 @@ Partial Public Class WebSites
                         For Each app In webSite.Applications
 
                             numOfApplications = (app.VirtualDirectories.Count - 1)
+                            count = 1
 
                             For Each virDir In app.VirtualDirectories
                                 Dim Path As String = virDir.Path
@@ -448,7 +460,7 @@ Partial Public Class WebSites
                                     Path = Mid(Path, InStrRev(Path, "/") + 1)
                                     Dim pathForDirectory As String = webSite.Name + virDir.Path
 
-                                    webConfig = objServerManager.GetWebConfiguration(pathForDirectory)
+                                    webConfig = objServerManager.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                     ' Unlike the system.web sections, appSettings has no group
                                     ' prefix in its section path.
@@ -465,6 +477,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDB.CloseConnection(oConnection)
                                         Return
                                     End If
                                 End If
@@ -475,6 +488,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    objDB.CloseConnection(oConnection)
                                     Return
                                 End If
                             End If
@@ -549,6 +563,7 @@ Partial Public Class WebSites
                         For Each app In webSite.Applications
 
                             numOfApplications = (app.VirtualDirectories.Count - 1)
+                            count = 1
 
                             For Each virDir In app.VirtualDirectories
                                 Dim Path As String = virDir.Path
@@ -559,7 +574,7 @@ Partial Public Class WebSites
                                     Path = Mid(Path, InStrRev(Path, "/") + 1)
                                     Dim pathForDirectory As String = webSite.Name + virDir.Path
 
-                                    webConfig = objServerManager.GetWebConfiguration(pathForDirectory)
+                                    webConfig = objServerManager.GetWebConfiguration(webSite.Name + app.Path.TrimEnd("/"c) + virDir.Path)
 
                                     ' Unlike the system.web sections, connectionStrings has no
                                     ' group prefix in its section path.
@@ -576,6 +591,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDB.CloseConnection(oConnection)
                                         Return
                                     End If
                                 End If
@@ -586,6 +602,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    objDB.CloseConnection(oConnection)
                                     Return
                                 End If
                             End If
