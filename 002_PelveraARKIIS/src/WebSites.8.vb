@@ -34,6 +34,7 @@ Partial Public Class WebSites
         ' Replaces the ServerManager created above, so all sites and configuration come from
         ' the server named by _serverName. OpenRemote runs outside the Try, so a failed
         ' connection is not logged here and propagates to the caller.
+        _sm.Dispose()
         _sm = ServerManager.OpenRemote(_serverName)
         DB = New DataBase()
         Try
@@ -64,11 +65,11 @@ Partial Public Class WebSites
                                     ' from 9 gives "icons".
                                     virDirName = Mid(virDirName, InStrRev(virDirName, "/") + 1)
                                     ' Site name followed by the directory path, e.g. "MySite"
-                                    ' and "/images" give "MySite/images". This is the location
-                                    ' handed to GetWebConfiguration and stored by the
-                                    ' collector.
+                                    ' and "/images" give "MySite/images", stored by the
+                                    ' collector. GetWebConfiguration gets the application path
+                                    ' between them, as the directory's path is relative to it.
                                     Dim current_Path As String = current_Site.Name + current_VirtualDirectory.Path
-                                    config = _sm.GetWebConfiguration(current_Path)
+                                    config = _sm.GetWebConfiguration(current_Site.Name + applications.Path.TrimEnd("/"c) + current_VirtualDirectory.Path)
                                     Dim dataColObj As Object = Nothing
                                     ' Declared as Object, so calls on it are late bound. A
                                     ' misspelled member name fails only at run time, inside
@@ -92,16 +93,19 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        DB.CloseConnection(mymdb)
                                         Exit Sub
                                     End If
                                 End If
                             Next
+                            index = 1
                             ' Repeats the check between applications, since an application
                             ' with no directories never reaches the inner check.
                             If processStatusUpdater.IsCancelRequested Then
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    DB.CloseConnection(mymdb)
                                     Exit Sub
                                 End If
                             End If
@@ -120,6 +124,7 @@ Partial Public Class WebSites
             DB.CloseConnection(mymdb)
         Finally
             config = Nothing
+            _sm.Dispose()
             _sm = Nothing
             DB = Nothing
         End Try
@@ -163,7 +168,7 @@ Partial Public Class WebSites
                                 If Not (virDirName = "/") Then
                                     virDirName = Mid(virDirName, InStrRev(virDirName, "/") + 1)
                                     Dim current_Path As String = current_Site.Name + current_VirtualDirectory.Path
-                                    config = _sm.GetWebConfiguration(current_Path)
+                                    config = _sm.GetWebConfiguration(current_Site.Name + applications.Path.TrimEnd("/"c) + current_VirtualDirectory.Path)
                                     ' The collector receives only this section, not the whole
                                     ' configuration.
                                     exeSection = config.GetSection("system.web/sessionState")
@@ -178,14 +183,17 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        DB.CloseConnection(mymdb)
                                         Exit Sub
                                     End If
                                 End If
                             Next
+                            index = 1
                             If processStatusUpdater.IsCancelRequested Then
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    DB.CloseConnection(mymdb)
                                     Exit Sub
                                 End If
                             End If
@@ -239,12 +247,13 @@ Partial Public Class WebSites
                     If DB.OpenConnection(mymdb, _mdbPath) = True Then
                         For Each applications As Microsoft.Web.Administration.Application In current_Site.Applications
                             VirDirCount = applications.VirtualDirectories.Count - 1
+                            index = 1
                             For Each current_VirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In applications.VirtualDirectories
                                 Dim virDirName As String = current_VirtualDirectory.Path
                                 If Not (virDirName = "/") Then
                                     virDirName = Mid(virDirName, InStrRev(virDirName, "/") + 1)
                                     Dim current_Path As String = current_Site.Name + current_VirtualDirectory.Path
-                                    config = _sm.GetWebConfiguration(current_Path)
+                                    config = _sm.GetWebConfiguration(current_Site.Name + applications.Path.TrimEnd("/"c) + current_VirtualDirectory.Path)
                                     ' The collector receives only this section, not the whole
                                     ' configuration.
                                     exeSection = config.GetSection("system.web/pages")
@@ -259,6 +268,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        DB.CloseConnection(mymdb)
                                         Exit Sub
                                     End If
                                 End If
@@ -267,6 +277,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    DB.CloseConnection(mymdb)
                                     Exit Sub
                                 End If
                             End If
@@ -319,12 +330,13 @@ Partial Public Class WebSites
                     If DB.OpenConnection(mymdb, _mdbPath) = True Then
                         For Each applications As Microsoft.Web.Administration.Application In current_Site.Applications
                             VirDirCount = applications.VirtualDirectories.Count - 1
+                            index = 1
                             For Each current_VirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In applications.VirtualDirectories
                                 Dim virDirName As String = current_VirtualDirectory.Path
                                 If Not (virDirName = "/") Then
                                     virDirName = Mid(virDirName, InStrRev(virDirName, "/") + 1)
                                     Dim current_Path As String = current_Site.Name + current_VirtualDirectory.Path
-                                    config = _sm.GetWebConfiguration(current_Path)
+                                    config = _sm.GetWebConfiguration(current_Site.Name + applications.Path.TrimEnd("/"c) + current_VirtualDirectory.Path)
                                     ' The collector receives only this section, not the whole
                                     ' configuration.
                                     exeSection = config.GetSection("system.web/machineKey")
@@ -339,6 +351,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        DB.CloseConnection(mymdb)
                                         Exit Sub
                                     End If
                                 End If
@@ -347,6 +360,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    DB.CloseConnection(mymdb)
                                     Exit Sub
                                 End If
                             End If
@@ -398,6 +412,7 @@ Partial Public Class WebSites
                     If DB.OpenConnection(mymdb, _mdbPath) = True Then
                         For Each applications As Microsoft.Web.Administration.Application In current_Site.Applications
                             VirDirCount = applications.VirtualDirectories.Count - 1
+                            index = 1
                             For Each current_VirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In applications.VirtualDirectories
                                 Dim virDirName As String = current_VirtualDirectory.Path
                                 If Not (virDirName = "/") Then
@@ -416,6 +431,7 @@ Partial Public Class WebSites
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        DB.CloseConnection(mymdb)
                                         Exit Sub
                                     End If
                                 End If
@@ -424,6 +440,7 @@ Partial Public Class WebSites
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    DB.CloseConnection(mymdb)
                                     Exit Sub
                                 End If
                             End If
