@@ -69,6 +69,35 @@ Public Class AnalyzerTests
     End Sub
 
     <Fact>
+    Public Sub ASecondCallWithoutAReportReturnsNoEarlierResult()
+        Dim folder As String = Prepare("CUSTOM")
+        Dim analyzer As New UI_Management.ARKAnalyzer(Nothing)
+        Dim first As DataSet = Nothing
+        analyzer.CompareReportsOnly("WebSites", Path.Combine(folder, "Reference", "WebSites.csv"),
+            Path.Combine(folder, "Compared", "WebSites.csv"), "CUSTOM", "Server", True, False, False, first, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, AppFolder)
+        Assert.NotNull(first)
+
+        Dim second As DataSet = Nothing
+        analyzer.CompareReportsOnly(Nothing, Nothing, Nothing, "CUSTOM", "Server", True, False, False, second, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, AppFolder)
+
+        Assert.Null(second)
+    End Sub
+
+    <Fact>
+    Public Sub AComparedKeyListedTwiceKeepsBothComparedValues()
+        Dim folder As String = Prepare("CUSTOM")
+        File.WriteAllLines(Path.Combine(folder, "Compared", "WebSites.csv"), {"Web Sites,WEB02,12/14/2026", "Site Name,Port,Physical Path",
+            "Default Web Site,80,C:\inetpub\wwwroot", "Intranet,8081,C:\sites\intranet", "Intranet,8082,C:\sites\intranet", "Blog,80,C:\sites\blog"})
+        Dim result As DataSet = Nothing
+        Call New UI_Management.ARKAnalyzer(Nothing).CompareReportsOnly("WebSites", Path.Combine(folder, "Reference", "WebSites.csv"),
+            Path.Combine(folder, "Compared", "WebSites.csv"), "CUSTOM", "Server", True, False, False, result, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, AppFolder)
+
+        Dim vertical = result.Tables("ModifiedVertical").Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v))))
+        Assert.Contains("Port|8080|8081", vertical)
+        Assert.Contains("Port||8082", vertical)
+    End Sub
+
+    <Fact>
     Public Sub DirectComparisonShowsTheModifiedValuesInTheAnalyzerWindowAndKeepsTheResult()
         Dim folder As String = Prepare("CUSTOM")
         Dim window = CompareDirectly(folder, "CUSTOM")
