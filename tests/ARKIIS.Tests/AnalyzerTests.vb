@@ -119,6 +119,42 @@ Public Class AnalyzerTests
         Assert.Equal({"Intranet|8080|C:\sites\intranet", "Intranet|8081|C:\sites\intranet"}, Rows(window.dgReportData))
     End Sub
 
+    ''' <summary>
+    ''' Export of a custom comparison writes its HTML file under the name given in the export
+    ''' dialog (issue 23).
+    ''' </summary>
+    <Fact>
+    Public Sub CustomComparisonIsExportedUnderTheNameGivenInTheDialog()
+        Dim folder As String = Prepare("CUSTOM")
+        Dim window = CompareDirectly(folder, "CUSTOM")
+        Dim export As String = Path.Combine(folder, "Export")
+        Directory.CreateDirectory(export)
+        ' Fills in the export dialog, and closes the message that tells of the export.
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each open As Form In Application.OpenForms.OfType(Of Form)().ToList()
+                                        Dim view = TryCast(open, UI_Management.CustomView)
+                                        If view IsNot Nothing AndAlso view.Visible Then
+                                            view.txtexportpath.Text = export
+                                            view.txtfilename.Text = "Sites"
+                                            view.chkTimestampedexport.Checked = False
+                                            view.cmdOk.PerformClick()
+                                        ElseIf open.GetType().Name = "MessageBoxForm" Then
+                                            open.Close()
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            window.Export.PerformClick()
+        Finally
+            answer.Dispose()
+        End Try
+
+        Assert.Equal({"Sites.html"}, Directory.GetFiles(export).Select(Function(f) Path.GetFileName(f)))
+        Assert.Contains("<b>Report Name:&nbsp</b>WebSites", File.ReadAllText(Path.Combine(export, "Sites.html")))
+    End Sub
+
     <Fact>
     Public Sub ClearingTheHistoryKeepsTheLast50RunsAndTheirResults()
         Prepare("ARKIIS")
