@@ -354,6 +354,23 @@ Public Class ReportWindowTests
         Assert.Contains("ShopPool|3000", Rows(pools, "Application Pool Name", "Queue Length"))
     End Sub
 
+    ' A virtual directory's path is relative to its application: the settings of a directory of
+    ' a nested application are those at "site/application/directory", when collected and when
+    ' refreshed, and the row keeps the directory's path.
+    <Fact>
+    Public Sub DirectoryOfANestedApplicationTakesTheApplicationsSettings()
+        Dim config As String = Path.Combine(iisRoot, "WEB01", "applicationHost.config")
+        File.WriteAllText(config, File.ReadAllText(config).Replace("physicalPath=""C:\inetpub\shop"" />", "physicalPath=""C:\inetpub\shop"" /><virtualDirectory path=""/media"" physicalPath=""C:\inetpub\media"" />"))
+        Click(Menu("WebSitesSettingsToolStripMenuItem"))
+        Dim sites As Form = Report()
+        SelectNode(Part(sites, "websiteTree"), "WEB01|Default Web Site|Virtual Directories|media")
+        Tab(sites, "TopTab", "Error Page")
+        Tab(sites, "bottomTab", "General")
+        Assert.Equal({"Default Web Site/media|media|Replace"}, Rows(sites, "Directory Path", "Directory Name", "Existing Response"))
+        Click(Part(sites, "RefreshIcon"))
+        Assert.Equal({"Default Web Site/media|media|Replace"}, Rows(sites, "Directory Path", "Directory Name", "Existing Response"))
+    End Sub
+
     ' A click on a web site of the favourite groups dialog checks or unchecks it.
     Private Shared Sub CheckSite(ByVal dialog As Form, ByVal server As String, ByVal site As String)
         Dim tree As TreeView = Part(dialog, "tvwFavorites")
