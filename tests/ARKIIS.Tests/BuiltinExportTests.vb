@@ -157,6 +157,20 @@ Public Class BuiltinExportTests
     End Sub
 
     ''' <summary>
+    ''' M4: each of the three Built-in Reports commands opens its report window and leaves no hidden
+    ''' Built-in Reports window behind in the main window (issue 23).
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinReportsCommandsLeaveNoHiddenWindowBehind()
+        For Each command As Object In {main.BuiltinReports, main.BuiltinReportsmenuitem, main.BuiltInReportsToolStripMenuItem}
+            AnswerBuiltinReport("Application Pools Reports\CPU", "WEB02")
+            Click(command)
+        Next
+        Assert.Equal(3, main.MdiChildren.OfType(Of frmBuiltinReportsData)().Count())
+        Assert.Empty(main.MdiChildren.OfType(Of frmBuiltinReport)())
+    End Sub
+
+    ''' <summary>
     ''' M8: Export on a Web Sites, an Application Pools and a built-in report window writes the rows
     ''' through the report viewer, in the format picked, into the export folder or its
     ''' time-stamped sub-folder; Cancel writes nothing. Print Preview shows the viewer, whose Print

@@ -260,4 +260,29 @@ Public Class PowerExportTests
         Assert.Equal(0, db.NumberOfRecords("select count(*) from tblWebsitesStandardPowerReports", "IISGlobalDatabase.mdb"))
     End Sub
 
+    ''' <summary>
+    ''' M13: Scheduled Tasks opens on a task saved as the wizard saves it when a later task of the
+    ''' task runner has no row in tblSchedule; that task is removed from the scheduler (issue 23).
+    ''' </summary>
+    <Fact>
+    Public Sub ScheduledTasksOpenWhenALaterTaskHasNoRow()
+        Dim scheduler As New VSSSCHEDULEMGR.JobScheduler()
+        For Each name As String In {"Nightly", "Weekly"}
+            scheduler.Addtask(name)
+            scheduler.EditTask(name).ApplicationName = Product.GetApplicationProgramFilePath() & "\ARKIISTaskRunner.exe"
+            scheduler.EditTask(name).Parameters = """" & name & """ ""1"""
+        Next
+        scheduler.SaveTask()
+        db.DeleteRecord("INSERT INTO tblSchedule ([Task Name],[Server Name],[Report Type],[Report Name],[Export Format],[Export Directory],[Printer],[Filter],[Filter Name],[Export],[Print],[Time-stamp],[Created Date],[Last Modified Date]) " &
+            "VALUES ('Nightly','WEB01','Web Sites Standard Reports','Web Sites Reports-Web Site Settings-General','CSV','" & exportFolder & "','',False,'Not Applied',True,False,False,'','')", "IISGlobalDatabase.mdb")
+
+        Dim main As MainForm = MainWindow()
+        AddHandler main.Load, Sub() GetType(Form).GetField("shown_raised", Flags).SetValue(main, True)
+        main.Show()
+        Assert.Empty(Driving(Sub() main.mnutaskManager.PerformClick()))
+        Dim tasks As frmScheduledTask = main.MdiChildren.OfType(Of frmScheduledTask)().Single()
+        Assert.Equal({"Nightly"}, tasks.tvwTasks.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        Assert.Equal({"Nightly.job"}, CType(New VSSSCHEDULEMGR.JobScheduler().GetTasks(Nothing), String()))
+    End Sub
+
 End Class
