@@ -288,6 +288,22 @@ Public Class ReportWindowTests
         Assert.Equal({"ShopPool|2000", "IntranetPool|1000"}, Rows(pools, "Application Pool Name", "Queue Length"))
     End Sub
 
+    ' A saved filter whose first condition's value holds an upper-case AND opens its group like any other.
+    <Fact>
+    Public Sub SavedFilterWithAndInItsFirstValueIsApplied()
+        Click(Menu("WebSitesSettingsToolStripMenuItem"))
+        Dim sites As Form = Report()
+        Click(Part(sites, "cmdCreateNewFilter"), FilterSteps("Not R and D", {"Server name", "Web Site Name", "Site Index", "TCP Port"}, ("Web Site Name", "<>", "R AND D")))
+        Assert.Equal(5, Rows(sites, "Web Site Name").Count)
+        Assert.Equal(4, DirectCast(Part(sites, "DataGrid"), DataGridView).Columns.Count)
+        Part(sites, "cboAdvancedFilters").Text = "---No Filter---"
+        Click(Part(sites, "cmdGoAdvancedfilter"))
+        Part(sites, "cboAdvancedFilters").Text = "Not R and D"
+        Click(Part(sites, "cmdGoAdvancedfilter"))
+        Assert.Equal(4, DirectCast(Part(sites, "DataGrid"), DataGridView).Columns.Count)
+        Assert.Equal("Filter: Not R and D (Advanced Filter)", Part(sites, "mnuFilterStatus").Text)
+    End Sub
+
     <Fact>
     Public Sub FilterDialogRewritesTheReportsFilterTable()
         Click(Menu("WebSitesSettingsToolStripMenuItem"))
