@@ -11,7 +11,7 @@ Partial Public Class ARKAnalyzer
 
 #Region "Filter"
     Private Sub filter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filter.Click
-        Dim objAnalyzer As AnalyzerWindowfrm = System.Linq.Enumerable.FirstOrDefault(System.Linq.Enumerable.OfType(Of AnalyzerWindowfrm)(System.Windows.Forms.Application.OpenForms))
+        Dim objAnalyzer As AnalyzerWindowfrm = System.Windows.Forms.Application.OpenForms.OfType(Of AnalyzerWindowfrm)().FirstOrDefault()
         Dim objfilterclass As Filter = New Filter()
         Dim dtbeforeFilter As DataTable = New DataTable()
         Try

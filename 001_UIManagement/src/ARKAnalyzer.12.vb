@@ -27,7 +27,7 @@ Partial Public Class ARKAnalyzer
         Dim filDR As System.Data.DataRow()
         Dim modifiedfilDR As System.Data.DataRow()
         Dim deletedfilDR As System.Data.DataRow()
-        Dim activeAnalyzerForm As AnalyzerWindowfrm = System.Linq.Enumerable.FirstOrDefault(System.Linq.Enumerable.OfType(Of AnalyzerWindowfrm)(System.Windows.Forms.Application.OpenForms))
+        Dim activeAnalyzerForm As AnalyzerWindowfrm = System.Windows.Forms.Application.OpenForms.OfType(Of AnalyzerWindowfrm)().FirstOrDefault()
 
         Dim str As Object = Nothing
         Try

@@ -94,13 +94,8 @@ Partial Public Class SavedFilter
             ' The error is logged and not rethrown, so the caller cannot tell whether the save
             ' happened.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod().Name, Err.Description)
-            objRecordset = Nothing
-            If Not objConnection Is Nothing Then
-                If objConnection.State Then
-                    objConnection.Close()
-                End If
-                objConnection = Nothing
-            End If
+            CloseRecordset(objRecordset)
+            CloseConnection(objConnection)
         End Try
     End Sub
 
