@@ -219,7 +219,7 @@ Partial Public Class frmPowerExport
         ' added under Nodes(_Servername). Each site node keeps its id as a string in Tag.
         Dim localTreeViewSite As New TreeNode
         Dim localTreeViewSiteImage As TreeNode
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim site As Site = Nothing
         Dim myDatabase = New DataBase
         Dim iCount As Int32
@@ -257,6 +257,7 @@ Partial Public Class frmPowerExport
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End Try
         Finally
+            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
             localTreeViewSiteImage = Nothing
             localTreeViewSite = Nothing
@@ -270,7 +271,7 @@ Partial Public Class frmPowerExport
     ''' back.
     ''' </summary>
     Private Sub EnumVirtualDirectory(ByVal selectedNode As TreeNode, ByVal selectedIndex As Int32)
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim application As Microsoft.Web.Administration.Application = Nothing
         Dim virtualDirectory As VirtualDirectory = Nothing
         Dim iCount As Int32
@@ -315,10 +316,12 @@ Partial Public Class frmPowerExport
             Next
         Catch ex As Exception
             Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", "EnumVirtualDirectory", ex.Message)
+            RemoveCachedSiteRows("tblVirDirInfo", CType(selectedIndex, String), _applicationPath & "\" & _webSiteVirDirMDBName)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Finally
             application = Nothing
             virtualDirectory = Nothing
+            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End Try
@@ -329,7 +332,7 @@ Partial Public Class frmPowerExport
     ''' </summary>
     Private Sub EnumApplications(ByVal selectedNode As TreeNode, ByVal selectedIndex As Int32)
         Dim iCount As Int32
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim application As Microsoft.Web.Administration.Application = Nothing
         Dim webSiteVirDirInfoMDB As String
         Try
@@ -358,9 +361,31 @@ Partial Public Class frmPowerExport
             Next
         Catch ex As Exception
             Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "EnumApplications", ex.Message)
+            RemoveCachedSiteRows("tblApplicationInfo", CType(selectedIndex, String), _applicationPath & "\" & _webSiteVirDirMDBName)
+            MsgBox("Unable to read the applications of " & selectedNode.Text, MsgBoxStyle.Information)
         Finally
             application = Nothing
+            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
+        End Try
+    End Sub
+    Private Sub RemoveCachedSiteRows(ByVal tableName As String, ByVal siteIndex As String, ByVal mdbPath As String)
+        Dim myConnection As OleDbConnection = Nothing
+        Dim myDatabase As New DataBase
+        Try
+            If myDatabase.OpenConnection(myConnection, mdbPath) Then
+                Using myCommand As New OleDbCommand("DELETE FROM [" & tableName & "] WHERE [Server Name] = ? AND [Site Index] = ?", myConnection)
+                    myCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024).Value = _Servername
+                    myCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024).Value = siteIndex
+                    myCommand.ExecuteNonQuery()
+                End Using
+            End If
+        Catch ex As Exception
+            Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", "RemoveCachedSiteRows", ex.Message)
+        Finally
+            If Not myConnection Is Nothing Then
+                myDatabase.CloseConnection(myConnection)
+            End If
         End Try
     End Sub
     'COLLECT Virtual sites into MDB
@@ -431,7 +456,7 @@ Partial Public Class frmPowerExport
         Dim localTreeViewApplicationPool As TreeNode
         Dim appPoolName As String
         Dim myDatabase = New DataBase
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim configuration As Configuration = Nothing
 
         iisServerManager = ServerManager.OpenRemote(_Servername)
@@ -463,6 +488,7 @@ Partial Public Class frmPowerExport
         Finally
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             myDatabase = Nothing
+            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
             applicationPool = Nothing
             localTreeViewApplicationPool = Nothing
