@@ -94,8 +94,6 @@ Public Class frmAdvancedscheduleOptions
             lblMinutes.Enabled = lblEvery.Enabled
 
             chkStopatTime.Enabled = lblEvery.Enabled
-            ' RepeatFlag is 1 or 0, so it converts to True or False.
-            chkStopatTime.Checked = advancedScheduleDetails.RepeatFlag
             cmbHourormin.BackColor = System.Drawing.ColorTranslator.FromOle(IIf(lblEvery.Enabled, System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Window), System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control)))
 
         Catch ex As Exception
@@ -128,7 +126,6 @@ Public Class frmAdvancedscheduleOptions
             lblMinutes.Enabled = lblEvery.Enabled
 
             chkStopatTime.Enabled = lblEvery.Enabled
-            chkStopatTime.Checked = advancedScheduleDetails.RepeatFlag
             cmbHourormin.BackColor = System.Drawing.ColorTranslator.FromOle(IIf(lblEvery.Enabled, System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Window), System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control)))
 
         Catch ex As Exception
