@@ -102,9 +102,8 @@ Partial Public Class frmComparisonReports
             For Each drToptab In objDATASET.Tables(0).Rows
                 For Each dcToptab In objDATASET.Tables(0).Columns
                     ' The query returns one row per bottom tab, so a top tab can repeat. A row is
-                    ' skipped only when its top tab equals the last one that received bottom tabs,
-                    ' so only consecutive repeats are dropped.
-                    If drToptab(1).ToString = CheckTopTabAdded.ToString() Then
+                    ' skipped when its top tab is already in the tree, wherever its rows come.
+                    If tvwVirCommon.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.ContainsKey(drToptab(1).ToString) Then
                         Exit For
                     End If
                     If bottomTopName = String.Empty Then
@@ -169,9 +168,7 @@ Partial Public Class frmComparisonReports
             objOLEDBAdapter.Fill(objDATASET, "Tables(0)")
             For Each drToptab In objDATASET.Tables(0).Rows
                 For Each dcToptab In objDATASET.Tables(0).Columns
-                    ' Until an ASP.NET top tab gets bottom tabs, this still compares with the last
-                    ' web site top tab.
-                    If drToptab(1).ToString = CheckTopTabAdded.ToString() Then
+                    If tvwVirCommon.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.ContainsKey(drToptab(1).ToString) Then
                         Exit For
                     End If
                     tvwVirCommon.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Add(key:=drToptab(1), text:=drToptab(1), imageKey:="Uncheck", selectedImageKey:="Uncheck").Tag = drToptab(0)
@@ -198,13 +195,15 @@ Partial Public Class frmComparisonReports
             objOLEDBAdapter.Dispose()
             ' Only the root is expanded; the groups and tabs stay collapsed.
             tvwVirCommon.Nodes("VirtualDirectoriesReports").Expand()
-            mVariables.CloseConnection(objConn)
             Cursor.Current = Cursors.Default
         Catch ex As Exception
             Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmcomparisonReports", MethodInfo.GetCurrentMethod.Name, ex.Message)
             ' The cursor reset at the end of the Try is skipped on error, so it is repeated here.
             Cursor.Current = Cursors.Default
         Finally
+            If objConn IsNot Nothing Then
+                mVariables.CloseConnection(objConn)
+            End If
             IISGlobalDB = Nothing
         End Try
 
