@@ -89,7 +89,7 @@ Partial Public Class frmComparisonReports
             aDataAdapter.Fill(aPowerReportValues, "Tables(0)")
             For Each rowobject In aPowerReportValues.Tables(0).Rows
                 For Each colobject In aPowerReportValues.Tables(0).Columns
-                    If rowobject(1).ToString = CheckTopTabAdded.ToString Then Exit For
+                    If tvwReportSelection.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes.ContainsKey(rowobject(1).ToString) Then Exit For
                     ' Key and text are both the top tab name, which the bottom tab lookup below
                     ' relies on. Tag holds the row's Report ID.
                     tvwReportSelection.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes.Add(rowobject(1), rowobject(1), "Uncheck", "Uncheck").Tag = rowobject(0)
@@ -105,8 +105,7 @@ Partial Public Class frmComparisonReports
                         For Each subcolobject In aPowerReportValues.Tables("Bottom Tab").Columns
                             ' Each bottom tab node carries its own Report ID in Tag.
                             tvwReportSelection.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes(rowobject(1)).Nodes.Add(subrowobject(1), subrowobject(1), "Uncheck", "Uncheck").Tag = subrowobject(0)
-                            ' Recorded here so that later rows repeating this top tab are skipped
-                            ' at the check above.
+                            ' Recorded here as the last top tab that received bottom tabs.
                             CheckTopTabAdded = rowobject(1)
                             Exit For
                         Next
@@ -144,9 +143,7 @@ Partial Public Class frmComparisonReports
             aDataAdapter.Fill(aPowerReportValues, "Tables(0)")
             For Each rowobject In aPowerReportValues.Tables(0).Rows
                 For Each colobject In aPowerReportValues.Tables(0).Columns
-                    ' CheckTopTabAdded still holds its value from the Web Site Settings pass when
-                    ' this loop starts.
-                    If rowobject(1).ToString = CheckTopTabAdded.ToString Then Exit For
+                    If tvwReportSelection.Nodes("WebSiteReports").Nodes("ASPdotNetSettings").Nodes.ContainsKey(rowobject(1).ToString) Then Exit For
                     tvwReportSelection.Nodes("WebSiteReports").Nodes("ASPdotNetSettings").Nodes.Add(rowobject(1), rowobject(1), "Uncheck", "Uncheck").Tag = rowobject(0)
                     If (rowobject(2) = String.Empty) Then Exit For
                     strSQL = "Select [Report ID],[Report Bottom Tab] from tblPowerReports where [Report SubCategory]= 'ASP.NET Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0' AND [Report Top Tab]= " + aPowerReportSettings.Quotes(rowobject(1))
@@ -176,6 +173,7 @@ Partial Public Class frmComparisonReports
         Catch ex As Exception
             ' A failure is only logged. The tree keeps whatever nodes were added before it.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", GetCurrentMethod.Name, ex.Message)
+            If (Not aDataBase Is Nothing) Then CloseConnection(aDataBase)
             Cursor.Current = Cursors.Default
         Finally
             aPowerReportSettings = Nothing
@@ -236,6 +234,7 @@ Partial Public Class frmComparisonReports
         Catch ex As Exception
             ' The "-Insert Values" suffix sets these entries apart in the log.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", GetCurrentMethod.Name + "-Insert Values", ex.Message)
+            If (Not aDataBase Is Nothing) Then aPowerReportSettings.CloseConnection(aDataBase)
             Cursor.Current = Cursors.Default
         Finally
             If (Not aDataAdapter Is Nothing) Then
