@@ -494,7 +494,8 @@ Partial Public Class frmComparisonReports
             objfrmComparisonReportsData.Show()
         Catch exp As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", System.Reflection.MethodInfo.GetCurrentMethod.Name, exp.Message)
-            ' Any failure while filling the screen is logged by message only, and this step closes
+            MessageBox.Show("The comparison results could not be displayed." & vbCrLf & exp.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ' Any failure while filling the screen is logged and reported to the user, and this step closes
             ' without showing the data screen. The Finally below clears the same references again.
             objDBSupport = Nothing
             objfrmComparisonReportsData = Nothing
