@@ -517,10 +517,9 @@ Partial Public Class frmComparisonReports
 
                         If IsCancelComparisonReports = True Then
                             IsCancelComparisonReports = False
-                            ' Here, unlike the other cancel checks, the code exits only this loop.
-                            ' The flag is already reset, so the virtual directory phase below
-                            ' still runs after a cancel.
-                            Exit For
+                            ' As with the other cancel checks, the code leaves the method, so the
+                            ' virtual directory phase below does not run after a cancel.
+                            Exit Sub
                         End If
                         EnumerateReportsTabs(reportNodeWebSites, "Web Sites Reports")
                     Next
