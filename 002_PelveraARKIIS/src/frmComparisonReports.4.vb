@@ -320,7 +320,7 @@ Partial Public Class frmComparisonReports
                 CommonObj._isWholeIISServerComparison = _isWholeIISServer
                 ' Leading backslashes are removed from the server name, so "\\SERVER1" becomes
                 ' "SERVER1".
-                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
+                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.Trim.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj._compareServerName = IIf(txtCompare.Text.Trim.Contains("\") = True, txtCompare.Text.Trim.TrimStart(CType("\", Char)), txtCompare.Text.Trim) 'Value for the baseline and compare tree view in compare filter  taking via form
                 CommonObj._timeStampFoler = _timeStampFoler
                 ' sitesBool is True for Web Site Settings and xpSettingBool for ASP.NET Settings.
@@ -340,7 +340,7 @@ Partial Public Class frmComparisonReports
                 CommonObj.BaselineWebSite = objCommonBaselineSite
                 CommonObj.CompareWebSite = objCommonCompareSite
                 CommonObj._isWholeIISServerComparison = _isWholeIISServer
-                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
+                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.Trim.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj._compareServerName = IIf(txtCompare.Text.Trim.Contains("\") = True, txtCompare.Text.Trim.TrimStart(CType("\", Char)), txtCompare.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj._timeStampFoler = _timeStampFoler
                 CommonObj.GetSelectedProperties(ServerName, sitesBool, xpSettingBool, False, nonFor2008Table, False, "", False)
@@ -419,7 +419,7 @@ Partial Public Class frmComparisonReports
                 CommonObj.CompareVirtualDirectory = objCommonCompareSiteVirDir
                 CommonObj._isWholeIISServerComparison = _isWholeIISServer
 
-                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
+                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.Trim.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj._compareServerName = IIf(txtCompare.Text.Trim.Contains("\") = True, txtCompare.Text.Trim.TrimStart(CType("\", Char)), txtCompare.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
 
 
@@ -438,7 +438,7 @@ Partial Public Class frmComparisonReports
                 CommonObj.BaselineVirtualDirectory = objCommonBaselineVirDir
                 CommonObj.CompareVirtualDirectory = objCommonCompareSiteVirDir
                 CommonObj._isWholeIISServerComparison = _isWholeIISServer
-                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
+                CommonObj._referenceServerName = IIf(txtBaseline.Text.Trim.Contains("\") = True, txtBaseline.Text.Trim.TrimStart(CType("\", Char)), txtBaseline.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj._compareServerName = IIf(txtCompare.Text.Trim.Contains("\") = True, txtCompare.Text.Trim.TrimStart(CType("\", Char)), txtCompare.Text.Trim) 'Value for the baseline and compare tree view in compare filter taking via form
                 CommonObj.GetSelectedProperties(nodeName, xpSettingBool, sitesBool, False, tblAppPool, False, "", False)
                 ' Same trailing-space form as the web site ASP.NET branch.
