@@ -182,7 +182,7 @@ Partial Public Class frmComparisonReports
     Private Function EnumWebSite(ByVal treeview As System.Windows.Forms.TreeView, ByVal imageKey As String) As Boolean
         Dim newNode As New TreeNode
 
-        Dim svrManager As New ServerManager
+        Dim svrManager As ServerManager = Nothing
         Dim iInd As Integer
 
         Dim Sites As Site = Nothing
@@ -249,7 +249,7 @@ Partial Public Class frmComparisonReports
 
     'Enumerating the Virtual Directories and storing the information into the database.
     Private Function EnumVirtualDirectory(ByVal selectedNode As TreeNode, ByVal selectedIndex As Integer) As Boolean
-        Dim svrManager As New ServerManager
+        Dim svrManager As ServerManager = Nothing
 
         Dim app As Microsoft.Web.Administration.Application = Nothing
         Dim iInd As Integer, vDir As VirtualDirectory = Nothing
@@ -325,7 +325,7 @@ Partial Public Class frmComparisonReports
 
     'Enumerating the Virtual Directories and storing the information into the database.
     Private Sub EnumVirtualDirectoryfullInfo(ByVal selectedNode As TreeNode, ByVal selectedIndex As Integer)
-        Dim svrManager As New ServerManager
+        Dim svrManager As ServerManager = Nothing
         Dim app As Microsoft.Web.Administration.Application = Nothing
         Dim iInd As Integer, vDir As VirtualDirectory = Nothing
         Dim mdbPath As String
