@@ -437,6 +437,7 @@ Partial Public Class frmComparisonReports
 
               Next
               objDB.CloseConnection(oConnection)
+              oConnection = Nothing
             End If
           End If
           ' New children are appended after the "Loading" placeholder, so the first visible child
@@ -461,7 +462,9 @@ Partial Public Class frmComparisonReports
         cmd = Nothing
         da = Nothing
 
-
+        If oConnection IsNot Nothing Then
+          objDB.CloseConnection(oConnection)
+        End If
         objDB = Nothing
         oConnection = Nothing
       End Try
@@ -631,6 +634,7 @@ Partial Public Class frmComparisonReports
         End If
 
         ShowWebSitePowerExportTreeview()
+        ShowWebSiteReports = True
 
       Catch ex As Exception
         ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
