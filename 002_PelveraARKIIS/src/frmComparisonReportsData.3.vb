@@ -105,6 +105,7 @@ Partial Public Class frmComparisonReportsData
                 End If
                 If _isExit Then Exit For
                 ReportSelectionbyDefault(reportNode)
+                If _isExit Then Exit For
             Next
         Catch ex As Exception
             ActiveErrorLogWriter.WriteToLog("frmComparisonReportsData", MethodBase.GetCurrentMethod().Name, ex.Message)
