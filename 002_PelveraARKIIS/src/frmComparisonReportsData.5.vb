@@ -359,6 +359,7 @@ Partial Public Class frmComparisonReportsData
                             txtCompareWebSites.Text = SELECTWEBSITES
                         End If
                     Else
+                        chkListboxforwebsite.Items.Clear()
                         txtCompareWebSites.Text = NOWEBSITE
                     End If
                     listCompareWebsites.Clear()
@@ -395,8 +396,10 @@ Partial Public Class frmComparisonReportsData
                         ' An empty result shows NOVIRDIR in whichever box that mode uses. The
                         ' VisibleChanged handler then leaves it in place.
                         If (gComparisonInfo.IsWholeIISServerWebSiteandVirtualDirSelected = True) Then
+                            chkListboxforVirDir.Items.Clear()
                             txtCompareVirDir.Text = NOVIRDIR
                         ElseIf (gComparisonInfo.IsWholeIISServerVirtualDirSelected = True) Then
+                            chkListboxforwebsite.Items.Clear()
                             txtCompareWebSites.Text = NOVIRDIR
                         End If
 
