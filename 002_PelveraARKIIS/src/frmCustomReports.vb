@@ -145,10 +145,11 @@ Public Class frmCustomReports
             End If
 
         Catch ex As Exception
-            ' Any failure in either call is logged here and not rethrown. The caller continues as
-            ' if the save had finished.
+            ' Any failure in either call is logged here and rethrown, so the caller does not treat
+            ' the report as saved.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmCustomReports", Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             objDb = Nothing
+            Throw
         Finally
 
             objDb = Nothing
@@ -599,11 +600,13 @@ Public Class frmCustomReports
                     'If nothing is selected, the add field dialog is opened.
                     Dim frm As New CustomFields(Me.lstAvailableCustomFields, Me.lstSelectedCustomFields, True, False, "")
                     frm.ShowDialog()
+                    frm.Dispose()
                     frm = Nothing
                 Else
                     strColumnName = lstAvailableCustomFields.SelectedItem.ToString
                     Dim frm As New CustomFields(Me.lstAvailableCustomFields, Me.lstSelectedCustomFields, False, True, strColumnName)
                     frm.ShowDialog()
+                    frm.Dispose()
                     frm = Nothing
                 End If
             Else
@@ -611,6 +614,7 @@ Public Class frmCustomReports
                 strColumnName = Me.lstSelectedCustomFields.SelectedItem.ToString
                 Dim frm As New CustomFields(Me.lstAvailableCustomFields, Me.lstSelectedCustomFields, False, True, strColumnName)
                 frm.ShowDialog()
+                frm.Dispose()
                 frm = Nothing
             End If
         Catch ex As Exception
