@@ -350,7 +350,7 @@ Public Class frmEditCustomReports
             End If
             ' Rebinding clears the columns and regenerates them from the table, so columns added
             ' by hand, such as combo columns, are removed.
-            dataGrid.DataSource = ""
+            dataGrid.DataSource = Nothing
             dataGrid.Columns.Clear()
             dataGrid.DataSource = tempDataTable
         Catch ex As Exception
@@ -679,7 +679,7 @@ Public Class frmEditCustomReports
         ''' shown and logged, and the result is False. An empty name also returns False.
         ''' </summary>
         Public Function IsValidServer(ByVal serverName As String) As Boolean                  'Check Server Connection 
-            Dim serverManager As New ServerManager()
+            Dim serverManager As ServerManager = Nothing
             Dim isValidconnection As Boolean = False
             Cursor.Current = Cursors.WaitCursor
             Try
@@ -708,6 +708,8 @@ Public Class frmEditCustomReports
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("ConnectServer", System.Reflection.MethodBase.GetCurrentMethod().Name, exception.Message)
                 Cursor.Current = Cursors.Default
                 isValidconnection = False
+            Finally
+                If serverManager IsNot Nothing Then serverManager.Dispose()
             End Try
             Return isValidconnection
         End Function
