@@ -160,6 +160,8 @@ Public Class frmFavorites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmFavorites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
             Return False
+        Finally
+            serverManager.Dispose()
         End Try
 
 
@@ -176,8 +178,11 @@ Public Class frmFavorites
                 System.Windows.Forms.Application.DoEvents()
                 LockWindowUpdate(tvwFavorites.Handle)
                 _serverName = e.Node.Text
-                EnumWebSite()
-                LockWindowUpdate(IntPtr.Zero)
+                Try
+                    EnumWebSite()
+                Finally
+                    LockWindowUpdate(IntPtr.Zero)
+                End Try
 
                 ' Removing the placeholder after the sites are added stops later expansions from
                 ' enumerating again.
@@ -217,7 +222,7 @@ Public Class frmFavorites
             Next
 
         Catch ex As Exception
-            If tvwFavorites.SelectedNode.NextVisibleNode.Text = "Loading" Then
+            If tvwFavorites.Nodes(_serverName).Nodes.ContainsKey("Loading") Then
                 MsgBox("Unable to connect to " & database.Quotes(_serverName), MsgBoxStyle.Information)
                 ' The "No server" image also excludes this node from saving, because saving walks
                 ' only "server" nodes.
@@ -228,6 +233,7 @@ Public Class frmFavorites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmFavorites", "EnumWebSite", ex.Message)
 
         Finally
+            serverManager.Dispose()
             serverManager = Nothing
             ChildNode1 = Nothing
             childNode = Nothing
@@ -398,6 +404,7 @@ Public Class frmFavorites
                     ' This runs before the new item is selected, so the tree still shows the
                     ' previous group. It is saved under the name and description recorded by the
                     ' node click and checkbox handlers.
+                    _isEdited = False
                     EnumerateFavoriteWebSites(tvwFavorites, _previousGroupName, _previousGroupDescription)
 
                     cmbGroups.DroppedDown = True
@@ -670,6 +677,7 @@ Public Class frmFavorites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmFavorites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Finally
+            If OleConnect IsNot Nothing Then OleConnect.Close()
             OleConnect = Nothing
             ds = Nothing
             dataAdapter = Nothing
