@@ -556,7 +556,7 @@ Partial Public Class frmPowerExport
                         ' The expand handler is called before the cascade below, so the cascade
                         ' sees any children it adds.
                         tvwWebSiteCollection_AfterExpand(tvwWebSiteCollection, e)
-                        tvwWebSiteCollection.SelectedNode.Expand()
+                        e.Node.Expand()
                     End If
                 End If
             End If
