@@ -95,7 +95,7 @@ Partial Public Class frmPowerExport
             ' Virtual directory and application trees have no check boxes, so a selection is
             ' marked by the "Check" image key instead of Checked.
             If MainForm.IsVirtualDirectoryReports = True Or IsBuiltinVirtualDirectory = True Or MainForm.IsApplicationsReports = True Then
-                objAddSite.tvwViewSites.CheckBoxes = False
+                objAddserver.tvwViewSites.CheckBoxes = False
                 If tvwnode.ImageKey = "Check" Then
                     selectedVirtualorapplicationname = tvwnode.Text
                     ' Such a node is expected to have a parent site. For example, site "Default
