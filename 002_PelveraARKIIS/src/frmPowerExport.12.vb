@@ -182,6 +182,9 @@ Partial Public Class frmPowerExport
             ' failed.
             Cursor.Current = Cursors.Default
             daPowerExport.Dispose()
+            If adocmdParentReport IsNot Nothing Then
+                adocmdParentReport.Close()
+            End If
             DB = Nothing
             'Increment the Index value
             Index = Index + 1
@@ -525,7 +528,9 @@ Partial Public Class frmPowerExport
         Finally
             ' The dialog reference is dropped after each click, so every item click builds a new
             ' frmAddServer.
+            If objAddserver IsNot Nothing Then objAddserver.Dispose()
             objAddserver = Nothing
+            frmpowerexportfilter.Dispose()
             frmpowerexportfilter = Nothing
             DB = Nothing
             Cursor.Current = Cursors.Default
