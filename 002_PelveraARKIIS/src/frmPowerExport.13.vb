@@ -67,11 +67,11 @@ Partial Public Class frmPowerExport
             MDIRoot = MainForm.ActiveMdiChild
             dbPath = "IISGlobalDatabase.mdb"
             Dim blnValidFileName As Boolean
-            ' Dir resolves the bare file name against the current working directory, not the
-            ' startup path used in GetAdvancedFilterValues. The System, Hidden and ReadOnly flags
+            ' Dir looks for the file in the application startup folder, the same path used in
+            ' GetAdvancedFilterValues. The System, Hidden and ReadOnly flags
             ' let such files match too. If nothing is found, Dir returns an empty string and no
             ' dialog opens.
-            If Len(Trim(dbPath)) <> 0 AndAlso Len(Dir(dbPath, FileAttribute.System Or FileAttribute.Hidden Or FileAttribute.ReadOnly)) <> 0 Then
+            If Len(Trim(dbPath)) <> 0 AndAlso Len(Dir(Common.Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & dbPath, FileAttribute.System Or FileAttribute.Hidden Or FileAttribute.ReadOnly)) <> 0 Then
                 blnValidFileName = True
             End If
             If blnValidFileName = True Then
@@ -146,7 +146,7 @@ Partial Public Class frmPowerExport
             resetAdvancedFilter()
             dbPath = "IISGlobalDatabase.mdb"
             Dim blnValidFileName As Boolean
-            If Len(Trim(dbPath)) <> 0 AndAlso Len(Dir(dbPath, FileAttribute.System Or FileAttribute.Hidden Or FileAttribute.ReadOnly)) <> 0 Then
+            If Len(Trim(dbPath)) <> 0 AndAlso Len(Dir(Common.Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & dbPath, FileAttribute.System Or FileAttribute.Hidden Or FileAttribute.ReadOnly)) <> 0 Then
                 blnValidFileName = True
             End If
             If blnValidFileName = True Then
@@ -200,7 +200,7 @@ Partial Public Class frmPowerExport
     Public Function resetAdvancedFilter() As Boolean
         Try
             Dim AF As frmAdvancedFilter
-            AF = New frmAdvancedFilter
+            AF = frmAdvancedFilter
             AF.cboField.Items.Clear()
             AF.cboOperator.Items.Clear()
             AF.cboSelectedFields.Items.Clear()
@@ -332,6 +332,10 @@ Partial Public Class frmPowerExport
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
+        Finally
+            If OleDbCon IsNot Nothing AndAlso OleDbCon.State <> ConnectionState.Closed Then
+                dataBase.CloseConnection(OleDbCon)
+            End If
         End Try
     End Function
 
@@ -382,8 +386,9 @@ Partial Public Class frmPowerExport
             AddSqlTextParameters(command, sqlValues)
             adapter = New OleDbDataAdapter(command)
             adapter.Fill(ds)
-            ' The last row wins; with no rows, Me.ReportID keeps the ID from an earlier lookup, so
-            ' the check below can still pass.
+            ' The last row wins; with no rows, Me.ReportID stays empty, so the check below
+            ' fails.
+            Me.ReportID = String.Empty
             For Each RegKeyrowvalue In ds.Tables(0).Rows
                 For Each fieldValue In ds.Tables(0).Columns
                     Me.ReportID = (RegKeyrowvalue(0)).ToString
@@ -405,6 +410,9 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Finally
+            If OleDbCon IsNot Nothing AndAlso OleDbCon.State <> ConnectionState.Closed Then
+                dataBase.CloseConnection(OleDbCon)
+            End If
             dataBase = Nothing
         End Try
     End Function
