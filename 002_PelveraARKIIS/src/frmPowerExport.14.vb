@@ -99,6 +99,7 @@ Partial Public Class frmPowerExport
             oPageController = Nothing
 
             Cursor.Current = Cursors.Default
+            Return True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             Cursor.Current = Cursors.Default
@@ -132,7 +133,7 @@ Partial Public Class frmPowerExport
 
                     strSQL = "Delete * from tblSavedFilterColumnsList where [Filter Name] = " & dbFilter.Quotes(filterName) & " AND [Report Type] = " & reportType & " AND [Report ID] = " & dbFilter.Quotes(reportID)
                     dbFilter.DeleteRecord(strSQL, "SavedFilters.src", "")
-                    Exit Function
+                    Return True
                 Else
                     Return False
                 End If
@@ -303,11 +304,11 @@ Partial Public Class frmPowerExport
     End Sub
 
 
-    Private Sub numMonths_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles numMonths.KeyUp
+    Private Sub numMonths_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles numMonths.KeyPress
         Try
-            If (Not Char.IsNumber(ChrW(e.KeyValue))) And (Asc(e.KeyValue) <> 8) Then
+            If (Not Char.IsNumber(e.KeyChar)) And (Asc(e.KeyChar) <> 8) Then
                 e.Handled = True
-            ElseIf (Len(numMonths.Text) = 2) And (Char.IsNumber(ChrW(e.KeyValue))) Then
+            ElseIf (Len(numMonths.Text) = 2) And (Char.IsNumber(e.KeyChar)) Then
                 e.Handled = True
             End If
         Catch ex As Exception
