@@ -80,6 +80,7 @@ Partial Public Class frmPowerExport
                     ' Addtask has already run.
                     If selectedDays = String.Empty Then
                         MsgBox("Invalid weekly task. Ensure one of more days are checked", vbExclamation, "ARKIIS")
+                        monthSelect.Dispose()
                         Return False
                     End If
                     schedule.ScheduleType = SCHEDTYPE.WEEKLY
@@ -170,6 +171,7 @@ Partial Public Class frmPowerExport
         If Not jobScheduler Is Nothing Then jobScheduler = Nothing
         If Not task Is Nothing Then task = Nothing
         If Not schedule Is Nothing Then schedule = Nothing
+        monthSelect.Dispose()
 
         Cursor.Current = Cursors.Default
 
@@ -248,6 +250,7 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             Cursor.Current = Cursors.Default
         Finally
+            monthSelect.Dispose()
             monthSelect = Nothing
             Cursor.Current = Cursors.Default
         End Try
