@@ -79,6 +79,10 @@ Partial Public Class frmPowerExport
                     taskDetail = mainObj.job(taskName)
                     result = taskDetail.schedule(1)
                     objValue = result.ScheduleType
+                    If Err.Number <> 0 Then
+                        Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Description)
+                        Return IsDeleted
+                    End If
                     ' On the first name match, the task is deleted only if its schedule at index 1
                     ' is the run-on-idle type. A matching task with any other schedule type ends
                     ' the function without deleting anything.
@@ -104,6 +108,7 @@ Partial Public Class frmPowerExport
             taskDetail = Nothing
         End If
         objDatabase = Nothing
+        Return IsDeleted
     End Function
 
 
@@ -427,6 +432,7 @@ Partial Public Class frmPowerExport
                 adpDataAdapter.Dispose()
                 adpDataAdapter = Nothing
             End If
+            If DbConnection IsNot Nothing Then objDatabase.CloseConnection(DbConnection)
             objDatabase = Nothing
             DbConnection = Nothing
         End Try
@@ -553,6 +559,7 @@ Partial Public Class frmPowerExport
     End Function
     Private Function CheckScheduleValue() As Boolean
         Try
+            CheckScheduleValue = True
             If cmbSchedule.Text = "Daily" Then
                 ' A daily schedule with an interval of 0 is rejected.
                 If numDaily.Value = 0 Then
