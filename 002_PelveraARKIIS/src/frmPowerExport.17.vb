@@ -239,10 +239,12 @@ ExitOnError:
                 dataAdapter.InsertCommand.Parameters.Add("@Web Site Name", OleDbType.VarChar, 1024, "Web Site Name").Value = webSiteName
                 dataAdapter.InsertCommand.ExecuteNonQuery()
             End If
-            DataBase.CloseConnection(dbConnection)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name & "-Insert Values", ex.Message)
         Finally
+            If dbConnection IsNot Nothing Then
+                DataBase.CloseConnection(dbConnection)
+            End If
             dataAdapter.Dispose()
             DataBase = Nothing
         End Try
