@@ -190,7 +190,8 @@ Partial Public Class frmPowerExport
                         ' Startup, logon and idle triggers have no start time, end date or
                         ' repetition.
                         Case Else
-                            AdvancedScheduleDetails.EndDate = False
+                            AdvancedScheduleDetails.IsScheduleHaveEndDate = False
+                            AdvancedScheduleDetails.EndDate = String.Empty
                             AdvancedScheduleDetails.Repeat = False
                     End Select
                     If Err.Number <> 0 Then
