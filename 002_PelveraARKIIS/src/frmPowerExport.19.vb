@@ -90,12 +90,12 @@ Partial Public Class frmPowerExport
             ' Set before any check, so the result stays True if an exception is caught and logged.
             InvalidTaskName = True
             Dim i As Integer
-            If (taskName = "con") Then
+            If (String.Equals(taskName, "con", StringComparison.OrdinalIgnoreCase)) Then
                 InvalidTaskName = False
                 Exit Function
             End If
             For i = 0 To 9
-                If (taskName = "lpt" & i.ToString) Then
+                If (String.Equals(taskName, "lpt" & i.ToString, StringComparison.OrdinalIgnoreCase)) Then
                     InvalidTaskName = False
                 End If
             Next
