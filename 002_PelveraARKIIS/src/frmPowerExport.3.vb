@@ -268,7 +268,8 @@ Partial Public Class frmPowerExport
                     End If
                     ' The default export folder is created before the path check, so the default
                     ' path always passes it.
-                    If Not System.IO.Directory.Exists(Trim(Product.GetApplicationStartupPath().TrimEnd("\"c) & "\Export")) Then
+                    If String.Equals(Trim(txtExportPath.Text).TrimEnd("\"c), Trim(Product.GetApplicationStartupPath().TrimEnd("\"c) & "\Export"), StringComparison.OrdinalIgnoreCase) _
+                        AndAlso Not System.IO.Directory.Exists(Trim(Product.GetApplicationStartupPath().TrimEnd("\"c) & "\Export")) Then
                         System.IO.Directory.CreateDirectory(Trim(Product.GetApplicationStartupPath().TrimEnd("\"c) & "\Export"))
                     End If
                     If System.IO.Directory.Exists(Trim(txtExportPath.Text)) = False Then
