@@ -245,27 +245,31 @@ Public Class DBSupport
     Public Function InsertValuesforBuiltinReports() As Boolean
         Dim db As New DataBase
         Dim connection As OleDbConnection = Nothing
+        Dim transaction As OleDbTransaction = Nothing
         Dim report As String()
         Try
             If Not db.OpenConnection(connection, Product.GetApplicationStartupPath.TrimEnd("\"c) & "\" & _globalDatabase) Then Return False
+            transaction = connection.BeginTransaction()
             For index As Integer = 0 To UBound(BuiltinReports)
                 report = BuiltinReports(index).Split("|"c)
-                Using command As New OleDbCommand("INSERT INTO [tblReports]([Report ID],[Report Category],[Report Subcategory],[Report Name],[Report Description]) VALUES (?,?,?,?,?)", connection)
+                Using command As New OleDbCommand("INSERT INTO [tblReports]([Report ID],[Report Category],[Report Subcategory],[Report Name],[Report Description]) VALUES (?,?,?,?,?)", connection, transaction)
                     For Each value As String In New String() {CStr(index + 1), report(0), report(1), report(2), BuiltinDescription(report)}
                         command.Parameters.AddWithValue("@p" & command.Parameters.Count, value)
                     Next
                     command.ExecuteNonQuery()
                 End Using
-                Using command As New OleDbCommand("INSERT INTO [tblReportSettings]([Report ID],[Report Tabs],[Report Fields]) VALUES (?,?,?)", connection)
+                Using command As New OleDbCommand("INSERT INTO [tblReportSettings]([Report ID],[Report Tabs],[Report Fields]) VALUES (?,?,?)", connection, transaction)
                     For Each value As String In New String() {CStr(index + 1), report(3), BuiltinFields(index)}
                         command.Parameters.AddWithValue("@p" & command.Parameters.Count, value)
                     Next
                     command.ExecuteNonQuery()
                 End Using
             Next
+            transaction.Commit()
             Return True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DBSupport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+            If transaction IsNot Nothing Then transaction.Rollback()
             Return False
         Finally
             db.CloseConnection(connection)

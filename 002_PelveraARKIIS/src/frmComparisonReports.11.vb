@@ -189,6 +189,7 @@ Partial Public Class frmComparisonReports
     Private Sub InsertValues(ByVal reportType() As String, ByVal reportID() As String, ByVal reportCategory() As String, ByVal reportSubCategory() As String, ByVal reportTopTab() As String, ByVal reportBottomTab() As String, ByVal reportFields() As String, ByVal reportDescription() As String, ByVal reportTable() As String)
         Dim aDataAdapter As New OleDbDataAdapter
         Dim aDataBase As Object = Nothing
+        Dim aTransaction As Object = Nothing
         Dim aPowerReportSettings As New Common.DataBase
         Dim cDBSupport As DBSupport = New DBSupport
         Dim count As Integer
@@ -199,11 +200,12 @@ Partial Public Class frmComparisonReports
             strServerName = "IISGlobalDatabase.mdb"
             DataBasePath = Product.GetApplicationStartupPath.TrimEnd("\") + "\" + strServerName
             aPowerReportSettings.OpenConnection(aDataBase, DataBasePath)
+            aTransaction = aDataBase.BeginTransaction()
             ' Insert values into tblPowerReports for WebSites reports only
             For count = 0 To UBound(cDBSupport.WebSiteTopTab)
                 ' OleDb binds "?" placeholders by position, so the Parameters.Add order must match
                 ' the column list. The "@" names are only labels.
-                aDataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReports]( [Report Type],[Report ID],[Report Category],[Report SubCategory],[Report Top Tab],[Report Bottom Tab],[Report Description]) VALUES (?,?,?,?,?,?,?)", aDataBase)
+                aDataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReports]( [Report Type],[Report ID],[Report Category],[Report SubCategory],[Report Top Tab],[Report Bottom Tab],[Report Description]) VALUES (?,?,?,?,?,?,?)", aDataBase, aTransaction)
                 ' Every value is bound as VarChar of up to 1024 characters, whatever the column
                 ' type.
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = reportType(count)
@@ -213,14 +215,13 @@ Partial Public Class frmComparisonReports
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Top Tab", OleDbType.VarChar, 1024, "Report Top Tab").Value = reportTopTab(count)
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Bottom Tab", OleDbType.VarChar, 1024, "Report Bottom Tab").Value = reportBottomTab(count)
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Description", OleDbType.VarChar, 1024, "Report Description").Value = reportDescription(count)
-                ' Each row is written as soon as it executes. A failure part way leaves the
-                ' earlier rows in place and skips the settings table.
+                ' The rows of both tables are one transaction: a failure part way writes none.
                 aDataAdapter.InsertCommand.ExecuteNonQuery()
             Next count
 
             ' Insert values into tblPowerReportSettings for WebSites reports only
             For count = 0 To UBound(cDBSupport.WebSiteTopTab)
-                aDataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReportSettings]([Report Type],[Report ID],[Report Top Tab],[Report Bottom Tab],[Report Fields],[Report Table]) VALUES (?,?,?,?,?,?)", aDataBase)
+                aDataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReportSettings]([Report Type],[Report ID],[Report Top Tab],[Report Bottom Tab],[Report Fields],[Report Table]) VALUES (?,?,?,?,?,?)", aDataBase, aTransaction)
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = reportType(count)
                 aDataAdapter.InsertCommand.Parameters.Add("@Report ID", OleDbType.VarChar, 1024, "Report ID").Value = reportID(count)
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Top Tab", OleDbType.VarChar, 1024, "Report Top Tab").Value = reportTopTab(count)
@@ -229,11 +230,14 @@ Partial Public Class frmComparisonReports
                 aDataAdapter.InsertCommand.Parameters.Add("@Report Table", OleDbType.VarChar, 1024, "Report Table").Value = reportTable(count)
                 aDataAdapter.InsertCommand.ExecuteNonQuery()
             Next count
+            aTransaction.Commit()
+            aTransaction = Nothing
             ' The connection is closed here, on the success path.
             aPowerReportSettings.CloseConnection(aDataBase)
         Catch ex As Exception
             ' The "-Insert Values" suffix sets these entries apart in the log.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", GetCurrentMethod.Name + "-Insert Values", ex.Message)
+            If (Not aTransaction Is Nothing) Then aTransaction.Rollback()
             If (Not aDataBase Is Nothing) Then aPowerReportSettings.CloseConnection(aDataBase)
             Cursor.Current = Cursors.Default
         Finally

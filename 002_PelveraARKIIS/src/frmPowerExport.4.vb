@@ -191,6 +191,7 @@ Partial Public Class frmPowerExport
 ByVal reportDescription As String(), ByVal reportTable As String())
         Dim dataAdapter As OleDbDataAdapter = New OleDbDataAdapter()
         Dim _objConnection As OleDbConnection = Nothing
+        Dim transaction As OleDbTransaction = Nothing
         Dim _globalDatabase, _applicationPath As String
         Dim Dbase As New Common.DataBase
         Dim supportItems As New DBSupport
@@ -201,16 +202,17 @@ ByVal reportDescription As String(), ByVal reportTable As String())
             ' TrimEnd removes any trailing separators before exactly one is added, e.g. "C:\App\"
             ' becomes "C:\App\IISGlobalDatabase.mdb".
             _applicationPath = Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & _globalDatabase
-            ' The inserts are not wrapped in a transaction, so if one fails partway, the rows
-            ' already written stay in the database.
+            ' The inserts are wrapped in a transaction, so if one fails partway, the rows
+            ' already written are rolled back.
             Dbase.OpenConnection(_objConnection, _applicationPath)
+            transaction = _objConnection.BeginTransaction()
             ' Rows run from index 0 to the last index of a fresh DBSupport's WebSiteTopTab, and
             ' element i of every parameter array goes into row i. Each array therefore needs at
             ' least that many elements, or an IndexOutOfRangeException stops the insert partway.
             For counter = 0 To UBound(supportItems.WebSiteTopTab)
                 ' OleDb binds "?" placeholders by position, not by name, so the Parameters.Add
                 ' calls must stay in the same order as the column list.
-                dataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReports]( [Report Type],[Report ID],[Report Category],[Report SubCategory],[Report Top Tab],[Report Bottom Tab],[Report Description]) VALUES (?,?,?,?,?,?,?)", _objConnection)
+                dataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReports]( [Report Type],[Report ID],[Report Category],[Report SubCategory],[Report Top Tab],[Report Bottom Tab],[Report Description]) VALUES (?,?,?,?,?,?,?)", _objConnection, transaction)
                 dataAdapter.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = reportType(counter)
                 dataAdapter.InsertCommand.Parameters.Add("@Report ID", OleDbType.VarChar, 1024, "Report ID").Value = reportID(counter)
                 dataAdapter.InsertCommand.Parameters.Add("@Report Category", OleDbType.VarChar, 1024, "Report Category").Value = reportCategory(counter)
@@ -225,7 +227,7 @@ ByVal reportDescription As String(), ByVal reportTable As String())
             ' as the first pass. Description goes only into tblPowerReports; Fields and Table go
             ' only into tblPowerReportSettings.
             For counter = 0 To UBound(supportItems.WebSiteTopTab)
-                dataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReportSettings]([Report Type],[Report ID],[Report Top Tab],[Report Bottom Tab],[Report Fields],[Report Table]) VALUES (?,?,?,?,?,?)", _objConnection)
+                dataAdapter.InsertCommand = New OleDbCommand("INSERT INTO [tblPowerReportSettings]([Report Type],[Report ID],[Report Top Tab],[Report Bottom Tab],[Report Fields],[Report Table]) VALUES (?,?,?,?,?,?)", _objConnection, transaction)
                 dataAdapter.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = reportType(counter)
                 dataAdapter.InsertCommand.Parameters.Add("@Report ID", OleDbType.VarChar, 1024, "Report ID").Value = reportID(counter)
                 dataAdapter.InsertCommand.Parameters.Add("@Report Top Tab", OleDbType.VarChar, 1024, "Report Top Tab").Value = reportTopTab(counter)
@@ -234,11 +236,15 @@ ByVal reportDescription As String(), ByVal reportTable As String())
                 dataAdapter.InsertCommand.Parameters.Add("@Report Table", OleDbType.VarChar, 1024, "Report Table").Value = reportTable(counter)
                 dataAdapter.InsertCommand.ExecuteNonQuery()
             Next
+            transaction.Commit()
+            transaction = Nothing
             Dbase.CloseConnection(_objConnection)
         Catch importException As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodInfo.GetCurrentMethod.Name & "-Insert Values", importException.Message)
             dataAdapter.Dispose()
             supportItems = Nothing
+            If transaction IsNot Nothing Then transaction.Rollback()
+            If _objConnection IsNot Nothing Then Dbase.CloseConnection(_objConnection)
             _objConnection = Nothing
             Cursor.Current = Cursors.Default
         Finally

@@ -125,7 +125,7 @@ Namespace Global.Jet
         End Sub
 
         Protected Overrides Function BeginDbTransaction(isolationLevel As IsolationLevel) As DbTransaction
-            Throw New NotSupportedException()
+            Return New JetTransaction(Me)
         End Function
 
         Protected Overrides Function CreateDbCommand() As DbCommand
@@ -162,6 +162,40 @@ Namespace Global.Jet
             Next
             Yield s.Substring(start)
         End Function
+    End Class
+
+    ''' <summary>A transaction: the SQLite file's own, so every command on the connection is in it.</summary>
+    Public Class JetTransaction
+        Inherits DbTransaction
+
+        Private ReadOnly _connection As JetConnection
+        Private ReadOnly _sqlite As SqliteTransaction
+
+        Public Sub New(connection As JetConnection)
+            If connection.Sqlite Is Nothing Then Throw New InvalidOperationException("The transaction requires an open database connection.")
+            _connection = connection
+            _sqlite = connection.Sqlite.BeginTransaction()
+        End Sub
+
+        Protected Overrides ReadOnly Property DbConnection As DbConnection
+            Get
+                Return _connection
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
+            Get
+                Return IsolationLevel.Serializable
+            End Get
+        End Property
+
+        Public Overrides Sub Commit()
+            _sqlite.Commit()
+        End Sub
+
+        Public Overrides Sub Rollback()
+            _sqlite.Rollback()
+        End Sub
     End Class
 
     ''' <summary>An error of the Jet stand-in, with the provider's HRESULT where the code tests it.</summary>

@@ -21,6 +21,18 @@ Namespace Global.System.Data.OleDb
         Public Sub New(connectionString As String)
             MyBase.New(connectionString)
         End Sub
+
+        Public Shadows Function BeginTransaction() As OleDbTransaction
+            Return New OleDbTransaction(Me)
+        End Function
+    End Class
+
+    Public Class OleDbTransaction
+        Inherits Global.Jet.JetTransaction
+
+        Friend Sub New(connection As Global.Jet.JetConnection)
+            MyBase.New(connection)
+        End Sub
     End Class
 
     Public Class OleDbCommand
@@ -35,6 +47,11 @@ Namespace Global.System.Data.OleDb
 
         Public Sub New(cmdText As String, connection As Global.Jet.JetConnection)
             MyBase.New(cmdText, connection)
+        End Sub
+
+        Public Sub New(cmdText As String, connection As Global.Jet.JetConnection, transaction As Global.Jet.JetTransaction)
+            MyBase.New(cmdText, connection)
+            Me.Transaction = transaction
         End Sub
 
         Public Shadows Function ExecuteReader() As OleDbDataReader
