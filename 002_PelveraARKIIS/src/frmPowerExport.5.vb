@@ -139,14 +139,15 @@ Partial Public Class frmPowerExport
             Adp.Dispose()
 
             'Selecting Top Tab in report category ASP.NET settings
+            CheckTopTabAdded = String.Empty
             VariableReportCategory = "select [Report ID],[Report Top Tab],[Report Bottom Tab] from tblPowerReports where [Report Subcategory]= 'ASP.NET Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'"
             CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             Adp.Fill(DatasetAddOnSettings, "Tables(0)")
             For Each LoopChoice In DatasetAddOnSettings.Tables(0).Rows
                 For Each ColumnData In DatasetAddOnSettings.Tables(0).Columns
-                    ' CheckTopTabAdded still holds the last Web Site Settings top tab at this
-                    ' point.
+                    ' CheckTopTabAdded was cleared before this loop, so only ASP.NET Settings top
+                    ' tabs are compared here.
                     If LoopChoice(1).ToString() = CheckTopTabAdded.ToString() Then
                         Exit For
                     Else
@@ -185,6 +186,9 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmBuiltinReports", MethodBase.GetCurrentMethod().Name & "-" & "ShowBuiltinReportsTreeview", ex.Message)
             ' Restores the cursor, since the success path that resets it was not reached.
             Cursor.Current = Cursors.Default
+            If connection IsNot Nothing Then
+                CloseConnection(connection)
+            End If
         End Try
 
 
