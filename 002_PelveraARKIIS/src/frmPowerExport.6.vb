@@ -219,13 +219,16 @@ Partial Public Class frmPowerExport
 
             tvwReports.Nodes("VirtualDirectoriesReports").Expand()
 
-            CloseConnection(VirtualPowerExportConnection)
             Cursor.Current = Cursors.Default
         Catch exp As Exception
             ' Errors are logged and not rethrown, so nodes added before the failure stay in the
             ' tree.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", MethodInfo.GetCurrentMethod.Name, exp.Message)
             Cursor.Current = Cursors.Default
+        Finally
+            If VirtualPowerExportConnection IsNot Nothing Then
+                CloseConnection(VirtualPowerExportConnection)
+            End If
         End Try
 
     End Sub
