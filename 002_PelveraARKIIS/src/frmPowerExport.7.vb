@@ -30,6 +30,7 @@ Partial Public Class frmPowerExport
         ' with a base of 120, ID 123 gets image 3.
         Dim TagValue As String = String.Empty
         Dim TopTagSame As Boolean = False
+        Dim conPowerReports As Object = Nothing
 
 
         Try
@@ -46,7 +47,6 @@ Partial Public Class frmPowerExport
             'data base name declaration
             Dim strDbName As String
             Dim strConnection As String
-            Dim conPowerReports As Object = Nothing
             Dim cmdGetDB As OleDb.OleDbDataAdapter
             Dim strCmdText As String
 
@@ -330,6 +330,9 @@ Partial Public Class frmPowerExport
             ' Any failure stops the build with the tree partly filled. The cursor is reset here as
             ' well as on the success path.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            If conPowerReports IsNot Nothing Then
+                mVariables.CloseConnection(conPowerReports)
+            End If
             Cursor.Current = Cursors.Default
         End Try
     End Sub
