@@ -75,7 +75,7 @@ Partial Public Class frmPowerExport
                         ' icons must sit in the image list in Report ID order; first ID 40 and row
                         ' ID 43 give image 3.
                         tvwReports.Nodes("ApplicationPoolReports").Nodes.Add(varRows(1), varRows(1), CInt(varRows(0) - CInt(strExpandedText)), CInt(varRows(0) - CInt(strExpandedText))).Tag = varRows(0)
-                        If varRows(2) = String.Empty Then
+                        If varRows(2).ToString() = String.Empty Then
                             ' A top tab without a bottom tab gets no child query, and the jump
                             ' also skips recording it in CheckTopTabAdded.
                             GoTo GetNextTopTab
@@ -125,6 +125,9 @@ GetNextTopTab:
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+            If cnnDBConnection IsNot Nothing Then
+                CloseConnection(cnnDBConnection)
+            End If
             Cursor.Current = Cursors.Default
 
         End Try
