@@ -299,7 +299,7 @@ Partial Public Class frmPowerExport
             tvwReports.ImageList = imgBuiltinReports
 
             'Adding Application Pool Reports in the tree
-            strQuery = "Select [Report Category] from tblPowerReports where [Report Category] = 'Application Pools Reports' AND [Report Type] = '0' Group By [Report Category] ORDER BY [Report Category] DESC"
+            strQuery = "Select [Report Category] from tblPowerReports where [Report Category] = 'Application Pools Reports' AND [Report Type] = '5' Group By [Report Category] ORDER BY [Report Category] DESC"
             DBCommand = New OleDb.OleDbCommand(strQuery, DBConnection)
             DBAdapter = New OleDb.OleDbDataAdapter(DBCommand)
             DBAdapter.Fill(objDataset)
@@ -361,6 +361,9 @@ Partial Public Class frmPowerExport
             ' Any failure lands here, including a lookup of a category node that was never added;
             ' it is logged and the cursor is restored.
             Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmBuiltinReports", System.Reflection.MethodBase.GetCurrentMethod().Name & "-" & "ShowBuiltinReportsTreeview", Ex.Message)
+            If DBConnection IsNot Nothing Then
+                CloseConnection(DBConnection)
+            End If
             System.Windows.Forms.Cursor.Current = Cursors.Default
         End Try
     End Sub
