@@ -118,10 +118,10 @@ Partial Public Class frmScheduledTask
                     End If
                 Next
             End If
-            objDB.CloseConnection(objConnection)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmScheduledTask", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
+            objDB.CloseConnection(objConnection)
             objDB = Nothing
             scheduleSet = Nothing
             dataAdapter = Nothing
@@ -244,7 +244,7 @@ Partial Public Class frmScheduledTask
             'Loading the properties of the first node of the treeview.
 
             If taskCount > 0 Then
-                LoadTaskPropertiesinListBox(taskName:=tvwTasks.Nodes(0).Name)
+                LoadTaskPropertiesinListBox(taskName:=tvwTasks.Nodes(0).Name & ".job")
                 rowExistsbyeditCount = True
             Else
                 rowExistsbyeditCount = False
@@ -672,7 +672,7 @@ Partial Public Class frmScheduledTask
             retrievedRunAs = "Not scheduled properly."
             Return False
         End If
-        taskObj = objArkiis.job(taskName)
+        taskObj = objArkiis.job(taskName & ".job")
         schdObj = taskObj.schedule(1)
 
         retrievedArray = taskObj.GetSchedules(resuiredVal)
@@ -840,7 +840,7 @@ Partial Public Class frmScheduledTask
             ElseIf status = GetScheduleStatus.SCHED_E_TASK_NOT_READY.ToString Then
                 getStatus = "Not Ready"
             ElseIf status = GetScheduleStatus.SCHED_E_TASK_NOT_RUNNING.ToString Then
-                getStatus = "Running"
+                getStatus = "Not running"
             ElseIf status = GetScheduleStatus.SCHED_E_TRIGGER_NOT_FOUND.ToString Then
                 getStatus = "No Trigger"
             ElseIf status = GetScheduleStatus.SCHED_E_UNKNOWN_OBJECT_VERSION.ToString Then
@@ -852,7 +852,7 @@ Partial Public Class frmScheduledTask
             ElseIf status = GetScheduleStatus.SCHED_S_TASK_HAS_NOT_RUN.ToString Then
                 getStatus = "Not run yet"
             ElseIf status = GetScheduleStatus.SCHED_S_TASK_NO_MORE_RUNS.ToString Then
-                getStatus = "More runs"
+                getStatus = "No more runs"
             ElseIf status = GetScheduleStatus.SCHED_S_TASK_NO_VALID_TRIGGERS.ToString Then
                 getStatus = "No triggers"
             ElseIf status = GetScheduleStatus.SCHED_S_TASK_NOT_SCHEDULED.ToString Then
@@ -967,7 +967,7 @@ Partial Public Class frmScheduledTask
             'Finding the task name not existing in the task manager and delete it.
             If Not IsTaskExistsinTaskManager(dataBaseConnection) Then
                 For Each tables As String In deleteTable
-                    dBase.DeleteRecord("Delete * from " & tables & " where [Task Name] = " & dBase.Quotes(dataBaseConnection), "IISGlobalDatabase", "")
+                    dBase.DeleteRecord("Delete * from " & tables & " where [Task Name] = " & dBase.Quotes(dataBaseConnection), "IISGlobalDatabase.mdb", "")
                 Next
                 MessageBox.Show(text:="Unable to retrieve task information for '" & dataBaseConnection & "'.", _
                           caption:="ARKIIS", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)
@@ -1087,6 +1087,7 @@ Partial Public Class frmScheduledTask
                 MainForm.IsWebSiteReports = False
                 MainForm.IsVirtualDirectoryReports = False
                 MainForm.IsApplicationPoolReports = False
+                MainForm.IsApplicationsReports = False
                 MainForm.IsCustomReports = False
                 ' "Web Sites Reports - Sites" splits into "Web Sites Reports " and " Sites". The
                 ' first part is trimmed before comparing.
@@ -1193,7 +1194,7 @@ Partial Public Class frmScheduledTask
             povObject.ShowDialog()
 
             DisplayIndividualtask(SelectedTaskName)
-            LoadTaskPropertiesinListBox(SelectedTaskName)
+            LoadTaskPropertiesinListBox(SelectedTaskName & ".job")
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmScheduledTask", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
@@ -1494,12 +1495,12 @@ Partial Public Class frmScheduledTask
                         errorStatus = ARKIISObj.DeleteTask(taskName)
 
                         If errorStatus Then
+                            'Set the status to success.
+                            errorStatus = True
                         Else
                             MessageBox.Show(text:="'" & SelectedTaskName & "' is not able to Delete.", _
                                         caption:="ARKIIS", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)
                         End If
-                        'Set the status to success.
-                        errorStatus = True
                         DeleteSelectedTask = errorStatus
                         Exit For
 
