@@ -162,6 +162,9 @@ Public Class frmViewExcludedLists
             ' it got.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmViewExcludedLists", "TreeView1_AfterExpand", ex.Message)
         Finally
+            If objConnection IsNot Nothing AndAlso objConnection.State <> ConnectionState.Closed Then
+                objDataBase.CloseConnection(objConnection)
+            End If
             objCommand = Nothing
             objAdapter = Nothing
             objDataBase = Nothing
@@ -322,6 +325,7 @@ Public Class frmViewExcludedLists
 
             ' Connects to whichever server _ServerName holds at the time of the call; the caller
             ' sets it before each enumeration.
+            serverMgr.Dispose()
             serverMgr = ServerManager.OpenRemote(_ServerName)
             For i As Integer = 0 To serverMgr.Sites.Count - 1 Step 1
                 sitedetails = serverMgr.Sites(i)
@@ -351,6 +355,7 @@ Public Class frmViewExcludedLists
         Finally
             app = Nothing
             vDirectory = Nothing
+            If serverMgr IsNot Nothing Then serverMgr.Dispose()
             serverMgr = Nothing
             Cursor.Current = Cursors.Default
         End Try
