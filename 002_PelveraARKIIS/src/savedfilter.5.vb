@@ -21,6 +21,7 @@ Partial Public Class SavedFilter
            ' in the parameter list of the called procedure.
            '---
            Dim Ctr As Short
+           Dim blnInTrans As Boolean
            Dim rs As Object
            Dim cnADODB As Object
            Try
@@ -31,10 +32,12 @@ Partial Public Class SavedFilter
                ' State is nonzero only when the connection opened. The delete and inserts run
                ' only in that case.
                If cnADODB.State Then
+                   cnADODB.BeginTrans()
+                   blnInTrans = True
                    If Len(Trim(strFilterName)) > 0 Then
                        ' Old rows are removed before the new ones are added, but only when the
                        ' filter name is not blank. A blank name leaves earlier rows in place and
-                       ' appends more. If a later insert fails, the delete is not undone.
+                       ' appends more. If a later insert fails, the delete is rolled back.
                        DeleteSavedFilterRows(cnADODB, "tblSavedFilterConditions", strFilterName, ReportTypeValue, strReportID, strTableName)
                    End If
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -64,9 +67,18 @@ Partial Public Class SavedFilter
                        Next
                        rs.Close()
                    End If
+                   cnADODB.CommitTrans()
+                   blnInTrans = False
                    'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Close. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                    cnADODB.Close()
                End If
+           Catch ex As Exception
+               ' Errors are logged with the method name, the rows rolled back and the error
+               ' rethrown, so the caller can tell that the save failed.
+               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
+               If blnInTrans Then cnADODB.RollbackTrans()
+               Throw
+           Finally
                'UPGRADE_NOTE: Object rs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                If Not rs Is Nothing Then
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs.State. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -81,10 +93,6 @@ Partial Public Class SavedFilter
                    'UPGRADE_NOTE: Object cnADODB may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                    cnADODB = Nothing
                End If
-           Catch ex As Exception
-               ' Errors are logged with the method name and are not rethrown, so the caller
-               ' cannot tell that the save failed.
-               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
            End Try
        End Sub
 	
@@ -106,6 +114,7 @@ Partial Public Class SavedFilter
            Dim strFieldValue As String
            Dim Ctr As Short
            Dim strConditionValueSelected As String
+           Dim blnInTrans As Boolean
            Dim rs As Object
            Dim cnADODB As Object
            Try
@@ -117,9 +126,11 @@ Partial Public Class SavedFilter
                'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Open. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                cnADODB.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source = " & strDBName)
                If cnADODB.State Then
+                   cnADODB.BeginTrans()
+                   blnInTrans = True
                    If Len(Trim(strFilterName)) > 0 Then
                        ' This delete runs before any item is read. A failure while reading or
-                       ' inserting leaves the old conditions removed.
+                       ' inserting rolls the delete back.
                        DeleteSavedFilterRows(cnADODB, "tblSavedFilterConditions", strFilterName, ReportTypeValue, strReportID, strTableName)
                    End If
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -153,9 +164,16 @@ Partial Public Class SavedFilter
                        Next
                        rs.Close()
                    End If
+                   cnADODB.CommitTrans()
+                   blnInTrans = False
                    'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Close. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                    cnADODB.Close()
                End If
+           Catch ex As Exception
+               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
+               If blnInTrans Then cnADODB.RollbackTrans()
+               Throw
+           Finally
                'UPGRADE_NOTE: Object rs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                If Not rs Is Nothing Then
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs.State. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -170,8 +188,6 @@ Partial Public Class SavedFilter
                    'UPGRADE_NOTE: Object cnADODB may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                    cnADODB = Nothing
                End If
-           Catch ex As Exception
-               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
            End Try
        End Sub
 	
@@ -211,6 +227,9 @@ Partial Public Class SavedFilter
                    'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Close. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                    cnADODB.Close()
                End If
+           Catch ex As Exception
+               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
+           Finally
                'UPGRADE_NOTE: Object rs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                If Not rs Is Nothing Then
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs.State. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -225,8 +244,6 @@ Partial Public Class SavedFilter
                    'UPGRADE_NOTE: Object cnADODB may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                    cnADODB = Nothing
                End If
-           Catch ex As Exception
-               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
            End Try
        End Sub
 	
@@ -245,6 +262,7 @@ Partial Public Class SavedFilter
            ' assign the constant to that variable and substitute the variable for the constant
            ' in the parameter list of the called procedure.
            '---
+           Dim blnInTrans As Boolean
            Dim rs As Object
            Dim cnADODB As Object
            Try
@@ -253,6 +271,8 @@ Partial Public Class SavedFilter
                'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Open. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                cnADODB.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source = " & strDBName)
                If cnADODB.State Then
+                   cnADODB.BeginTrans()
+                   blnInTrans = True
                    If Len(Trim(strFilterName)) > 0 Then
                        ' ReportTypeValue defaults to ReportTypeUnknown here, unlike the other
                        ' save methods. The delete then removes only rows saved under whatever
@@ -278,9 +298,16 @@ Partial Public Class SavedFilter
                        rs.Update()
                        rs.Close()
                    End If
+                   cnADODB.CommitTrans()
+                   blnInTrans = False
                    'UPGRADE_WARNING: Couldn't resolve default property of object cnADODB.Close. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                    cnADODB.Close()
                End If
+           Catch ex As Exception
+               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
+               If blnInTrans Then cnADODB.RollbackTrans()
+               Throw
+           Finally
                'UPGRADE_NOTE: Object rs may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                If Not rs Is Nothing Then
                    'UPGRADE_WARNING: Couldn't resolve default property of object rs.State. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
@@ -295,8 +322,6 @@ Partial Public Class SavedFilter
                    'UPGRADE_NOTE: Object cnADODB may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
                    cnADODB = Nothing
                End If
-           Catch ex As Exception
-               Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("SavedFilters", System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Description)
            End Try
        End Sub
 

@@ -42,6 +42,25 @@ Namespace Global.ADODB
             Jet.Close()
             Jet = Nothing
         End Sub
+
+        ''' <summary>A transaction of the SQLite file, so every statement of the connection is in it; closing rolls back.</summary>
+        Private _transaction As Mono.Data.Sqlite.SqliteTransaction
+
+        Public Function BeginTrans() As Integer
+            If Jet Is Nothing OrElse Jet.Sqlite Is Nothing Then Throw New JetException("Operation is not allowed when the object is closed.", &H800A0E78)
+            _transaction = Jet.Sqlite.BeginTransaction()
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            _transaction.Commit()
+            _transaction = Nothing
+        End Sub
+
+        Public Sub RollbackTrans()
+            _transaction.Rollback()
+            _transaction = Nothing
+        End Sub
     End Class
 
     <ProgId("ADODB.Recordset"), ComVisible(True)>
