@@ -234,13 +234,16 @@ Public Class frmSchedule
                 ' Any relative path opened after this point resolves against the data folder, not
                 ' the executable's folder.
                 Environment.CurrentDirectory = GetApplicationStartupPath()
-                If (Environment.GetCommandLineArgs.Length > 0) Then
+                If (Environment.GetCommandLineArgs.Length > 1) Then
                     If (Environment.GetCommandLineArgs()(1).Length >= 1) Then
                         TaskName = Environment.GetCommandLineArgs()(1).ToString
 
                         ' The log path is built from TaskName and currentTime, so both must be set
                         ' before this call.
-                        InitializeProductErrorLogWriter()
+                        If Not InitializeProductErrorLogWriter() Then
+                            IsRunbyScheduler = True
+                            Return
+                        End If
                         InitializeProductInfo()
                         If CheckEval() Then
                             Me.Show()
@@ -251,10 +254,11 @@ Public Class frmSchedule
                                 ' holds the scratch databases that Disposed deletes.
                                 applicationPath = GetApplicationStartupPath.TrimEnd("\") & "\Power Export\" & TaskName & "\" & currentTime
                                 If CheckandCreateDB(applicationPath) = False Then
-
+                                    IsRunbyScheduler = True
                                     Return
                                 End If
                             Else
+                                IsRunbyScheduler = True
                                 Return
                             End If
                             Exit Sub
@@ -265,7 +269,7 @@ Public Class frmSchedule
                     End If
                 Else
 
-                    ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, "No task name at run time")
+                    If InitializeProductErrorLogWriter() Then ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, "No task name at run time")
                     IsRunbyScheduler = True
                 End If
             Catch ex As Exception
@@ -505,6 +509,7 @@ Public Class frmSchedule
             objDataBase.CloseConnection(cnInfo)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
+            objDataBase.CloseConnection(cnInfo)
         Finally
 
             objDataBase = Nothing
@@ -1579,6 +1584,7 @@ Public Class frmSchedule
                         ' The trailing ")" closes the group that the first condition opened with "
                         ' AND ( ".
                         ResultQuery = "Select Distinct " & filterTname & " from " & tableName & " where [Server Name] = " & objDataBase.Quotes(_serverName) & " " & updatedFields & ")"
+                        objDataBase.CloseConnection(cnAdvancedFilters)
 
                     End If
 
@@ -1723,6 +1729,7 @@ Public Class frmSchedule
                         Else
                             ResultQuery = "Select Distinct " & filterTname & " from " & tableName & " " & advancedFilterWhereClause & " " & updatedFields & ")"
                         End If
+                        objDataBase.CloseConnection(cnAdvancedFilters)
 
 
 
