@@ -25,14 +25,17 @@ Namespace My
                     ' The path matches the log writer's ErrorLogPath. Trimming the trailing
                     ' backslash gives one separator: "C:\ProgramData\ARKIIS7\" becomes
                     ' "C:\ProgramData\ARKIIS7\ARKIISErrorLog.txt".
-                    If File.Exists(RetrieveDataFromInstallState("ProgramData").TrimEnd("\"c) & "\ARKIISErrorLog.txt") = True Then
-                        'Delete error log file from the program data folder
-                        ErrorLog.CloseErrorLogWriter(Me.errorLogWriter)
-                        File.Delete(RetrieveDataFromInstallState("ProgramData").TrimEnd("\"c) & "\ARKIISErrorLog.txt")
-                    End If
+                    Try
+                        If File.Exists(RetrieveDataFromInstallState("ProgramData").TrimEnd("\"c) & "\ARKIISErrorLog.txt") = True Then
+                            'Delete error log file from the program data folder
+                            ErrorLog.CloseErrorLogWriter(Me.errorLogWriter)
+                            File.Delete(RetrieveDataFromInstallState("ProgramData").TrimEnd("\"c) & "\ARKIISErrorLog.txt")
+                        End If
+                    Catch
+                        ' A failure to remove the error log does not affect the running removal.
+                    End Try
                 Catch ex As Exception
-                    ' Any failure here, including from the log deletion, shows the manual-removal
-                    ' message.
+                    ' A failure to start the installer shows the manual-removal message.
                     MessageBox.Show("ARKIIS Uninstall Wizard is unable to invoke Windows Installer program to remove ARKIIS application" + vbCrLf + vbCrLf + ex.Message + "Please uninstall ARKIIS application manually using 'Add/Remove programs' applet available in the Control Panel", "ARKIIS Uninstall Wizard", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     'Invoke Add/Remove Programs applet
                     Try
