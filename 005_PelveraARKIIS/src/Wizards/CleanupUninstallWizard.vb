@@ -144,6 +144,10 @@ Partial Public Class CleanupUninstallWizard
     End Sub
 
     Public Sub Finish() Implements IWizardClose.Finish
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf Finish))
+            Exit Sub
+        End If
         Try
 
             Dim isFinishSuccess As Boolean = Me.Navigator.Navigate("finish")
