@@ -94,7 +94,7 @@ Namespace Wizards.Views
                     CleanTaskEntries()
                 End If
             Catch ex As Exception
-                Throw New ApplicationException("Could not complete the cleanup process", ex)
+                ErrorLog.ActiveErrorLogWriter.WriteToLog("TaskCleaner.Startup", "DoCleanup", "Could not complete the cleanup process", ex.Message)
             Finally
                 ' Finish is enabled and the wizard closed whether or not cleanup succeeded.
                 _canFinish = True
@@ -104,8 +104,9 @@ Namespace Wizards.Views
 
         Function CleanScheduledTasks() As Boolean
 
-            ' Starts as success and stays True if the database cannot be opened or the table is
-            ' empty; a failed read or any task that fails to delete turns it False.
+            ' Starts as success and stays True if there is no database file or the table is
+            ' empty; a database that cannot be opened, a failed read or any task that fails to
+            ' delete turns it False.
             CleanScheduledTasks = True
             Dim DttableList As DataTable = Nothing
             Dim Row As DataRow = Nothing
@@ -161,6 +162,8 @@ Namespace Wizards.Views
                             Next
                         End If
                     End If
+                ElseIf System.IO.File.Exists(DatabasePath) Then
+                    CleanScheduledTasks = False
                 End If
             Catch ex As Exception
                 CleanScheduledTasks = False
@@ -222,6 +225,10 @@ Namespace Wizards.Views
         End Sub
 
         Private Sub updatableObject_ProcessStatusUpdate(ByVal sender As Object, ByVal e As Pelvera.Office.Application.UI.ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(Sub() updatableObject_ProcessStatusUpdate(sender, e)))
+                Return
+            End If
             Me.CleanupProcessLabel.Text = e.StatusText
             Me.CleanupProcessLabel.Refresh()
             ' The bar uses the marquee style, which does not draw this value.
