@@ -303,7 +303,7 @@ ErrHandler:
             'Construct the SQL statement
             If Not IsNothing(Trim(strTableName)) Then
                 If Not IsNothing(Trim(strFieldName)) Then
-                    If IsNothing(Trim(strWhereCondition)) Then
+                    If Trim(strWhereCondition) = "" Then
                         ' The value is placed into the SQL text unchanged, so text values must
                         ' already be quoted, for example by Quotes.
                         strSQLQuery = "UPDATE " & strTableName & " SET " & strFieldName & " = " & varDefaultFieldValue

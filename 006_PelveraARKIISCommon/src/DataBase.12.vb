@@ -41,6 +41,7 @@ Partial Public Class DataBase
             Dim IndexNumber, iFieldNumber As Short
             Dim varConnection As Object = Nothing
             Dim varRecordset As Object = Nothing
+            FieldsList = Nothing
             If OpenADODBConnection(varConnection, MDBName) Then
                 If OpenRecordSet(varRecordset, strQuery, varConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer, True) Then
 
@@ -359,7 +360,6 @@ Error_handler:
                         AddFieldNamewithSetBracesforObject = True
                     Else
                         aFieldList(strBuilder) = iFieldName
-                        AddFieldNamewithSetBracesforObject = False
                     End If
                     strBuilder = strBuilder + 1
                 Next
@@ -481,9 +481,10 @@ Error_handler:
 
             If OpenConnection(objConnection, strDBName) Then
 
-                If (Not IsNothing(Trim(strTableName))) AndAlso (Not IsNothing(Trim(strFieldName))) AndAlso (Not IsNothing(Trim(strWhereCondition))) Then
+                If (Trim(strTableName) <> String.Empty) AndAlso (Trim(strFieldName) <> String.Empty) Then
 
-                    objDataAdapter.UpdateCommand = New OleDbCommand("UPDATE " & strTableName & " SET " & strFieldName & " = ? WHERE " & strWhereCondition, objConnection)
+                    ' Without a where condition every row gets the default value.
+                    objDataAdapter.UpdateCommand = New OleDbCommand("UPDATE " & strTableName & " SET " & strFieldName & " = ?" & IIf(Trim(strWhereCondition) <> String.Empty, " WHERE " & strWhereCondition, ""), objConnection)
 
                     objDataAdapter.UpdateCommand.Parameters.Add("@" + paramName, OleDbType.VarChar, 1024, paramName).Value = varDefaultFieldValue
 
