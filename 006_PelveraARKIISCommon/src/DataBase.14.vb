@@ -133,6 +133,7 @@ Partial Public Class DataBase
                         Exit For
                     Next
                 Next
+                EnumerateFavoritesGroupsforListView = True
                 ' Passing IntPtr.Zero to LockWindowUpdate releases any window update lock. It is
                 ' called on both the success and error paths so the tree can repaint.
                 UIManagement.LockWindowUpdate(IntPtr.Zero)
@@ -179,12 +180,12 @@ Partial Public Class DataBase
                         IsGroupNameDataEmpty = True
                     End If
                 Next
-                CloseConnection(dbcon)
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", MethodBase.GetCurrentMethod().Name, ex.Message)
             IsGroupNameDataEmpty = False
         Finally
+            CloseConnection(dbcon)
             dbcon = Nothing
             ResultAdapter = Nothing
             If (Not resultDS Is Nothing) Then
@@ -210,6 +211,8 @@ Partial Public Class DataBase
 
         websiteTempValue = String.Empty
         propertyTempValue = String.Empty
+        _headerWebsiteValue = String.Empty
+        _headerProperties = String.Empty
         Try
             reportPath = String.Empty
             ' File number 1 is fixed. The Catch block closes the same number so a failed export
@@ -258,8 +261,8 @@ Partial Public Class DataBase
                 If gridFormView.Visible = True Then
                     PrintLine(1, "<TR>")
                     ' When a row's first cell repeats the previous one, it is left blank so
-                    ' consecutive rows read as one group. _headerWebsiteValue is a field, so it
-                    ' keeps its value between calls.
+                    ' consecutive rows read as one group. _headerWebsiteValue is a field, reset
+                    ' at the start of each export.
                     websiteTempValue = gridFormView.Cells(0).Value
                     If websiteTempValue = _headerWebsiteValue Then
                         PrintLine(1, "<TD Border-Right:1Px Solid;;Vertical-Align:Top;Font-Size:15 style=background-color:buttonface;Color:WindowText;border-style:outset>  </TD>")
@@ -363,8 +366,8 @@ Partial Public Class DataBase
                 ' the caller omits it.
                 Adap.InsertCommand.Parameters.Add("@Use this Group", OleDbType.Boolean, 1024, "Use this Group").Value = usethisGroup
                 Adap.InsertCommand.ExecuteNonQuery()
+                CollectFavoritesWebSites = True
             End If
-            CollectFavoritesWebSites = True
         Catch ex As Exception
             ' An insert failure is logged and reported as False. The connection is still closed in
             ' Finally.
