@@ -50,6 +50,7 @@ Partial Public Class DataBase
             Call CloseConnection(CN)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", " IsGroupNameSelected", ex.Message)
+            Call CloseConnection(CN)
             drData = Nothing
             cmdSQL = Nothing
             CN = Nothing
@@ -155,10 +156,10 @@ Partial Public Class DataBase
                 dbBuilderAdp.InsertCommand.ExecuteNonQuery()
 
             End If
-            Me.CloseConnection(CN)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
+            Me.CloseConnection(CN)
             If Not dbBuilderAdp.InsertCommand Is Nothing Then
                 dbBuilderAdp.InsertCommand.Dispose()
                 dbBuilderAdp.InsertCommand = Nothing
@@ -281,10 +282,10 @@ Partial Public Class DataBase
                     Next
                 End If
             End If
-            Call Me.CloseConnection(CN)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
+            Call Me.CloseConnection(CN)
             CN = Nothing
             If Not dbBuilderAdp.InsertCommand Is Nothing Then
                 dbBuilderAdp.InsertCommand.Dispose()
@@ -523,6 +524,7 @@ Partial Public Class DataBase
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            Me.CloseConnection(CN)
             CN = Nothing
         Finally
             _reader = Nothing
