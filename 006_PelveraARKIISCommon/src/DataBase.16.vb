@@ -107,11 +107,11 @@ Partial Public Class DataBase
                 cmd.Connection = cnCreateTable
                 reportTableName = customReportName.Trim()
                 reportTableName = reportTableName.Replace(" ", "_")
-                cmd.CommandText = "CREATE TABLE " & BracketIdentifier("tblData_" & reportTableName.Trim()) & "(" & defaultSelectedFieldsString & "," & customSelectedFields & ",[Last Scanned Date] DateTime)"
+                cmd.CommandText = "CREATE TABLE " & BracketIdentifier("tblData_" & reportTableName.Trim()) & "(" & defaultSelectedFieldsString & If(customSelectedFields <> String.Empty, "," & customSelectedFields, "") & ",[Last Scanned Date] DateTime)"
                 cmd.ExecuteNonQuery()
             End If
             If isEditReports = True Then
-                UpdateFilter(customReportName.Trim(), ReportTypeEnum.ReportTypeCustomReport, filedsToUpdate & ", " & customSelectedFieldsStr & ", [Last Scanned Date]", "SavedFilters.src")
+                UpdateFilter(customReportName.Trim(), ReportTypeEnum.ReportTypeCustomReport, filedsToUpdate & If(customSelectedFieldsStr <> String.Empty, ", " & customSelectedFieldsStr, "") & ", [Last Scanned Date]", "SavedFilters.src")
                 Dim quickFilterApplied As Boolean = False
                 IsQuickFilterApplied(customReportName.Trim(), ReportTypeEnum.ReportTypeCustomReport, quickFilterApplied, "")
                 If quickFilterApplied = True Then
@@ -369,7 +369,11 @@ Partial Public Class DataBase
             Populate = alternativeTitleCollection
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            Populate = alternativeTitleCollection
         Finally
+            If Not drTable Is Nothing Then
+                drTable.Close()
+            End If
             objCmd = Nothing
             drTable = Nothing
             alternativeTitleCollection = Nothing
@@ -452,6 +456,7 @@ Partial Public Class DataBase
                     customFieldsCollection = Nothing
                     Dim cmdinsert As OleDbCommand
                     cmdinsert = Nothing
+                    Try
                     If OpenConnection(customFieldsCollection, dataCollectionPath) = True Then
                         cmdinsert = New OleDbCommand(dataQuery, customFieldsCollection)
                         drInsert = cmdinsert.ExecuteReader()
@@ -466,7 +471,7 @@ Partial Public Class DataBase
                                             getValuesfromDataGrid = CStr(drInsert.GetDouble(columnCount))
                                             rowValues.Append(getValuesfromDataGrid & ",")
                                         Else
-                                            getValuesfromDataGrid = drInsert.GetString(columnCount)
+                                            getValuesfromDataGrid = Convert.ToString(drInsert.GetValue(columnCount))
                                             rowValues.Append("'" & getValuesfromDataGrid.Replace("'", "''") & "'" & ",")
                                         End If
                                         columnCount = columnCount + 1
@@ -493,11 +498,12 @@ Partial Public Class DataBase
                                 cmdDefault = Nothing
                             End If
                         End If
-                        CloseConnection(customFieldsCollection)
-                        customFieldsCollection = Nothing
                         drInsert = Nothing
                         cmdinsert = Nothing
                     End If
+                    Finally
+                        CloseConnection(customFieldsCollection)
+                    End Try
                 End If
             End If
         Catch ex As Exception
