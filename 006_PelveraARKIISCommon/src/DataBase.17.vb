@@ -132,6 +132,7 @@ Partial Public Class DataBase
                         fieldsCollection(i) = reader.GetName(i)
                     Next i
                 End If
+                GetFieldsCollection = True
             End If
             ' The reference is handed to the caller before Finally clears the local, so the caller
             ' keeps the array.
@@ -242,6 +243,10 @@ Partial Public Class DataBase
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
+            If dataReader IsNot Nothing Then
+                dataReader.Close()
+            End If
+            objDataBase.CloseConnection(connBase)
             objDataBase = Nothing
             dbCommand = Nothing
             dataReader = Nothing
@@ -279,7 +284,7 @@ Partial Public Class DataBase
                 Else
                     Call IsAdvancedFilterApplied(reportID, reportType, advancedFilterApplied, advancedFilterName) 'Check whether Advanced filter is applied
                     If advancedFilterApplied Then
-                        finalQuery = DisplayAdvancedFilterCondition(reportID, reportType, advancedFilterName, currentQuery, isGroupLevel, False, "")
+                        finalQuery = DisplayAdvancedFilterCondition(reportID, reportType, advancedFilterName, currentQuery, isGroupLevel, istempCustomReportTable, tempTableName)
                     End If
                 End If
             End If
@@ -467,8 +472,8 @@ Partial Public Class DataBase
                                         End If
                                         strResultQuery = "Select Distinct " + strFieldName + " from " + strTableName + " " + strStartingConditiontoInputQuery + ")"
                                     End If
-                                    ' Cleanup happens only on the success path. An exception
-                                    ' leaves the connection to the Catch, which only logs.
+                                    ' Cleanup here covers the success path. On an exception
+                                    ' the Catch closes the connection.
                                     Call CloseConnection(connBase)
                                     dbCommand.Dispose()
                                     dbCommand = Nothing
@@ -487,6 +492,10 @@ Partial Public Class DataBase
             Return strQuickFilterQuery
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+            If dbCommand IsNot Nothing Then
+                dbCommand.Dispose()
+            End If
+            Call CloseConnection(connBase)
             Return String.Empty
         Finally
             objDataBase = Nothing
