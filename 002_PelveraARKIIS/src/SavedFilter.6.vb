@@ -263,6 +263,7 @@ Catch1:
         Dim objADOXCatalog As Object = CreateObject("ADOX.Catalog")
 
         objADOXCatalog.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strPath)
+        objADOXCatalog.ActiveConnection.Close()
 
         objADOXCatalog = Nothing
 

@@ -31,6 +31,7 @@ Partial Public Class DataBase
             For intCount = 0 To UBound(varFieldList)
                 objComboBox.Items.Add(Trim(varFieldList(intCount)))
             Next
+            LoadFieldstoComboBoxforAdvancedFilter = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         End Try
@@ -45,6 +46,7 @@ Partial Public Class DataBase
             For intCount = 0 To UBound(varfieldlist)
                 objcomboBox.Items.Add(varfieldlist(intCount))
             Next
+            LoadFieldstoComboBoxObjects = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         End Try
@@ -82,6 +84,7 @@ Partial Public Class DataBase
             ' Catalog.Create fails when the file already exists. That case is logged and returns
             ' False.
             cat.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & mdbPath)
+            cat.ActiveConnection.Close()
             CreateMDB = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", "CreateMDB", ex.Message)
@@ -119,6 +122,7 @@ Partial Public Class DataBase
                         DeleteRecordForTablesCommon("Delete * from " & TableDefinition, MDBFilepath)
                     End If
                 Next
+                cat.ActiveConnection.Close()
 
             Next
             GetTableorDeletefromMDB = True

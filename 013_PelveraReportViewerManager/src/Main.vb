@@ -180,7 +180,7 @@ Public Class Main
     Private Sub WriteMdb(ByVal target As String)
         If File.Exists(target) Then File.Delete(target)
         Dim connectionString As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & target
-        CreateObject("ADOX.Catalog").Create(connectionString)
+        CreateObject("ADOX.Catalog").Create(connectionString).Close()
         Using connection As New OleDb.OleDbConnection(connectionString)
             connection.Open()
             WriteMdbTable(connection, ReportName(), _report.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName).ToList(),

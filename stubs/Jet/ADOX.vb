@@ -10,6 +10,7 @@ Namespace Global.ADOX
     <ProgId("ADOX.Catalog"), ComVisible(True)>
     Public Class Catalog
         Private _path As String
+        Private _connection As ADODB.Connection
 
         ''' <summary>Creates the database file of the connection string; fails when it exists.</summary>
         Public Function Create(ConnectString As String) As Object
@@ -22,15 +23,20 @@ Namespace Global.ADOX
                 cmd.ExecuteNonQuery()
             End Using
             _path = path
-            Dim result As New ADODB.Connection()
-            result.Open(ConnectString)
-            Return result
+            _connection = New ADODB.Connection()
+            _connection.Open(ConnectString)
+            Return _connection
         End Function
 
-        ''' <summary>A connection string or an open ADODB.Connection.</summary>
+        ''' <summary>Set: a connection string or an open ADODB.Connection. Get: the catalog's
+        ''' ADODB.Connection (opened at the first get after a string), which the caller may Close.</summary>
         Public Property ActiveConnection As Object
             Get
-                Return _path
+                If _connection Is Nothing Then
+                    _connection = New ADODB.Connection()
+                    _connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _path)
+                End If
+                Return _connection
             End Get
             Set(value As Object)
                 Dim cn As ADODB.Connection = TryCast(value, ADODB.Connection)
@@ -38,6 +44,7 @@ Namespace Global.ADOX
                 path = JetPath.Resolve(path)
                 If Not File.Exists(path) Then Throw New JetException("Could not find file '" & path & "'.")
                 _path = path
+                _connection = cn
             End Set
         End Property
 
