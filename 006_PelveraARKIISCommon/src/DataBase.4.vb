@@ -175,6 +175,7 @@ Partial Public Class DataBase
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodInfo.GetCurrentMethod().Name, ex.Message)
             Return False
         Finally
+            dbCommand.Dispose()
             dbCommand = Nothing
             ' Runs on every path, including the one where CreateMDB returned False and
             ' dbConnection is still Nothing.
