@@ -180,6 +180,7 @@ Partial Public Class DataBase
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             returnValue = False
         Finally
+            cmdCreateTables.Dispose()
             cmdCreateTables = Nothing
             ' myConn is still Nothing here whenever CreateMDB returned False, so
             ' CloseConnection is reached with a connection that was never opened.
