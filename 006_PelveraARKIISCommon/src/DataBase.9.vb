@@ -183,13 +183,14 @@ End Function
                         End If
                     End While
                 End If
-                CType(Me, DataBase).CloseConnection(result)
             End If
 
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
+            If drReader IsNot Nothing Then drReader.Close()
+            Call CType(Me, DataBase).CloseConnection(result)
             result = Nothing
             myReportCommand = Nothing
             drReader = Nothing
