@@ -205,7 +205,7 @@ Partial Public Class DataBase
             End If
             objCommand = Nothing
             objMplicitLock = Nothing
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
         End Try
     End Sub
 
@@ -311,7 +311,7 @@ Partial Public Class DataBase
                 dsResult = Nothing
             End If
             objCommand = Nothing
-            Cursor.Current = Cursors.WaitCursor
+            Cursor.Current = Cursors.Default
         End Try
 
 
