@@ -52,7 +52,6 @@ Partial Public Class DataBase
                         bFlag = True
                     Else
                         newFields(count) = strField
-                        bFlag = False
                     End If
                     count = count + 1
                 Next
@@ -92,8 +91,8 @@ Partial Public Class DataBase
                     oleDbDA.InsertCommand.Parameters.Add("@Advanced Filter", OleDbType.Boolean, 1024, "Advanced Filter").Value = advancedFilterApplied
                     oleDbDA.InsertCommand.ExecuteNonQuery()
                     oleDbDA = Nothing
+                    Return True
                 End If
-                Return True
             Catch ex As Exception
                 ErrorLog.ActiveErrorLogWriter.WriteToLog("Filter", MethodBase.GetCurrentMethod().Name, ex.Message)
                 Return False
@@ -151,6 +150,7 @@ Partial Public Class DataBase
                     Exit For
                 Next
                 UIManagement.LockWindowUpdate(IntPtr.Zero)
+                Return True
             End If
             Return False
 
@@ -203,8 +203,9 @@ Partial Public Class DataBase
                     Exit For
                 Next
                 UIManagement.LockWindowUpdate(IntPtr.Zero)
+                Return True
             End If
-            Return True
+            Return False
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", MethodBase.GetCurrentMethod().Name, ex.Message)
@@ -268,7 +269,7 @@ Partial Public Class DataBase
             'First Get the field name and strip off from the string
             lngFieldNameStartPos = InStr(strRemainingString, "[")
             lngFieldNameEndPos = InStr(strRemainingString, "]")
-            strFieldName = Mid(strRemainingString, lngFieldNameStartPos, lngFieldNameEndPos)
+            strFieldName = Mid(strRemainingString, lngFieldNameStartPos, lngFieldNameEndPos - lngFieldNameStartPos + 1)
             fieldName = strFieldName
 
             'Now you have to strip the square braces from the string - Ex: [Cutoff Date] = Cutoff Date
