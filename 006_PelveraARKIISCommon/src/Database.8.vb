@@ -353,8 +353,8 @@ Partial Public Class DataBase
                 ' quoted, for example with Quotes.
                 oleDbCommand.CommandText = deleteQuery
                 oleDbCommand.ExecuteNonQuery()
+                DeleteRecord = True
             End If
-            DeleteRecord = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodBase.GetCurrentMethod().Name, "Query: " + deleteQuery + "Error Message: " + ex.Message)
             DeleteRecord = False
@@ -380,8 +380,8 @@ Partial Public Class DataBase
                 oleDbCommand.Connection = oleDbConnection
                 oleDbCommand.CommandText = updateQuery
                 oleDbCommand.ExecuteNonQuery()
+                UpdateRecord = True
             End If
-            UpdateRecord = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             UpdateRecord = False
