@@ -145,9 +145,9 @@ Public Class frmSchedule
                 Dim objStaticMethodUsageWarning1 As System.Runtime.Serialization.Formatters.Soap.SoapFormatter = Nothing
                 Dim objStaticMethodUsageWarning As Hashtable = Nothing
                 Try
-                    ' The file is opened with FileShare.None, so while it is open other readers
-                    ' fail. A failure to open here falls back to the default folder.
-                    input = New FileStream(installState, FileMode.Open, FileAccess.Read, FileShare.None)
+                    ' FileShare.Read lets other readers open this file while it is being read. A
+                    ' failure to open here falls back to the default folder.
+                    input = New FileStream(installState, FileMode.Open, FileAccess.Read, FileShare.Read)
                     objStaticMethodUsageWarning1 = New System.Runtime.Serialization.Formatters.Soap.SoapFormatter
                     objStaticMethodUsageWarning = DirectCast(objStaticMethodUsageWarning1.Deserialize(input), Hashtable)
                     If Not (objStaticMethodUsageWarning Is Nothing) And objStaticMethodUsageWarning.ContainsKey("_reserved_nestedSavedStates") Then

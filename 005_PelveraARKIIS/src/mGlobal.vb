@@ -35,9 +35,8 @@ Module mGlobal
                 Dim objSoapFormatter As SoapFormatter = Nothing
                 Dim htproperties As Hashtable = Nothing
                 Try
-                    ' The file is opened for exclusive reading, so if another process holds it
-                    ' open the open throws and the fallback folder is returned.
-                    objStream = New FileStream(installStateFile, FileMode.Open, FileAccess.Read, FileShare.None)
+                    ' FileShare.Read lets other readers open this file while it is being read.
+                    objStream = New FileStream(installStateFile, FileMode.Open, FileAccess.Read, FileShare.Read)
                     objSoapFormatter = New SoapFormatter
                     htproperties = DirectCast(objSoapFormatter.Deserialize(objStream), Hashtable)
 

@@ -77,9 +77,9 @@ Public Class Product
                 Dim sf As SoapFormatter = Nothing
                 Dim objTable As Hashtable = Nothing
                 Try
-                    ' FileShare.None makes any other open of this file fail while it is being
+                    ' FileShare.Read lets other readers open this file while it is being
                     ' read.
-                    fs = New FileStream(sInstallStateFileName, FileMode.Open, FileAccess.Read, FileShare.None)
+                    fs = New FileStream(sInstallStateFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
                     sf = New SoapFormatter()
                     objTable = CType(sf.Deserialize(fs), Hashtable)
 
