@@ -238,8 +238,9 @@ Partial Public Class dataCollector
                         End With
 
                         _dataAdapter.InsertCommand.ExecuteNonQuery()
-                        ' Only the adapter's reference is cleared here. The Finally block disposes
+                        ' The executed command is disposed and detached here. The Finally block disposes
                         ' whatever command is still attached when the method exits.
+                        _dataAdapter.InsertCommand.Dispose()
                         _dataAdapter.InsertCommand = Nothing
 
                     Next propertyNode
@@ -247,6 +248,7 @@ Partial Public Class dataCollector
 
                     ' For an entry that is not a group, the property attributes are read from the
                     ' entry itself rather than from a child.
+                    group = ""
                     propertyName = groupNode.GetAttributeValue("name")
                     allowAnonymous = groupNode.GetAttributeValue("allowAnonymous")
                     customProviderData = groupNode.GetAttributeValue("customProviderData")
@@ -306,6 +308,7 @@ Partial Public Class dataCollector
                     End With
 
                     _dataAdapter.InsertCommand.ExecuteNonQuery()
+                    _dataAdapter.InsertCommand.Dispose()
                     _dataAdapter.InsertCommand = Nothing
                 End If
 
