@@ -22,7 +22,7 @@ Partial Public Class dataCollector
         Dim validationKeyArray() As String = Nothing
         Dim dataAdded As Boolean = False
         Try
-            ' The numeric validation value is mapped to a name. A value outside 0 to 3 leaves
+            ' The numeric validation value is mapped to a name. A value outside 0 to 6 leaves
             ' validationMethod empty, and the row is still inserted.
             valueId = _section.GetAttributeValue("validation")
             Select Case valueId
@@ -34,6 +34,12 @@ Partial Public Class dataCollector
                     validationMethod = "3DES"
                 Case 3
                     validationMethod = "AES"
+                Case 4
+                    validationMethod = "HMACSHA256"
+                Case 5
+                    validationMethod = "HMACSHA384"
+                Case 6
+                    validationMethod = "HMACSHA512"
             End Select
             decryptionMethod = _section.GetAttributeValue("decryption")
             validationKey = _section.GetAttributeValue("validationKey")
@@ -371,6 +377,7 @@ Partial Public Class dataCollector
                     "Validate Request").Value = validateRequest
                 dacommand1.InsertCommand.ExecuteNonQuery()
                 ' After this, Finally only sees a command left over from an iteration that threw.
+                dacommand1.InsertCommand.Dispose()
                 dacommand1.InsertCommand = Nothing
             Next
             blnresult = True
