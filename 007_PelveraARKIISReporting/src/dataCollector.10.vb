@@ -152,6 +152,7 @@ Partial Public Class dataCollector
                     ' severity. A rule with no trace areas writes nothing. Rows inserted before a
                     ' failure stay in the table.
                     da.InsertCommand.ExecuteNonQuery()
+                    da.InsertCommand.Dispose()
                     ' A new command is built for every row, so no parameters carry over. Clearing
                     ' the reference here means the Finally block only disposes a command left
                     ' behind by a failure.
@@ -257,6 +258,7 @@ Partial Public Class dataCollector
                 strType = item.RawAttributes.Item("mimeType")
                 da.InsertCommand.Parameters.Add("@MIME Type", OleDbType.VarChar, 1024, "MIME Type").Value = strType
                 da.InsertCommand.ExecuteNonQuery()
+                da.InsertCommand.Dispose()
                 ' Each mapping gets a fresh command, and clearing it leaves the Finally block only
                 ' a command from a failed row.
                 da.InsertCommand = Nothing
