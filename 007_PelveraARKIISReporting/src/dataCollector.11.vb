@@ -103,6 +103,7 @@ Partial Public Class dataCollector
                 _tblHTTPDataAdapater.InsertCommand.ExecuteNonQuery()
                 ' Cleared so the Finally block only disposes a command left over by a row that
                 ' failed.
+                _tblHTTPDataAdapater.InsertCommand.Dispose()
                 _tblHTTPDataAdapater.InsertCommand = Nothing
                 _HTTPElement = Nothing
             Next
