@@ -192,6 +192,7 @@ Partial Public Class dataCollector
                 compAdapter.InsertCommand.Parameters.Add("@Default Language", OleDbType.VarChar, 1024, "Default Language").Value = defaultLanguage
                 compAdapter.InsertCommand.Parameters.Add("@Temporary Directory", OleDbType.VarChar, 1024, "Temporary Directory").Value = tempDirectory
                 compAdapter.InsertCommand.ExecuteNonQuery()
+                compAdapter.InsertCommand.Dispose()
                 ' Clearing the property after a successful row means the Finally block only
                 ' disposes a command left over from a row that failed.
                 compAdapter.InsertCommand = Nothing
