@@ -422,6 +422,7 @@ Partial Public Class dataCollector
                 objDataAdapter.InsertCommand.ExecuteNonQuery()
 
                 'Release the command before the next setting.'
+                objDataAdapter.InsertCommand.Dispose()
                 objDataAdapter.InsertCommand = Nothing
             Next
 
@@ -576,6 +577,7 @@ Partial Public Class dataCollector
                 objDataAdapter.InsertCommand.ExecuteNonQuery()
 
                 'Release the command before the next connection string.'
+                objDataAdapter.InsertCommand.Dispose()
                 objDataAdapter.InsertCommand = Nothing
             Next
             'set the return value as true.'
@@ -591,7 +593,7 @@ Partial Public Class dataCollector
 
             ' Releases all reference from objcommand and objDataAdapter.'
             If Not (objDataAdapter.InsertCommand Is Nothing) Then
-                objDataAdapter.Dispose()
+                objDataAdapter.InsertCommand.Dispose()
                 objDataAdapter.InsertCommand = Nothing
             End If
             If Not (objDataAdapter Is Nothing) Then
