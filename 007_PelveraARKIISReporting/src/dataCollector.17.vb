@@ -97,7 +97,7 @@ Partial Public Class dataCollector
             processOrphaningIdentity = processModelObject.GetAttributeValue("identityType")
             ' processOrphaningIdentity is a String compared against numbers, so the text is
             ' converted to a number for each case, and text that isn't numeric throws. A number
-            ' outside 0 to 3 matches no case. The identity then keeps its initial empty string,
+            ' outside 0 to 4 matches no case. The identity then keeps its initial empty string,
             ' and that empty string is what gets stored.
             Select Case processOrphaningIdentity
                 Case 0
@@ -108,6 +108,8 @@ Partial Public Class dataCollector
                     processOrphaningUserCredentials = "NetworkService"
                 Case 3
                     processOrphaningUserCredentials = "SpecificUser"
+                Case 4
+                    processOrphaningUserCredentials = "ApplicationPoolIdentity"
             End Select
             Dim processOrphaningSpecificUser As String = processModelObject.GetAttributeValue("userName")
             Dim idleTimeout As Integer = GetMinuteValue(CType(processModelObject.GetAttributeValue("idleTimeout"), TimeSpan))
@@ -265,9 +267,10 @@ Partial Public Class dataCollector
             Dim iFlag As Boolean = False
 
             ' One row is written per schedule entry, and each row repeats the memory, request and
-            ' interval values. Two scheduled times give two rows for the pool. Each pass builds a
-            ' new command, so the one disposed below is the last one built.
+            ' interval values. Two scheduled times give two rows for the pool. Each pass disposes
+            ' the previous command before building a new one, and the last one built is disposed below.
             For Each timeval In dateValue.GetCollection
+                If Not dataAdapterPeriodicRestart.InsertCommand Is Nothing Then dataAdapterPeriodicRestart.InsertCommand.Dispose()
                 dataAdapterPeriodicRestart.InsertCommand = New OleDb.OleDbCommand("INSERT INTO tblPeriodicRestart([Server name],[Application Pool Name],[Private Memory Limit (KB)],[Regular Time Interval (minutes)],[Request Limit],[Specific Times],[Virtual Memory Limit (KB)]) VALUES (?,?,?,?,?,?,?)", objCn)
                 dataAdapterPeriodicRestart.InsertCommand.Parameters.Add("@Server name", Data.OleDb.OleDbType.VarChar, 1024, "Server name").Value = _servername
                 dataAdapterPeriodicRestart.InsertCommand.Parameters.Add("@Application Pool Name", Data.OleDb.OleDbType.VarChar, 1024, "Application Pool Name").Value = applicatonPoolName
