@@ -169,6 +169,7 @@ Partial Public Class dataCollector
 
                         ' Each row is executed as soon as it is built. If a later binding
                         ' fails, the rows already executed for earlier bindings stay written.
+                        If da.InsertCommand IsNot Nothing Then da.InsertCommand.Dispose()
                         da.InsertCommand = New System.Data.OleDb.OleDbCommand("INSERT INTO [tblGeneral] ([Server name]," & _
                                                                        "[Web Site Name],[Site Index],[Type],[IP Address]," & _
                                                                        "[TCP Port],[Host Header Name],[Binding Information]," & _
@@ -215,7 +216,7 @@ Partial Public Class dataCollector
                             Case 1
                                 serverState = "Started"
                             Case 2
-                                serverState = "Paused"
+                                serverState = "Stopping"
                             Case 3
                                 serverState = "Stopped"
                         End Select
@@ -287,7 +288,7 @@ Partial Public Class dataCollector
                         Case 1
                             serverState = "Started"
                         Case 2
-                            serverState = "Paused"
+                            serverState = "Stopping"
                         Case 3
                             serverState = "Stopped"
                     End Select
