@@ -170,10 +170,9 @@ Partial Public Class dataCollector
                 ' This is reset for each profile so a policy outside 0 to 3 is stored as empty
                 ' text instead of carrying over the previous profile's label.
                 policyFlag = ""
-                policy = CStr(element.RawAttributes.Item("policy"))
-                ' The attribute text is compared with numbers, so it is converted to a number
-                ' first. Text that is not numeric raises an error, which ends the loop and is
-                ' logged.
+                policy = CStr(element.GetAttributeValue("policy"))
+                ' The attribute is read as its numeric value rather than its raw named text, so it
+                ' can be compared with the numbers below.
                 Select Case policy
                     Case 0
                         policyFlag = "Do not cache"
@@ -195,7 +194,7 @@ Partial Public Class dataCollector
                         varyByHeaders
                 kernelCachePolicy = ""
                 kernelCachePolicyFlag = ""
-                kernelCachePolicy = CStr(element.RawAttributes.Item("kernelCachePolicy"))
+                kernelCachePolicy = CStr(element.GetAttributeValue("kernelCachePolicy"))
                 Select Case kernelCachePolicy
                     Case 0
                         kernelCachePolicyFlag = "Do not cache"
@@ -216,7 +215,7 @@ Partial Public Class dataCollector
                 ' because of the reset just below.
                 location = ""
                 locationVal = ""
-                location = CStr(element.RawAttributes.Item("location"))
+                location = CStr(element.GetAttributeValue("location"))
                 Select Case location
                     Case 0
                         locationVal = "Any"
