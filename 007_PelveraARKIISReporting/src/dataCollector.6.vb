@@ -63,6 +63,7 @@ Partial Public Class dataCollector
                 daInsertIIS.InsertCommand.ExecuteNonQuery()
                 ' A new command is built for every row, so the Finally block only sees a command
                 ' left behind by a row that failed.
+                daInsertIIS.InsertCommand.Dispose()
                 daInsertIIS.InsertCommand = Nothing
             Next
             ret = True
@@ -204,6 +205,7 @@ Partial Public Class dataCollector
                 daInsertIIS.InsertCommand.Parameters.Add("@Module Type", OleDb.OleDbType.VarChar, 1024, "Module Type").Value = mCode
 
                 daInsertIIS.InsertCommand.ExecuteNonQuery()
+                daInsertIIS.InsertCommand.Dispose()
                 daInsertIIS.InsertCommand = Nothing
             Next
             ret = True
