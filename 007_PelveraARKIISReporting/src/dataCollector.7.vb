@@ -237,6 +237,7 @@ Partial Public Class dataCollector
                     ' Clearing the command lets the next pass start with no parameters. After a
                     ' full run, this also leaves the Finally block nothing to dispose for the
                     ' Windows adapter.
+                    adpWindows.InsertCommand.Dispose()
                     adpWindows.InsertCommand = Nothing
                 Next
             Else
