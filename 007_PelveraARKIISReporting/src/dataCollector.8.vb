@@ -50,6 +50,7 @@ Partial Public Class dataCollector
                 dAdapter.InsertCommand.ExecuteNonQuery()
                 ' Clearing the command after a successful insert means Finally only sees the
                 ' command of a row that failed before it was cleared.
+                dAdapter.InsertCommand.Dispose()
                 dAdapter.InsertCommand = Nothing
             Next objSection
             ' True is reached only when every filter element was inserted.
@@ -254,6 +255,7 @@ Partial Public Class dataCollector
                 dChilAdapter.InsertCommand.Parameters.Add("@Response Buffer Limit", OleDbType.VarChar, 1024, "Response Buffer Limit").Value = responseBufferLimit
 
                 dChilAdapter.InsertCommand.ExecuteNonQuery()
+                dChilAdapter.InsertCommand.Dispose()
                 dChilAdapter.InsertCommand = Nothing
             Next objSection
             ' True means the permissions row and every handler mapping row were inserted.
