@@ -253,11 +253,13 @@ Partial Public Class dataCollector
                         ' are blanked so values from an earlier File entry in the loop are not
                         ' written again.
                         url = section.RawAttributes.Item("path")
+                        isLanguageFileExists = False
                         relativeFilePath = ""
                         filePath = ""
                         rootDirPath = ""
                     Case 2
                         typeName = "Redirect"
+                        isLanguageFileExists = False
                         adp1.InsertCommand.Parameters.Add("@Type", OleDb.OleDbType.VarChar, 1024, "Type").Value = typeName
                         url = section.RawAttributes.Item("path")
                         relativeFilePath = ""
@@ -274,8 +276,9 @@ Partial Public Class dataCollector
                 adp1.InsertCommand.Parameters.Add("@URL", OleDb.OleDbType.VarChar, 1024, "URL").Value = url
 
                 adp1.InsertCommand.ExecuteNonQuery()
-                ' Only the reference is dropped here. The Finally block disposes whatever command
+                ' The command is disposed here. The Finally block disposes whatever command
                 ' is still attached to adp1 after the loop.
+                adp1.InsertCommand.Dispose()
                 adp1.InsertCommand = Nothing
             Next
 
