@@ -37,7 +37,7 @@ Partial Public Class Common
     ''' _serverName, _mdbPath and processStatusUpdater set beforehand.
     ''' </summary>
     Private Sub CollectVirDirDefaultDocData(ByVal selectedWebsiteID As String)
-        Dim mgr As New ServerManager
+        Dim mgr As ServerManager = Nothing
         Dim appHostConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim appsCount, sitesCount, vdirCount As Integer
         Dim conn As Object
@@ -49,7 +49,7 @@ Partial Public Class Common
         Dim vdircounter As Integer
         conn = Nothing
         Dim dbInstance As DataBase = Nothing
-        ' Replaces the local instance with one bound to the remote server's configuration. All
+        ' Binds to the remote server's configuration. All
         ' site and configuration reads below go through it.
         mgr = ServerManager.OpenRemote(_serverName)
         dbInstance = New DataBase
@@ -136,6 +136,7 @@ Partial Public Class Common
                                         ' early.
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbInstance.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -144,6 +145,7 @@ Partial Public Class Common
                                 ' To Handle vertual directories under Applications
                                 For Each currentApplication In mgr.Sites(tempCount).Applications
                                     vdirCount = currentApplication.VirtualDirectories.Count - 1
+                                    vdircounter = 1
                                     For Each currentVirtualDirectory In currentApplication.VirtualDirectories
                                         universalVirDir = currentVirtualDirectory.Path
                                         ' Mid on "/" would leave an empty name, so "/" entries are
@@ -157,8 +159,8 @@ Partial Public Class Common
                                                 dataCollectorObj = New dataCollector(sectionName, _serverName, matchWebsiteName, matchWebsiteID, True, applicationDefaultDocNameNew, universalVirDir, False, False, False, False)
                                                 dataCollectorObj.getDefaultDocument(conn)
                                                 ' vdirCount leaves out one directory per
-                                                ' application, while vdircounter keeps counting
-                                                ' across every application in the site. For a single
+                                                ' application, and vdircounter restarts for
+                                                ' each application in the site. For a single
                                                 ' application holding the root and two more
                                                 ' directories, the updates read 50 and 100.
                                                 processStatusUpdater.OnProcessStatusUpdate("Processing '" & universalVirDir & "'", (CInt((vdircounter / vdirCount) * 100)))
@@ -174,6 +176,7 @@ Partial Public Class Common
                                             processStatusUpdater.CancelProcess()
                                             If isCanceled = True Then
                                                 IscancelVirCollection = True
+                                                dbInstance.CloseConnection(conn)
                                                 Exit Sub
                                             End If
                                         End If
@@ -182,6 +185,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbInstance.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -206,6 +210,7 @@ Partial Public Class Common
         Finally
             appHostConfig = Nothing
             sectionName = Nothing
+            mgr.Dispose()
             mgr = Nothing
             dbInstance = Nothing
         End Try
@@ -217,7 +222,7 @@ Partial Public Class Common
     ''' stores it through getDirectoryBrowsing.
     ''' </summary>
     Private Sub CollectVirDirBrowsingData(ByVal selectedWebsiteID As String)
-        Dim mgr As New ServerManager
+        Dim mgr As ServerManager = Nothing
         Dim appHostConfig As Microsoft.Web.Administration.Configuration = Nothing
 
         Dim appsCount, sitesCount, vdirCount As Integer
@@ -281,6 +286,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbInstance.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -289,6 +295,7 @@ Partial Public Class Common
                                 ' To Handle vertual directories under Applications
                                 For Each currentApplication In mgr.Sites(tempCount).Applications
                                     vdirCount = currentApplication.VirtualDirectories.Count - 1
+                                    vdircounter = 1
                                     For Each currentVirtualDirectory In currentApplication.VirtualDirectories
                                         universalVirDir = currentVirtualDirectory.Path
                                         If universalVirDir <> "/" Then
@@ -312,6 +319,7 @@ Partial Public Class Common
                                             processStatusUpdater.CancelProcess()
                                             If isCanceled = True Then
                                                 IscancelVirCollection = True
+                                                dbInstance.CloseConnection(conn)
                                                 Exit Sub
                                             End If
                                         End If
@@ -320,6 +328,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbInstance.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -337,6 +346,7 @@ Partial Public Class Common
         Finally
             appHostConfig = Nothing
             sectionName = Nothing
+            mgr.Dispose()
             mgr = Nothing
             dbInstance = Nothing
         End Try
@@ -348,7 +358,7 @@ Partial Public Class Common
     ''' method ignores _IsApplicationLevel and always walks virtual directories.
     ''' </summary>
     Private Sub CollectVirtualDirectorySize(ByVal selectedWebsiteID As String)
-        Dim mgr As New ServerManager
+        Dim mgr As ServerManager = Nothing
         Dim sitesCount, vdirCount As Integer
         Dim conn As Object
         Dim dataCollectorObj As Object = Nothing
@@ -378,6 +388,7 @@ Partial Public Class Common
                     If dbInstance.OpenConnection(conn, _mdbPath) Then
                         For Each currentApplication In mgr.Sites(tempCount).Applications
                             vdirCount = currentApplication.VirtualDirectories.Count - 1
+                            vdircounter = 1
                             For Each currentVirtualDirectory In currentApplication.VirtualDirectories
                                 universalVirDir = currentVirtualDirectory.Path
                                 If universalVirDir <> "/" Then
@@ -396,6 +407,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbInstance.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -404,6 +416,7 @@ Partial Public Class Common
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled = True Then
                                     IscancelVirCollection = True
+                                    dbInstance.CloseConnection(conn)
                                     Exit Sub
                                 End If
                             End If
@@ -419,6 +432,7 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirSize", ex.Message)
             dbInstance.CloseConnection(conn)
         Finally
+            mgr.Dispose()
             mgr = Nothing
             dbInstance = Nothing
         End Try

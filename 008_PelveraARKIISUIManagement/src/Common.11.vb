@@ -92,7 +92,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
-                                        ' Leaving here still runs the Finally block below.
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -129,6 +129,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -140,6 +141,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -230,6 +232,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -262,6 +265,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -271,6 +275,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -356,6 +361,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -388,6 +394,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -397,6 +404,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If

@@ -95,6 +95,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled) Then
                                         IscancelVirCollection = True
+                                        objDataBase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -136,6 +137,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled) Then
                                         IscancelVirCollection = True
+                                        objDataBase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -146,6 +148,7 @@ Partial Public Class Common
                                 processStatusUpdater.CancelProcess()
                                 If (isCanceled) Then
                                     IscancelVirCollection = True
+                                    objDataBase.CloseConnection(conn)
                                     Exit Sub
                                 End If
                             End If

@@ -106,14 +106,17 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -159,13 +162,16 @@ Partial Public Class Common
                                         If isCanceled = True Then
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -178,13 +184,16 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -279,14 +288,17 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -321,13 +333,16 @@ Partial Public Class Common
                                         If isCanceled = True Then
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -338,13 +353,16 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -435,14 +453,17 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -476,13 +497,16 @@ Partial Public Class Common
                                         If isCanceled = True Then
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
+                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -493,13 +517,16 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
+                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If

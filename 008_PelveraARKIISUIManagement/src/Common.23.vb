@@ -104,16 +104,19 @@ Partial Public Class Common
                                     If isCanceled = True Then
 
                                         ' Power export takes precedence over comparison reports.
-                                        ' Exiting here skips CloseConnection after the loops, and
-                                        ' only the Finally block runs.
+                                        ' Exiting here skips CloseConnection after the loops, so
+                                        ' each exit closes the connection first.
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -161,12 +164,15 @@ Partial Public Class Common
 
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -184,12 +190,15 @@ Partial Public Class Common
 
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -302,12 +311,15 @@ Partial Public Class Common
 
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -347,12 +359,15 @@ Partial Public Class Common
 
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -370,12 +385,15 @@ Partial Public Class Common
 
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -484,12 +502,15 @@ Partial Public Class Common
 
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -529,12 +550,15 @@ Partial Public Class Common
 
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
+                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -552,12 +576,15 @@ Partial Public Class Common
 
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else

@@ -104,6 +104,7 @@ Partial Public Class Common
                                     If isCanceled = True Then
                                         ' Tells the caller that the run stopped early.
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If
@@ -145,6 +146,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbControl.CloseConnection(MdbReader)
                                             Exit Sub
                                         End If
                                     End If
@@ -156,6 +158,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If
@@ -257,6 +260,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If
@@ -294,6 +298,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbControl.CloseConnection(MdbReader)
                                             Exit Sub
                                         End If
                                     End If
@@ -305,6 +310,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If
@@ -402,6 +408,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If
@@ -439,6 +446,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            dbControl.CloseConnection(MdbReader)
                                             Exit Sub
                                         End If
                                     End If
@@ -449,6 +457,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        dbControl.CloseConnection(MdbReader)
                                         Exit Sub
                                     End If
                                 End If

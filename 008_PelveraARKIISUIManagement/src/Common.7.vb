@@ -110,6 +110,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -157,6 +158,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            objDatabase.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -169,6 +171,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -269,6 +272,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -312,6 +316,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            objDatabase.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -322,6 +327,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -408,6 +414,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If
@@ -444,6 +451,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            objDatabase.CloseConnection(conn)
                                             Exit Sub
                                         End If
                                     End If
@@ -454,6 +462,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        objDatabase.CloseConnection(conn)
                                         Exit Sub
                                     End If
                                 End If

@@ -96,6 +96,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -132,6 +133,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -142,6 +144,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -221,6 +224,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -248,6 +252,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -256,6 +261,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -338,6 +344,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -372,6 +379,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
                                             IscancelVirCollection = True
+                                            db.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -380,6 +388,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        db.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If

@@ -94,6 +94,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -125,6 +126,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            objDBCommon.CloseConnection(oDBConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -135,6 +137,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -231,6 +234,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -265,6 +269,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            objDBCommon.CloseConnection(oDBConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -274,6 +279,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -363,6 +369,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -396,6 +403,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
                                             IscancelVirCollection = True
+                                            objDBCommon.CloseConnection(oDBConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -405,6 +413,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
                                         IscancelVirCollection = True
+                                        objDBCommon.CloseConnection(oDBConnection)
                                         Exit Sub
                                     End If
                                 End If
