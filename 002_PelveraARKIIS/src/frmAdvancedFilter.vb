@@ -121,7 +121,7 @@ Public Class frmAdvancedFilter
     Dim intPos As Integer
     Dim row As Object
     Dim column As Object
-    Dim adapter As OleDb.OleDbDataAdapter
+    Dim adapter As OleDb.OleDbDataAdapter = Nothing
     Dim dsetAdvancedFilter As DataSet
     Dim strSelectCriteria As String
 
@@ -174,9 +174,7 @@ Public Class frmAdvancedFilter
                     Exit Sub
                 End If
                 If gAdvFilterInfo.EditFilter Then
-                    DeleteAdvancedFilterName()
                     gAdvFilterInfo.FilterName = EditFilterName
-                    EditFilterName = String.Empty
                 End If
             End If
             If IsValidFilter() Then
@@ -187,6 +185,7 @@ Public Class frmAdvancedFilter
                         If blnFilterModified = True Then
                             If LCase(gAdvFilterInfo.FilterName) = LCase(Trim(txtFilterName.Text)) Then
                                 If MsgBox("You are about to modify a built-in filter. This operation cannot be undone. However, you can save a copy of this filter by specifying a different name." + vbCrLf + vbCrLf + "If you want to overwrite click Yes." + vbCrLf + "If you want to save this filter to a different name click No.", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "ARKIIS") = MsgBoxResult.No Then
+                                    EditFilterName = String.Empty
                                     cmdOK.Enabled = True
                                     Exit Sub
                                 End If
@@ -196,13 +195,24 @@ Public Class frmAdvancedFilter
                     mobjFilterInfo.SetInfo(SavedFilter.FilterPropertyEnum.FilterPropertyFilterName, gAdvFilterInfo.FilterName)
                 End If
 
+                If Len(EditFilterName) > 0 AndAlso gAdvFilterInfo.EditFilter Then
+                    DeleteAdvancedFilterName()
+                    EditFilterName = String.Empty
+                End If
+
                 If mobjFilterInfo.SaveFilter(strCriteria, lstConditions, cboSelectedFields, gAdvFilterInfo.FilterType) Then
                     mobjFilterInfo.GetSQLQueryOfFilter(strCriteria, gAdvFilterInfo.ReportID, SavedFilter.SavedFilterLookupField.SavedFilterLookupFieldReportID, gAdvFilterInfo.ReportType, gAdvFilterInfo.DefaultSQLQuery)
                     gAdvFilterInfo.FilterName = strCriteria
                     gAdvFilterInfo.IsDirty = True
                     cmdOK.Enabled = True
                     Me.Close()
+                Else
+                    cmdOK.Enabled = True
+                    Exit Sub
                 End If
+            Else
+                cmdOK.Enabled = True
+                Exit Sub
             End If
 
             If activeChild.Name = "frmBuiltinReportsData" Then
@@ -343,6 +353,8 @@ Public Class frmAdvancedFilter
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmAdvancedFilter", System.Reflection.MethodBase.GetCurrentMethod.Name, excep.Message)
             cmdOK.Enabled = True
         Finally
+            If adapter IsNot Nothing Then adapter.Dispose()
+            If connection IsNot Nothing Then connection.Dispose()
             activeChild = Nothing
         End Try
     End Sub
@@ -907,9 +919,7 @@ Public Class frmAdvancedFilter
                 Exit Function
             End If
             If gAdvFilterInfo.EditFilter Then
-                DeleteAdvancedFilterNameforPowerExport()
                 gAdvFilterInfo.FilterName = EditFilterName
-                EditFilterName = String.Empty
             End If
 
             If IsValidFilter() Then
@@ -918,7 +928,10 @@ Public Class frmAdvancedFilter
                     If gAdvFilterInfo.FilterType = SavedFilter.FilterTypeEnum.FilterTypeAppDefinedObjectReportFilter Then
                         If blnFilterModified = True Then
                             If LCase(gAdvFilterInfo.FilterName) = LCase(Trim(txtFilterName.Text)) Then
-                                If MsgBox("You are about to modify a built-in filter. This operation cannot be undone. However, you can save a copy of this filter by specifying a different name." + vbCrLf + vbCrLf + "If you want to overwrite click Yes." + vbCrLf + "If you want to save this filter to a different name click No.", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "ARKIIS") = MsgBoxResult.No Then Exit Function
+                                If MsgBox("You are about to modify a built-in filter. This operation cannot be undone. However, you can save a copy of this filter by specifying a different name." + vbCrLf + vbCrLf + "If you want to overwrite click Yes." + vbCrLf + "If you want to save this filter to a different name click No.", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "ARKIIS") = MsgBoxResult.No Then
+                                    EditFilterName = String.Empty
+                                    Exit Function
+                                End If
                             End If
                         End If
                     End If
@@ -940,6 +953,10 @@ Public Class frmAdvancedFilter
                         mydb.LoadFieldstoComboBoxforAdvancedFilter(fields, cboSelectedFields)
 
                     End If
+                End If
+                If Len(EditFilterName) > 0 AndAlso gAdvFilterInfo.EditFilter Then
+                    DeleteAdvancedFilterNameforPowerExport()
+                    EditFilterName = String.Empty
                 End If
                 If mobjFilterInfo.SaveFilter(strCriteria, lstConditions, cboSelectedFields, gAdvFilterInfo.FilterType) Then
                     mobjFilterInfo.GetSQLQueryOfFilter(strCriteria, gAdvFilterInfo.ReportID, SavedFilter.SavedFilterLookupField.SavedFilterLookupFieldReportID, gAdvFilterInfo.ReportType, gAdvFilterInfo.DefaultSQLQuery)
