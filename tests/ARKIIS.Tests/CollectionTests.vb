@@ -115,6 +115,25 @@ Public Class CollectionTests
     End Sub
 
     <Fact>
+    Public Sub EveryPoolIdentityIsStoredByName()
+        Dim pools As New ApplicationPoolCommon()
+        pools.DisplayAppPoolsProperties(form, "WEB01", "General", "", "AppPoolDataDB.mdb", "tblAppPoolGeneral", grid, currentQuery, resultQuery, field, dbName, reportID, refreshServer, whereClause)
+
+        Assert.Equal({"DefaultAppPool ApplicationPoolIdentity", "ShopPool SpecificUser", "IntranetPool NetworkService", "ExtranetPool LocalService"},
+                     Rows("AppPoolDataDB.mdb", "SELECT [Application Pool Name],[Identity] FROM tblProcessModelSettings WHERE [Server name] = 'WEB01'").Select(Function(r) String.Join(" ", r)))
+    End Sub
+
+    <Fact>
+    Public Sub AnExecuteUrlErrorPageAfterLanguageFilesIsNotStoredAsALanguageFile()
+        Dim common As New Common()
+        common.GetSelectedProperties("application", True, False, False, "1")
+        common.DisplayWebSitesApplicationSettings(form, "WEB01", "Error Page", "Error Pages", "ApplicationWebSiteData.mdb", "tblApplicationErrorPages", grid, currentQuery, resultQuery, field, dbName, reportID, refreshServer, whereClause)
+
+        Assert.Equal({"404 File True", "403 Execute a URL False"},
+                     Rows("ApplicationWebSiteData.mdb", "SELECT [Status Code],[Type],[Try to return the error file in the client language] FROM tblApplicationErrorPages WHERE [Server name] = 'WEB01' AND [Status Code] IN ('403','404')").Select(Function(r) String.Join(" ", r)))
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownServerIsLoggedAndCollectsNothing()
         Dim common As New Common()
         common.GetSelectedProperties("Server", True, False, False)
