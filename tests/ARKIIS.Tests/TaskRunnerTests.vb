@@ -43,6 +43,28 @@ Public Class TaskRunnerTests
         End Try
     End Sub
 
+    ' Started without a task name (the runner started by hand), the runner logs so and closes
+    ' (issue 25).
+    <Fact>
+    Public Sub TheRunnerWithoutATaskNameLogsItAndCloses()
+        Dim dataFolder As String = NewDataFolder("runner")
+        Dim program As String = GetType(ARKIISTaskRunner.frmSchedule).Assembly.Location
+        Dim installState As String = Path.Combine(Path.GetDirectoryName(program), Path.GetFileName(InstallStateFile))
+        File.Copy(InstallStateFile, installState, True)
+        Dim runner As Process = Process.Start(New ProcessStartInfo("mono", """" & program & """") With {.UseShellExecute = False})
+        Try
+            Assert.True(runner.WaitForExit(60000))
+            Assert.Equal(0, runner.ExitCode)
+            Dim logs As String() = Directory.GetFiles(Path.Combine(dataFolder, "Power Export"), "*", SearchOption.AllDirectories)
+            Assert.Contains("No task name at run time", String.Join("", logs.Select(Function(log) File.ReadAllText(log))))
+        Finally
+            If Not runner.HasExited Then runner.Kill()
+            File.Delete(installState)
+            File.Delete(InstallStateFile)
+            Directory.Delete(dataFolder, True)
+        End Try
+    End Sub
+
     ' ScheduleTaskSettings, as the cleanup wizard asks it, answers from the scheduler: a task is running
     ' while the program that Run started still runs.
     <Fact>
