@@ -304,6 +304,23 @@ Public Class ReportWindowTests
         Assert.Equal("Filter: Not R and D (Advanced Filter)", Part(sites, "mnuFilterStatus").Text)
     End Sub
 
+    ' A new filter refused for its name and then cancelled leaves the report as it was.
+    <Fact>
+    Public Sub RefusedAndCancelledFilterIsNotApplied()
+        Click(Menu("WebSitesSettingsToolStripMenuItem"))
+        Dim sites As Form = Report()
+        Click(Part(sites, "cmdCreateNewFilter"), FilterSteps("Long timeouts", {"Server name", "Web Site Name", "Site Index", "TCP Port", "Connection Timeout (seconds)"}, ("Connection Timeout (seconds)", ">", "200")))
+        Part(sites, "cboAdvancedFilters").Text = "---No Filter---"
+        Click(Part(sites, "cmdGoAdvancedfilter"))
+        Dim status As String = Part(sites, "mnuFilterStatus").Text
+        Dim steps As List(Of (String, Action(Of Form))) = FilterSteps("Long timeouts", Nothing, ("Web Site Name", "=", "Intranet")).ToList()
+        steps.Add(("frmAdvancedFilter", Sub(dialog) Part(dialog, "cmdCancel").PerformClick()))
+        Click(Part(sites, "cmdCreateNewFilter"), steps.ToArray())
+        Assert.Equal({"A saved filter called 'Long timeouts' already exists."}, messages)
+        Assert.Equal(5, Rows(sites, "Server name").Count)
+        Assert.Equal(status, Part(sites, "mnuFilterStatus").Text)
+    End Sub
+
     <Fact>
     Public Sub FilterDialogRewritesTheReportsFilterTable()
         Click(Menu("WebSitesSettingsToolStripMenuItem"))
