@@ -116,6 +116,7 @@ Partial Public Class frmComparisonReports
                 frmServer.ShowDialog()
                 frmServer.BringToFront()
                 strCurrentLoadedServerNames = frmServer._serverName
+                frmServer.Dispose()
                 frmServer = Nothing
 
                 ' In Visual Basic, comparing a string to Nothing is also true for "", so an empty

@@ -237,6 +237,7 @@ Partial Public Class frmComparisonReports
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", System.Reflection.MethodInfo.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
         Finally
+            frm.Dispose()
             frm = Nothing
             objSql = Nothing
             ' The Finally block always restores the default cursor, so the Catch does not need to
@@ -375,6 +376,7 @@ Partial Public Class frmComparisonReports
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", System.Reflection.MethodInfo.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
         Finally
+            frm.Dispose()
             frm = Nothing
             objSql = Nothing
             Cursor.Current = Cursors.Default
@@ -455,6 +457,8 @@ Partial Public Class frmComparisonReports
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", System.Reflection.MethodInfo.GetCurrentMethod().Name, ex.Message)
             Cursor.Current = Cursors.Default
         Finally
+            frm.Dispose()
+            frmview.Dispose()
             frm = Nothing
             objSql = Nothing
             Cursor.Current = Cursors.Default
