@@ -165,8 +165,11 @@ Public Class ComparisonTests
         GetType(TreeView).GetMethod("OnAfterSelect", Flags).Invoke(tree, {New TreeViewEventArgs(tree.SelectedNode, TreeViewAction.ByMouse)})
     End Sub
 
-    ''' <summary>Web site comparison: WEB01's Default Web Site against WEB02's and its Intranet.</summary>
-    Private Function CompareWebSites() As Form
+    ''' <summary>
+    ''' Web site comparison: WEB01's Default Web Site against WEB02's and its Intranet, of the
+    ''' reports named (General and Compression when none are).
+    ''' </summary>
+    Private Function CompareWebSites(ByVal ParamArray reports As String()()) As Form
         Return Compare("ComparisonReportsToolStripMenuItem1_Click", Sub(wizard)
             Dim nextButton As Button = Control(Of Button)(wizard, "cmdNext")
             nextButton.PerformClick()
@@ -180,7 +183,7 @@ Public Class ComparisonTests
             ClickNode(compared, Node(compared, "WEB02", "Default Web Site"))
             ClickNode(compared, Node(compared, "WEB02", "Intranet"))
             nextButton.PerformClick()
-            ChooseReports(Control(Of TreeView)(wizard, "tvwReportSelection"), {"Web Site Settings", "General"}, {"Web Site Settings", "Compression"})
+            ChooseReports(Control(Of TreeView)(wizard, "tvwReportSelection"), If(reports.Length = 0, {New String() {"Web Site Settings", "General"}, New String() {"Web Site Settings", "Compression"}}, reports))
             nextButton.PerformClick()
             nextButton.PerformClick()
         End Sub)
@@ -208,6 +211,14 @@ Public Class ComparisonTests
         File.WriteAllText(config, File.ReadAllText(config).Replace("*:8081:", "*:8082:"))
         Control(Of ToolStrip)(window, "toolComparisonReports").Items("tbrRefresh").PerformClick()
         Assert.Contains(Rows(window, "Modified"), Function(r) r.StartsWith("WEB02-Default Web Site|Default Web Site|*[http]*:8082:,[https]*:443:|"))
+    End Sub
+
+    ''' <summary>The first report chosen is shown first, also when it is a bottom tab and a top tab follows.</summary>
+    <Fact>
+    Public Sub FirstReportChosenIsShownFirst()
+        Dim window As Form = CompareWebSites({"Web Site Settings", "ASP", "Behavior"}, {"Web Site Settings", "CGI"})
+
+        Assert.Equal("Web Sites Reports\Web Site Settings\ASP\Behavior", Control(Of TreeView)(window, "tvwComparison").SelectedNode.FullPath)
     End Sub
 
     ''' <summary>
