@@ -67,6 +67,7 @@ Partial Public Class [WebSites]
                             ' is skipped. For example, four directories give Count2 = 3, and
                             ' the three non-root ones report 33, 67 and 100 percent.
                             Count2 = eachApp.VirtualDirectories.Count - 1
+                            counter = 1
                             For Each eachVirInApp As VirtualDirectory In eachApp.VirtualDirectories
                                 Dim strVirPath As String = eachVirInApp.Path
                                 ' The root virtual directory is skipped. Cutting it after its
@@ -75,10 +76,10 @@ Partial Public Class [WebSites]
                                     ' Keeps only the last path segment as the display name,
                                     ' e.g. "/app/images" becomes "images".
                                     strVirPath = Mid(strVirPath, InStrRev(strVirPath, "/") + 1)
-                                    ' Site name plus the full virtual path, e.g. "MySite" and
-                                    ' "/app/images" give "MySite/app/images". This addresses
-                                    ' the configuration at that location, so inherited values
-                                    ' are read as they apply there.
+                                    ' Site name plus the directory path, e.g. "MySite" and
+                                    ' "/images" give "MySite/images", stored with the row. The
+                                    ' configuration is read with the application path between
+                                    ' them, so inherited values are read as they apply there.
                                     Dim strWebSiteVirPath As String = eachWebSite.Name & eachVirInApp.Path
                                     struGlobalAuth = objServerManager.GetWebConfiguration(eachWebSite.Name & eachApp.Path.TrimEnd("/"c) & eachVirInApp.Path)
 
@@ -101,6 +102,7 @@ Partial Public Class [WebSites]
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        myDataBase.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -112,6 +114,7 @@ Partial Public Class [WebSites]
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    myDataBase.CloseConnection(connection)
                                     Exit Sub
                                 End If
                             End If
@@ -169,6 +172,7 @@ Partial Public Class [WebSites]
                     If myDataBase.OpenConnection(connection, _mdbPath) Then
                         For Each eachApp In eachWebSite.Applications
                             Count2 = eachApp.VirtualDirectories.Count - 1
+                            counter = 1
                             For Each eachVirInApp As VirtualDirectory In eachApp.VirtualDirectories
                                 Dim strVirPath As String = eachVirInApp.Path
                                 If Not strVirPath = "/" Then
@@ -194,6 +198,7 @@ Partial Public Class [WebSites]
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        myDataBase.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -202,6 +207,7 @@ Partial Public Class [WebSites]
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    myDataBase.CloseConnection(connection)
                                     Exit Sub
                                 End If
                             End If
@@ -252,6 +258,7 @@ Partial Public Class [WebSites]
                     If myDataBase.OpenConnection(connection, _mdbPath) Then
                         For Each eachApp In eachWebSite.Applications
                             Count2 = eachApp.VirtualDirectories.Count - 1
+                            counter = 1
                             For Each eachVirInApp As VirtualDirectory In eachApp.VirtualDirectories
                                 Dim strVirPath As String = eachVirInApp.Path
                                 If Not strVirPath = "/" Then
@@ -276,6 +283,7 @@ Partial Public Class [WebSites]
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        myDataBase.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -286,6 +294,7 @@ Partial Public Class [WebSites]
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    myDataBase.CloseConnection(connection)
                                     Exit Sub
                                 End If
                             End If
@@ -342,6 +351,7 @@ Partial Public Class [WebSites]
                     If myDataBase.OpenConnection(connection, _mdbPath) Then
                         For Each eachApp In eachWebSite.Applications
                             Count2 = eachApp.VirtualDirectories.Count - 1
+                            counter = 1
                             For Each eachVirInApp As VirtualDirectory In eachApp.VirtualDirectories
                                 Dim strVirPath As String = eachVirInApp.Path
                                 If Not strVirPath = "/" Then
@@ -366,6 +376,7 @@ Partial Public Class [WebSites]
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        myDataBase.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -374,6 +385,7 @@ Partial Public Class [WebSites]
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    myDataBase.CloseConnection(connection)
                                     Exit Sub
                                 End If
                             End If
@@ -429,6 +441,7 @@ Partial Public Class [WebSites]
                     If myDataBase.OpenConnection(connection, _mdbPath) Then
                         For Each eachApp In eachWebSite.Applications
                             Count2 = eachApp.VirtualDirectories.Count - 1
+                            counter = 1
                             For Each eachVirInApp As VirtualDirectory In eachApp.VirtualDirectories
                                 Dim strVirPath As String = eachVirInApp.Path
                                 If Not strVirPath = "/" Then
@@ -454,6 +467,7 @@ Partial Public Class [WebSites]
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
                                         IscancelVirCollection = True
+                                        myDataBase.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -462,6 +476,7 @@ Partial Public Class [WebSites]
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
                                     IscancelVirCollection = True
+                                    myDataBase.CloseConnection(connection)
                                     Exit Sub
                                 End If
                             End If
