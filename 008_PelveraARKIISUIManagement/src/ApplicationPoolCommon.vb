@@ -712,6 +712,8 @@ Public Class ApplicationPoolCommon
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod.Name(), ex.Message)
+        Finally
+            objDB.CloseConnection(ConnForselectedAppPool)
         End Try
     End Sub
 
@@ -952,12 +954,13 @@ Public Class ApplicationPoolCommon
                     objDB.IsAdvancedFilterApplied(reportID, reportType, isAdvancedFilterApplied, advancedFilterName)
                     If isAdvancedFilterApplied = True Then
                         finalQuery = DisplayAdvancedFilterCondition(reportID, reportType, advancedFilterName, currentQuery)
+                    Else
+                        finalQuery = currentQuery
                     End If
                 End If
             End If
             ' Returns True whenever no exception occurs, including when neither filter is active.
-            ' In that case finalQuery keeps what the caller passed, which every caller here sets
-            ' to "".
+            ' In that case finalQuery is set to currentQuery, so the report is shown unfiltered.
             GetFilterConditionforQuickFilterORAdvancedfilter = True
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod.Name(), ex.Message)
@@ -1134,6 +1137,7 @@ Public Class ApplicationPoolCommon
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             DisplayAdvancedFilterCondition = String.Empty
         Finally
+            If sqlCon IsNot Nothing Then objDB.CloseConnection(sqlCon)
             objDB = Nothing
         End Try
 
