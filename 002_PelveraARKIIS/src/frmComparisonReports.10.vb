@@ -123,7 +123,6 @@ Partial Public Class frmComparisonReports
                                 ' The Exit For below makes one node per bottom-tab row, keyed and
                                 ' labelled by its name, with its Report ID in Tag.
                                 tvwVirCommon.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.Item(drToptab(1)).Nodes.Add(drBottomtab(1), drBottomtab(1), "Uncheck", "Uncheck").Tag = drBottomtab(0)
-                                CheckTopTabAdded = drToptab(1)
                                 Exit For
                             Next
                         Next
@@ -180,7 +179,6 @@ Partial Public Class frmComparisonReports
                         For Each drBottomtab In objDATASET.Tables("Bottom Tab").Rows
                             For Each dcBottomtab In objDATASET.Tables("Bottom Tab").Columns
                                 tvwVirCommon.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Item(drToptab(1)).Nodes.Add(drBottomtab(1), drBottomtab(1), "Uncheck", "Uncheck").Tag = drBottomtab(0)
-                                CheckTopTabAdded = drToptab(1)
                                 Exit For
                             Next
                         Next

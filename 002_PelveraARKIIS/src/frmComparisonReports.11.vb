@@ -105,8 +105,6 @@ Partial Public Class frmComparisonReports
                         For Each subcolobject In aPowerReportValues.Tables("Bottom Tab").Columns
                             ' Each bottom tab node carries its own Report ID in Tag.
                             tvwReportSelection.Nodes("WebSiteReports").Nodes("WebSiteSettings").Nodes(rowobject(1)).Nodes.Add(subrowobject(1), subrowobject(1), "Uncheck", "Uncheck").Tag = subrowobject(0)
-                            ' Recorded here as the last top tab that received bottom tabs.
-                            CheckTopTabAdded = rowobject(1)
                             Exit For
                         Next
                     Next
@@ -153,7 +151,6 @@ Partial Public Class frmComparisonReports
                     For Each subrowobject In aPowerReportValues.Tables("Bottom Tab").Rows
                         For Each subcolobject In aPowerReportValues.Tables("Bottom Tab").Columns
                             tvwReportSelection.Nodes("WebSiteReports").Nodes("ASPdotNetSettings").Nodes(rowobject(1)).Nodes.Add(subrowobject(1), subrowobject(1), "Uncheck", "Uncheck").Tag = subrowobject(0)
-                            CheckTopTabAdded = rowobject(1)
                             Exit For
                         Next
                     Next

@@ -112,7 +112,6 @@ Partial Public Class frmComparisonReports
     Dim HeaderText As String = String.Empty
     Dim NodeImage As String = String.Empty
     Dim objViewExcludedLists As frmViewExcludedLists
-    Dim CheckTopTabAdded As String = String.Empty
     Dim EditOption As Boolean = False
     Dim EditReportsOption As Boolean = False
     Dim isVirtualDirectorySubNodeSelected As Boolean = False

@@ -43,12 +43,12 @@ Namespace Global.ADODB
             Jet = Nothing
         End Sub
 
-        ''' <summary>A transaction of the SQLite file, so every statement of the connection is in it; closing rolls back.</summary>
-        Private _transaction As Mono.Data.Sqlite.SqliteTransaction
+        ''' <summary>The connection's transaction (JetTransaction); closing rolls back.</summary>
+        Private _transaction As JetTransaction
 
         Public Function BeginTrans() As Integer
             If Jet Is Nothing OrElse Jet.Sqlite Is Nothing Then Throw New JetException("Operation is not allowed when the object is closed.", &H800A0E78)
-            _transaction = Jet.Sqlite.BeginTransaction()
+            _transaction = New JetTransaction(Jet)
             Return 1
         End Function
 

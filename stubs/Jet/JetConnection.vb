@@ -185,7 +185,7 @@ Namespace Global.Jet
 
         Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
             Get
-                Return IsolationLevel.Serializable
+                Return _sqlite.IsolationLevel
             End Get
         End Property
 
