@@ -287,6 +287,7 @@ Partial Public Class WebSites
             wsDataCollector = Nothing
 
             'The ServerManager class creates ApplicationHostWritableAdminManager class that holds a lock on configuration files. Since we no longer need a lock, set this object to null.
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDB = Nothing
 
@@ -398,6 +399,7 @@ Partial Public Class WebSites
             wsDataCollector = Nothing
 
             'The ServerManager class creates ApplicationHostWritableAdminManager class that holds a lock on configuration files. Since we no longer need a lock, set this object to null.
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDB = Nothing
 
@@ -512,6 +514,7 @@ Partial Public Class WebSites
             wsDataCollector = Nothing
 
             'The ServerManager class creates ApplicationHostWritableAdminManager class that holds a lock on configuration files. Since we no longer need a lock, set this object to null.
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDB = Nothing
 
@@ -624,6 +627,7 @@ Partial Public Class WebSites
             wsDataCollector = Nothing
 
             'The ServerManager class creates ApplicationHostWritableAdminManager class that holds a lock on configuration files. Since we no longer need a lock, set this object to null.
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDB = Nothing
 

@@ -209,6 +209,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             exeSection = Nothing
+            If _sm IsNot Nothing Then _sm.Dispose()
             _sm = Nothing
             DB = Nothing
         End Try
@@ -293,6 +294,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             exeSection = Nothing
+            If _sm IsNot Nothing Then _sm.Dispose()
             _sm = Nothing
             DB = Nothing
         End Try
@@ -376,6 +378,7 @@ Partial Public Class WebSites
         Finally
             config = Nothing
             exeSection = Nothing
+            If _sm IsNot Nothing Then _sm.Dispose()
             _sm = Nothing
             DB = Nothing
         End Try
@@ -454,6 +457,7 @@ Partial Public Class WebSites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirGeneralData", ex.Message)
             DB.CloseConnection(mymdb)
         Finally
+            If _sm IsNot Nothing Then _sm.Dispose()
             _sm = Nothing
             DB = Nothing
         End Try

@@ -132,10 +132,11 @@ Partial Public Class [WebSites]
             ' connection is closed here.
             myDataBase.CloseConnection(connection)
         Finally
-            ' Clearing these locals only drops references; nothing here disposes the
-            ' ServerManager.
+            ' Clearing these locals drops references, and the ServerManager is
+            ' disposed.
             struGlobalAuth = Nothing
             collGlobalAuth = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             myDataBase = Nothing
         End Try
@@ -223,6 +224,7 @@ Partial Public Class [WebSites]
             myDataBase.CloseConnection(connection)
         Finally
             struGlobalAuth = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             myDataBase = Nothing
         End Try
@@ -312,6 +314,7 @@ Partial Public Class [WebSites]
         Finally
             struGlobalAuth = Nothing
             collGlobalAuth = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             myDataBase = Nothing
         End Try
@@ -402,6 +405,7 @@ Partial Public Class [WebSites]
         Finally
             struGlobalCompression = Nothing
             collGlobalCompression = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             myDataBase = Nothing
         End Try
@@ -494,6 +498,7 @@ Partial Public Class [WebSites]
         Finally
             struGlobalAuthDefaultDoc = Nothing
             collGlobalAuthDefaultDoc = Nothing
+            If objServerManagerDefaultDoc IsNot Nothing Then objServerManagerDefaultDoc.Dispose()
             objServerManagerDefaultDoc = Nothing
             myDataBase = Nothing
         End Try

@@ -105,6 +105,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                 ' reads 50, 100. With only "/", nothing is processed and no
                                 ' division happens.
                                 dirCount = application.VirtualDirectories.Count - 1
+                                errocount = 1
                                 For Each virtualDirectory In application.VirtualDirectories
                                     appPath = virtualDirectory.Path
                                     If appPath <> "/" Then
@@ -165,6 +166,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
             ' Runs on normal completion, on exception and on every cancel Exit Sub.
             webconfig = Nothing
             MbTraceEnabledSection = Nothing
+            If iisMgr IsNot Nothing Then iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
         End Try
@@ -241,6 +243,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                             For Each application In website.Applications
 
                                 dirCount = application.VirtualDirectories.Count - 1
+                                errocount = 1
                                 For Each virtualDirectory In application.VirtualDirectories
                                     appPath = virtualDirectory.Path
                                     If appPath <> "/" Then
@@ -294,6 +297,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Finally
             webconfig = Nothing
             MbTraceEnabledSection = Nothing
+            If iisMgr IsNot Nothing Then iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
         End Try
@@ -370,6 +374,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                             For Each application In website.Applications
 
                                 dirCount = application.VirtualDirectories.Count - 1
+                                errocount = 1
                                 For Each virtualDirectory In application.VirtualDirectories
                                     appPath = virtualDirectory.Path
                                     If appPath <> "/" Then
@@ -422,8 +427,8 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
             webconfig = Nothing
             MbTraceEnabledSection = Nothing
             db = Nothing
-            ' Disposing closes this method's remote ServerManager before the reference is dropped;
-            ' the other two methods only drop it.
+            ' Disposing closes this method's remote ServerManager before the reference is dropped,
+            ' as in the other two methods.
             iisMgr.Dispose()
             iisMgr = Nothing
         End Try

@@ -29,7 +29,7 @@ Partial Public Class Common
         '           selectedWebsiteID - Selected Web  Site ID
         'Returns:
         '          N/A
-        Dim objserverManager As New ServerManager
+        Dim objserverManager As ServerManager = Nothing
         Dim objConfig As Configuration = Nothing
         Dim counter As Integer
         Dim i As Integer
@@ -51,7 +51,7 @@ Partial Public Class Common
         Dim siteID As String = String.Empty
         Dim siteNameStr As String = String.Empty
         Dim objdb As Object = Nothing
-        ' OpenRemote replaces the ServerManager created in the declaration. This call sits before
+        ' OpenRemote creates the ServerManager. This call sits before
         ' the Try, so a failure to reach the server propagates to the caller without being logged.
         objserverManager = ServerManager.OpenRemote(_serverName)
         objdatabase = New DataBase
@@ -109,6 +109,7 @@ Partial Public Class Common
                                     ' more entries can be collected after a cancel request.
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -120,10 +121,10 @@ Partial Public Class Common
                                 objApplication = objApplicationEnumerator.Current
                                 ' Subtracting one leaves out the root "/" virtual directory, which
                                 ' is skipped below. An application with "/", "/img" and "/docs"
-                                ' gives 2. virtualDirectoryCounter is not reset here, so it keeps
-                                ' counting across all applications of the site while this divisor
-                                ' is per application.
+                                ' gives 2. virtualDirectoryCounter is reset here, so both it and
+                                ' this divisor are per application.
                                 totalVirtualDirectories = objApplication.VirtualDirectories.Count() - 1
+                                virtualDirectoryCounter = 1
                                 'Obtains virtual directory list in a web application.
                                 objvirtaulDirectoryEnumerator = objApplication.VirtualDirectories.GetEnumerator()
                                 While (objvirtaulDirectoryEnumerator.MoveNext())
@@ -147,6 +148,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If (isCanceled = True) Then
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(objdb)
                                             Return
                                         End If
                                     End If
@@ -158,6 +160,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -177,6 +180,7 @@ Partial Public Class Common
             objdatabase.CloseConnection(objdb)
         Finally
             objConfig = Nothing
+            If objserverManager IsNot Nothing Then objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -190,7 +194,7 @@ Partial Public Class Common
         '           selectedWebsiteID - Selected Website ID
         'Returns:
         '          N/A
-        Dim objserverManager As New ServerManager
+        Dim objserverManager As ServerManager = Nothing
         Dim objConfig As Configuration = Nothing
         Dim counter As Integer
         Dim i As Integer
@@ -264,6 +268,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -274,9 +279,9 @@ Partial Public Class Common
                             While (objApplicationEnumerator.MoveNext() = True)
                                 objApplication = objApplicationEnumerator.Current
                                 ' Subtracting one leaves out the root "/" virtual directory. The
-                                ' counter runs across all applications while this divisor is per
-                                ' application.
+                                ' counter and this divisor are both per application.
                                 totalVirtualDirectories = objApplication.VirtualDirectories.Count() - 1
+                                virtualDirectoryCounter = 1
                                 'Obtains virtual directory list in a web application.
                                 objvirtaulDirectoryEnumerator = objApplication.VirtualDirectories.GetEnumerator()
                                 While (objvirtaulDirectoryEnumerator.MoveNext())
@@ -310,6 +315,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If (isCanceled = True) Then
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(objdb)
                                             Return
                                         End If
                                     End If
@@ -321,6 +327,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -342,6 +349,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             MIMESection = Nothing
+            If objserverManager IsNot Nothing Then objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -356,7 +364,7 @@ Partial Public Class Common
         '            selectedWebsiteID - Selected Web Site ID
         'Returns:
         '           N/A  
-        Dim objserverManager As New ServerManager
+        Dim objserverManager As ServerManager = Nothing
         Dim objConfig As Configuration = Nothing
         Dim counter As Integer
         Dim i As Integer
@@ -427,6 +435,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -437,8 +446,9 @@ Partial Public Class Common
                             While (objApplicationEnumerator.MoveNext() = True)
                                 objApplication = objApplicationEnumerator.Current
                                 ' Subtracting one leaves out the root "/" virtual directory.
-                                ' virtualDirectoryCounter is not reset per application.
+                                ' virtualDirectoryCounter is reset per application.
                                 totalVirtualDirectories = objApplication.VirtualDirectories.Count() - 1
+                                virtualDirectoryCounter = 1
                                 'Obtains virtual directory list in a web application.
                                 objvirtaulDirectoryEnumerator = objApplication.VirtualDirectories.GetEnumerator()
                                 While (objvirtaulDirectoryEnumerator.MoveNext())
@@ -470,6 +480,7 @@ Partial Public Class Common
                                         processStatusUpdater.CancelProcess()
                                         If (isCanceled = True) Then
                                             IscancelVirCollection = True
+                                            objdatabase.CloseConnection(objdb)
                                             Return
                                         End If
                                     End If
@@ -481,6 +492,7 @@ Partial Public Class Common
                                     processStatusUpdater.CancelProcess()
                                     If (isCanceled = True) Then
                                         IscancelVirCollection = True
+                                        objdatabase.CloseConnection(objdb)
                                         Return
                                     End If
                                 End If
@@ -501,6 +513,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             ModuleSection = Nothing
+            If objserverManager IsNot Nothing Then objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try

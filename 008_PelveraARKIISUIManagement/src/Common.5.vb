@@ -114,6 +114,7 @@ Partial Public Class Common
                                 ' The minus one matches the "/" entry skipped below. When an
                                 ' application has only that entry, nothing is divided by the zero.
                                 Dim dirCount As Integer = app.VirtualDirectories.Count - 1
+                                virNo = 1
                                 For Each dir As VirtualDirectory In app.VirtualDirectories
                                     Dim strPath As String
                                     strPath = dir.Path
@@ -178,10 +179,11 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirCompilationData", ex.Message)
             dbControl.CloseConnection(MdbReader)
         Finally
-            ' Only the references are cleared here; the database connection is not closed in this
-            ' block.
+            ' The references are cleared and the ServerManager disposed here; the database
+            ' connection is not closed in this block.
             config = Nothing
             compilationSection = Nothing
+            If serverMgr IsNot Nothing Then serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try
@@ -269,6 +271,7 @@ Partial Public Class Common
                             For Each app As Microsoft.Web.Administration.Application In webSite.Applications
                                 ' The minus one matches the "/" entry skipped below.
                                 Dim dirCount As Integer = app.VirtualDirectories.Count - 1
+                                virNo = 1
                                 For Each dir As VirtualDirectory In app.VirtualDirectories
                                     Dim strPath As String
                                     strPath = dir.Path
@@ -329,6 +332,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             globalizationSection = Nothing
+            If serverMgr IsNot Nothing Then serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try
@@ -417,6 +421,7 @@ Partial Public Class Common
                             For Each app As Microsoft.Web.Administration.Application In webSite.Applications
                                 ' The minus one matches the "/" entry skipped below.
                                 Dim dirCount As Integer = app.VirtualDirectories.Count - 1
+                                virNo = 1
                                 For Each dir As VirtualDirectory In app.VirtualDirectories
                                     Dim strPath As String
                                     strPath = dir.Path
@@ -476,6 +481,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             profileSection = Nothing
+            If serverMgr IsNot Nothing Then serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try

@@ -113,6 +113,7 @@ Partial Public Class Common
 								If (isCanceled) Then
 									' This tells the caller the collection stopped early.
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
@@ -120,6 +121,7 @@ Partial Public Class Common
 					Else
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
 							intVirDirCount = tmpApplication.VirtualDirectories.Count - 1
+							currentProgressID = 1
 
 							' Each virtual directory is read from its own location path, not
 							' the application's path.
@@ -149,6 +151,7 @@ Partial Public Class Common
 									processStatusUpdater.CancelProcess()
 									If (isCanceled) Then
 										IscancelVirCollection = True
+										tempDBObj.CloseConnection(dbConnection)
 										Return
 									End If
 								End If
@@ -161,14 +164,15 @@ Partial Public Class Common
 								processStatusUpdater.CancelProcess()
 								If (isCanceled) Then
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
 						Next
 					End If
 
-					' The connection is closed only on this normal exit and in the outer
-					' Catch.
+					' The connection is closed on this normal exit, on a cancel and in the
+					' outer Catch.
 					tempDBObj.CloseConnection(dbConnection)
 					Return
 				End If
@@ -181,6 +185,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultTrustElement = Nothing
+			If serverManager IsNot Nothing Then serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try
@@ -267,6 +272,7 @@ Partial Public Class Common
 								processStatusUpdater.CancelProcess()
 								If (isCanceled) Then
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
@@ -274,6 +280,7 @@ Partial Public Class Common
 					Else
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
 							intVirDirCount = tmpApplication.VirtualDirectories.Count - 1
+							currentProgressID = 1
 
 							For Each tempVirDir As VirtualDirectory In tmpApplication.VirtualDirectories
 								Dim strTemp As String = tempVirDir.Path
@@ -301,6 +308,7 @@ Partial Public Class Common
 									processStatusUpdater.CancelProcess()
 									If (isCanceled) Then
 										IscancelVirCollection = True
+										tempDBObj.CloseConnection(dbConnection)
 										Return
 									End If
 								End If
@@ -310,6 +318,7 @@ Partial Public Class Common
 								processStatusUpdater.CancelProcess()
 								If (isCanceled) Then
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
@@ -328,6 +337,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultApplicationSettingsElement = Nothing
+			If serverManager IsNot Nothing Then serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try
@@ -411,6 +421,7 @@ Partial Public Class Common
 								processStatusUpdater.CancelProcess()
 								If (isCanceled) Then
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
@@ -418,6 +429,7 @@ Partial Public Class Common
 					Else
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
 							intVirDirCount = tmpApplication.VirtualDirectories.Count - 1
+							currentProgressID = 1
 
 							For Each tempVirDir As VirtualDirectory In tmpApplication.VirtualDirectories
 								Dim strTemp As String = tempVirDir.Path
@@ -445,6 +457,7 @@ Partial Public Class Common
 									processStatusUpdater.CancelProcess()
 									If (isCanceled) Then
 										IscancelVirCollection = True
+										tempDBObj.CloseConnection(dbConnection)
 										Return
 									End If
 								End If
@@ -454,6 +467,7 @@ Partial Public Class Common
 								processStatusUpdater.CancelProcess()
 								If (isCanceled) Then
 									IscancelVirCollection = True
+									tempDBObj.CloseConnection(dbConnection)
 									Return
 								End If
 							End If
@@ -470,6 +484,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultConnectionStringsElement = Nothing
+			If serverManager IsNot Nothing Then serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try

@@ -122,6 +122,7 @@ Partial Public Class Common
                                 ' plus two directories gives 2. With only a root, this is 0, but
                                 ' no progress update runs then.
                                 virDirCount = app.VirtualDirectories.Count - 1
+                                currentVirDirCount = 1
 
                                 For Each virDir As VirtualDirectory In app.VirtualDirectories
                                     Dim virdirname As String
@@ -198,9 +199,11 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirMachineKeyData", ex.Message)
             objDatabase.CloseConnection(conn)
         Finally
-            ' Only drops references. The connection is closed in the paths above, not here.
+            ' Drops references and disposes the ServerManager. The connection is closed in the
+            ' paths above, not here.
             Config = Nothing
             objWebConfigSection = Nothing
+            If iis IsNot Nothing Then iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try
@@ -282,6 +285,7 @@ Partial Public Class Common
                             For Each app As Microsoft.Web.Administration.Application In website.Applications
                                 ' Excludes the skipped root directory "/" from the progress total.
                                 virDirCount = app.VirtualDirectories.Count - 1
+                                currentVirDirCount = 1
 
                                 For Each virDir As VirtualDirectory In app.VirtualDirectories
                                     Dim virdirname As String
@@ -349,6 +353,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             objWebConfigSection = Nothing
+            If iis IsNot Nothing Then iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try
@@ -423,6 +428,7 @@ Partial Public Class Common
                         Else
                             For Each app As Microsoft.Web.Administration.Application In website.Applications
                                 virDirCount = app.VirtualDirectories.Count - 1
+                                currentVirDirCount = 1
 
                                 For Each virDir As VirtualDirectory In app.VirtualDirectories
                                     Dim virdirname As String
@@ -482,6 +488,7 @@ Partial Public Class Common
             objDatabase.CloseConnection(conn)
         Finally
             Config = Nothing
+            If iis IsNot Nothing Then iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try

@@ -109,6 +109,7 @@ Partial Public Class Common
                                 ' Count - 1 leaves out the application's root directory, which
                                 ' is not stored.
                                 VirDirenum = app.VirtualDirectories.Count - 1
+                                virDirCount = 1
                                 For Each virdir In app.VirtualDirectories
                                     Dim virDpath As String = virdir.Path
                                     Dim path As String
@@ -165,6 +166,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             section = Nothing
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try
@@ -233,6 +235,7 @@ Partial Public Class Common
                             For Each app In currentSite.Applications       ''it collect complete list of virtual directory for all application
                                 Dim VirDirenum As Integer
                                 VirDirenum = app.VirtualDirectories.Count - 1
+                                virdirCount = 1
                                 For Each virdir In app.VirtualDirectories
                                     Dim virdpath As String = virdir.Path
                                     If CStr(virdpath) <> "/" Then
@@ -277,6 +280,7 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirGeneralData", ex.Message)
             db.CloseConnection(connection)
         Finally
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try
@@ -353,6 +357,7 @@ Partial Public Class Common
                             For Each app In currentSite.Applications       ''it collect complete list of virtual directory for all application
                                 Dim VirDirenum As Integer
                                 VirDirenum = app.VirtualDirectories.Count - 1
+                                virDirCount = 1
                                 For Each virdir In app.VirtualDirectories
                                     Dim virDpath As String = virdir.Path
                                     Dim path As String
@@ -405,6 +410,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             section = Nothing
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try

@@ -102,9 +102,10 @@ Partial Public Class Common
                         Else
                             For Each objApplication In objSite.Applications
                                 ' k is the entry count less one, leaving room for the "/" entry.
-                                ' With entries "/", "/a" and "/b" in the first application, k = 2
-                                ' and the reports read 50 then 100.
+                                ' With entries "/", "/a" and "/b" in an application, k = 2 and the
+                                ' reports read 50 then 100.
                                 k = objApplication.VirtualDirectories.Count - 1
+                                vdirCount = 1
                                 For Each objVirtualdir In objApplication.VirtualDirectories
 
                                     VDirPhyPath = objVirtualdir.Path
@@ -114,9 +115,8 @@ Partial Public Class Common
                                         Config = oServerMgr.GetWebConfiguration(objSite.Name & objApplication.Path.TrimEnd("/"c) & objVirtualdir.Path)
                                         mobjdataCollector = New dataCollector(_serverName, mySiteName, mySiteId, True, SiteNewName, VDirPhyPath, False, False, False)
                                         mobjdataCollector.getAuthenticationProperties(Config, oDBConnection)
-                                        ' vdirCount is not reset per application, so it keeps
-                                        ' counting across applications while k is taken from the
-                                        ' current one.
+                                        ' vdirCount is reset per application, as k is taken from
+                                        ' the current one.
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & VDirPhyPath & "'", CInt(vdirCount / k * 100))
                                         vdirCount = vdirCount + 1
                                         mobjdataCollector = Nothing
@@ -159,6 +159,7 @@ Partial Public Class Common
             objDBCommon.CloseConnection(oDBConnection)
         Finally
             Config = Nothing
+            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
@@ -243,6 +244,7 @@ Partial Public Class Common
                         Else
                             For Each objApplication In objSite.Applications
                                 k = objApplication.VirtualDirectories.Count - 1
+                                vdirCount = 1
                                 For Each objVirtualdir In objApplication.VirtualDirectories
                                     VDirPhyPath = objVirtualdir.Path
                                     If VDirPhyPath <> "/" Then
@@ -297,6 +299,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             oConfigSection = Nothing
+            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
@@ -378,6 +381,7 @@ Partial Public Class Common
                         Else
                             For Each objApplication In objSite.Applications
                                 k = objApplication.VirtualDirectories.Count - 1
+                                vdirCount = 1
                                 For Each objVirtualdir In objApplication.VirtualDirectories
                                     VDirPhyPath = objVirtualdir.Path
                                     If VDirPhyPath <> "/" Then
@@ -431,6 +435,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             oConfigSection = Nothing
+            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
