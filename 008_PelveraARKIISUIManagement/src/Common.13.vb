@@ -18,7 +18,7 @@ Partial Public Class Common
     ''' the user cancels.
     ''' </summary>
     Private Sub CollectVirDirCatchingData(ByVal selectedWebsiteID As String)
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim SiteCount As Integer
         Dim VirtualDirectoryCount As Integer
@@ -111,6 +111,7 @@ Partial Public Class Common
                             ' divisor is 0, but no progress update runs then, because the root
                             ' never reaches the update.
                             TotalVirtualDirectories = app.VirtualDirectories.Count - 1
+                            VirtualDirectoryCount = 1
                             For Each v_dir In app.VirtualDirectories
 
                                 Dim strVirtualDirPath As String = v_dir.Path
@@ -123,9 +124,9 @@ Partial Public Class Common
                                         objDataCollector = New dataCollector(configSection, _serverName, WebsiteName, WebsiteID, True, AppName, strVirtualDirPath, False, False, False, False)
                                         objDataCollector.getCachingProperties(conn)
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strVirtualDirPath & "'", (VirtualDirectoryCount / TotalVirtualDirectories) * 100)
-                                        ' This counter starts at 1 and is never reset between
-                                        ' applications, and it only advances when a directory's
-                                        ' section was read without error.
+                                        ' This counter is reset to 1 for each application, and
+                                        ' it only advances when a directory's section was read
+                                        ' without error.
                                         VirtualDirectoryCount = VirtualDirectoryCount + 1
                                         objDataCollector = Nothing
                                     Catch ex As Exception
@@ -166,6 +167,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             configSection = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDataBase = Nothing
         End Try
