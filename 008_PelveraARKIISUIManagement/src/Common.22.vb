@@ -26,7 +26,7 @@ Partial Public Class Common
         Dim virdir As VirtualDirectory
         Dim vdname As String
         Dim vdpath As String
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim config As Microsoft.Web.Administration.Configuration = Nothing
         Dim documentsSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
         Dim i As Integer
@@ -58,10 +58,10 @@ Partial Public Class Common
                     If ObjDb.OpenConnection(oConnection, _mdbPath) = True Then
                         If _IsApplicationLevel Then
                             For Each app In site.Applications
-                                ' The count includes the root application, which is skipped
+                                ' The count leaves out the root application, which is skipped
                                 ' below. With 4 applications appIndex runs 0, 1, 2, so
-                                ' progress reads 0, 25 and 50 and never reaches 100.
-                                Dim appCount As Integer = site.Applications.Count
+                                ' progress reads 33, 67 and 100.
+                                Dim appCount As Integer = site.Applications.Count - 1
                                 vdpath = app.Path
                                 ' The root path is never collected or counted. Only child
                                 ' entries are compared with dirName.
@@ -83,7 +83,7 @@ Partial Public Class Common
                                     End If
                                     ' Progress is reported for every non-root entry, including
                                     ' the ones that do not match dirName.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Default Document data for '" & vdpath & "'", CInt((appIndex / appCount) * 100))
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Default Document data for '" & vdpath & "'", CInt(((appIndex + 1) / appCount) * 100))
                                     appIndex = appIndex + 1
                                     ' Cleared each pass so a collector from an earlier entry
                                     ' is never reused.
@@ -95,6 +95,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        ObjDb.CloseConnection(oConnection)
                                         ' ISPowerExport wins over IsComparisonReports when
                                         ' both are set. Only one cancel flag is ever raised
                                         ' per call.
@@ -118,6 +119,7 @@ Partial Public Class Common
                                 ' example, three directories give j = 2, so a vdSiteType of 1
                                 ' reports 50.
                                 j = app.VirtualDirectories.Count - 1
+                                vdSiteType = 1
                                 ' Unlike the application branch, this walks every virtual
                                 ' directory of every application, so several entries can share
                                 ' one application.
@@ -140,6 +142,7 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            ObjDb.CloseConnection(oConnection)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -159,6 +162,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        ObjDb.CloseConnection(oConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -194,6 +198,7 @@ Partial Public Class Common
             ' above.
             config = Nothing
             documentsSection = Nothing
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try
@@ -207,7 +212,7 @@ Partial Public Class Common
         Dim virdir As VirtualDirectory
         Dim vdname As String
         Dim vdpath As String
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim config As Microsoft.Web.Administration.Configuration = Nothing
         Dim documentsSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
         Dim i As Integer
@@ -233,9 +238,9 @@ Partial Public Class Common
                     If ObjDb.OpenConnection(oConnection, _mdbPath) = True Then
                         If _IsApplicationLevel Then
                             For Each app In site.Applications
-                                ' The root application is in this count but skipped below.
-                                ' With 3 applications progress reads 0 and 33.
-                                Dim appcount As Integer = site.Applications.Count
+                                ' The root application, skipped below, is left out of this
+                                ' count. With 3 applications progress reads 50 and 100.
+                                Dim appcount As Integer = site.Applications.Count - 1
                                 vdpath = app.Path
                                 If vdpath <> "/" Then
                                     vdpath = StripStartTags(vdpath)
@@ -253,7 +258,7 @@ Partial Public Class Common
                                     End If
                                     ' Progress is reported for matching and non-matching
                                     ' entries alike.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Directory Browsing data for '" & vdpath & "'", CInt((appIndex / appcount) * 100))
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Directory Browsing data for '" & vdpath & "'", CInt(((appIndex + 1) / appcount) * 100))
                                     appIndex = appIndex + 1
                                     dc = Nothing
                                 End If
@@ -262,6 +267,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        ObjDb.CloseConnection(oConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -279,8 +285,9 @@ Partial Public Class Common
                         Else
                             For Each app In site.Applications
                                 ' j is the directory count minus one. vdSiteType starts at 1
-                                ' before the site loop and is not reset per application.
+                                ' again for each application.
                                 j = app.VirtualDirectories.Count - 1
+                                vdSiteType = 1
                                 For Each virdir In app.VirtualDirectories
                                     vdpath = virdir.Path
                                     If vdpath <> "/" Then
@@ -301,6 +308,7 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            ObjDb.CloseConnection(oConnection)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -320,6 +328,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        ObjDb.CloseConnection(oConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -350,6 +359,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             documentsSection = Nothing
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try
@@ -366,7 +376,7 @@ Partial Public Class Common
         Dim virdir As VirtualDirectory
         Dim vdname As String
         Dim vdpath As String
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim i As Integer
         Dim j As Integer
         Dim vdSiteType As Integer
@@ -392,6 +402,7 @@ Partial Public Class Common
                             ' For example, four directories give j = 3, so the first non-root
                             ' directory reports 33.
                             j = app.VirtualDirectories.Count - 1
+                            vdSiteType = 1
                             For Each virdir In app.VirtualDirectories
                                 vdpath = virdir.Path
                                 If vdpath <> "/" Then
@@ -414,6 +425,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        ObjDb.CloseConnection(oConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -432,6 +444,7 @@ Partial Public Class Common
                             If processStatusUpdater.IsCancelRequested Then
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then
+                                    ObjDb.CloseConnection(oConnection)
                                     If ISPowerExport Then
                                         IsCancelPowerExportScheduling = True
                                         Return
@@ -459,6 +472,7 @@ Partial Public Class Common
             ObjDb.CloseConnection(oConnection)
             Exit Sub
         Finally
+            If sm IsNot Nothing Then sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try
