@@ -27,7 +27,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirHTTPHeadersData(selectedWebsiteID As String, dirName As String)
 
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfig As Configuration = Nothing
         Dim oDBHelper As DataBase
         Dim iSelectedLibId As Integer
@@ -40,13 +40,12 @@ Partial Public Class Common
         Dim mdbConn As Object = Nothing
 
         oDBHelper = Nothing
-        ' Every configuration read below goes through this remote manager for _serverName, not
-        ' the instance created in the declaration.
+        ' Every configuration read below goes through this remote manager for _serverName.
         oServerManager = ServerManager.OpenRemote(_serverName)
         oDBHelper = New DataBase
         Try
-            ' Progress counter for the virtual-directory walk. It starts at 1 and keeps
-            ' counting across all applications of the site.
+            ' Progress counter for the virtual-directory walk. It starts at 1 and is set
+            ' back to 1 for each application of the site.
             iSelectedLibId = 1
             intCount = oServerManager.Sites.Count
 
@@ -70,10 +69,9 @@ Partial Public Class Common
                         If _IsApplicationLevel = True Then
 
                             For Each oApplication As Application In oSite.Applications
-                                ' This count includes the root application "/", which is
-                                ' skipped below but stays in the denominator of the progress
-                                ' percentage.
-                                iCount = oSite.Applications.Count
+                                ' This count leaves out the root application "/", which is
+                                ' skipped below.
+                                iCount = oSite.Applications.Count - 1
                                 Dim oapplicationPath = oApplication.Path
 
                                 ' The root application is never collected and reports no
@@ -104,8 +102,8 @@ Partial Public Class Common
                                     ' Progress is reported for every non-root application, not
                                     ' only the matching one. VB "/" divides as Double and
                                     ' iSelectedAppId starts at 0, so with 4 applications the
-                                    ' three non-root ones report 0, 25 and 50.
-                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing HTTP Headers data for '" + oapplicationPath + "'", (iSelectedAppId / iCount * 100))
+                                    ' three non-root ones report 33, 67 and 100.
+                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing HTTP Headers data for '" + oapplicationPath + "'", ((iSelectedAppId + 1) / iCount * 100))
                                     iSelectedAppId = iSelectedAppId + 1
                                     ' Cleared so the next application never sees the previous
                                     ' collector.
@@ -127,6 +125,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -141,6 +140,7 @@ Partial Public Class Common
                                 ' virtual directories gives 2, so its first two non-root
                                 ' entries report 1 / 2 * 100 = 50 and 2 / 2 * 100 = 100.
                                 intRecCount = oApplication.VirtualDirectories.Count - 1
+                                iSelectedLibId = 1
 
                                 For Each ovirtualdir As VirtualDirectory In oApplication.VirtualDirectories
                                     Dim ovirtualdirpath = ovirtualdir.Path
@@ -180,6 +180,7 @@ Partial Public Class Common
                                             Else
                                                 IscancelVirCollection = True
                                             End If
+                                            oDBHelper.CloseConnection(mdbConn)
                                             Exit Sub
                                         End If
                                     End If
@@ -198,6 +199,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -223,8 +225,9 @@ Partial Public Class Common
             oDBHelper.CloseConnection(mdbConn)
 
         Finally
-            ' These only drop references.
+            ' The server manager is disposed; the others only drop references.
             oConfig = Nothing
+            If oServerManager IsNot Nothing Then oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try
@@ -242,7 +245,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirMIMETypeData(selectedWebsiteID As String, dirName As String)
 
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfig As Configuration = Nothing
         Dim oDBHelper As DataBase
         Dim iSelectedLibId As Integer
@@ -279,9 +282,9 @@ Partial Public Class Common
                         If _IsApplicationLevel = True Then
 
                             For Each oApplication As Application In oSite.Applications
-                                ' The root application is included in this count even though
-                                ' it is skipped, so it lowers the reported percentage.
-                                iCount = oSite.Applications.Count
+                                ' The root application is left out of this count, as it is
+                                ' skipped.
+                                iCount = oSite.Applications.Count - 1
                                 Dim oapplicationPath = oApplication.Path
 
                                 If oapplicationPath <> "/" Then
@@ -305,8 +308,8 @@ Partial Public Class Common
                                     End If
 
                                     ' As in the HTTP header method, every non-root application
-                                    ' reports progress, starting at 0 percent.
-                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing MIME data for '" + oapplicationPath + "'", (iSelectedAppId / iCount * 100))
+                                    ' reports progress, ending at 100 percent.
+                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing MIME data for '" + oapplicationPath + "'", ((iSelectedAppId + 1) / iCount * 100))
                                     iSelectedAppId = iSelectedAppId + 1
                                     vdataCollector = Nothing
 
@@ -325,6 +328,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -335,9 +339,10 @@ Partial Public Class Common
 
                             For Each oApplication As Application In oSite.Applications
                                 ' Reset per application to its virtual directory count minus
-                                ' one, while iSelectedLibId keeps counting across
-                                ' applications.
+                                ' one, and iSelectedLibId restarts at 1 for each
+                                ' application.
                                 intRecCount = oApplication.VirtualDirectories.Count - 1
+                                iSelectedLibId = 1
 
                                 For Each ovirtualdir As VirtualDirectory In oApplication.VirtualDirectories
                                     Dim ovirtualdirpath = ovirtualdir.Path
@@ -376,6 +381,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
                                             End If
 
+                                            oDBHelper.CloseConnection(mdbConn)
                                             Exit Sub
                                         End If
                                     End If
@@ -393,6 +399,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -419,6 +426,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             oconfigSec = Nothing
+            If oServerManager IsNot Nothing Then oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try
@@ -436,7 +444,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirModuleData(selectedWebsiteID As String, dirName As String)
 
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfig As Configuration = Nothing
         Dim oDBHelper As DataBase
         Dim iSelectedLibId As Integer
@@ -472,9 +480,9 @@ Partial Public Class Common
                         If _IsApplicationLevel = True Then
 
                             For Each oApplication As Application In oSite.Applications
-                                ' The root application counts toward the denominator although
-                                ' it is skipped.
-                                iCount = oSite.Applications.Count
+                                ' The root application, which is skipped, is left out of the
+                                ' denominator.
+                                iCount = oSite.Applications.Count - 1
                                 Dim oapplicationPath = oApplication.Path
 
                                 If oapplicationPath <> "/" Then
@@ -494,9 +502,9 @@ Partial Public Class Common
 
                                     End If
 
-                                    ' Every non-root application reports progress, starting at
-                                    ' 0 percent.
-                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing Modules data for '" + oapplicationPath + "'", (iSelectedAppId / iCount * 100))
+                                    ' Every non-root application reports progress, ending at
+                                    ' 100 percent.
+                                    Call processStatusUpdater.OnProcessStatusUpdate("Processing Modules data for '" + oapplicationPath + "'", ((iSelectedAppId + 1) / iCount * 100))
                                     iSelectedAppId = iSelectedAppId + 1
                                     vdataCollector = Nothing
 
@@ -514,6 +522,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -524,9 +533,10 @@ Partial Public Class Common
 
                             For Each oApplication As Application In oSite.Applications
                                 ' One less than this application's virtual directory count,
-                                ' reset per application, while iSelectedLibId runs across all
-                                ' of them.
+                                ' reset per application, and iSelectedLibId restarts at 1 for
+                                ' each of them.
                                 intRecCount = oApplication.VirtualDirectories.Count - 1
+                                iSelectedLibId = 1
 
                                 For Each ovirtualdir As VirtualDirectory In oApplication.VirtualDirectories
                                     Dim ovirtualdirpath = ovirtualdir.Path
@@ -563,6 +573,7 @@ Partial Public Class Common
                                             Else
                                                 IscancelVirCollection = True
                                             End If
+                                            oDBHelper.CloseConnection(mdbConn)
                                             Exit Sub
                                         End If
                                     End If
@@ -580,6 +591,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        oDBHelper.CloseConnection(mdbConn)
                                         Exit Sub
                                     End If
                                 End If
@@ -605,6 +617,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             oconfigSec = Nothing
+            If oServerManager IsNot Nothing Then oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try
