@@ -33,7 +33,7 @@ Partial Public Class Common
     ''' stripped path equals dirName, but every non-root node advances the progress bar.
     ''' </summary>
     Private Sub CollectVirDirCatchingData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim iisServerManager As New ServerManager
+        Dim iisServerManager As ServerManager = Nothing
         Dim oConfig As Microsoft.Web.Administration.Configuration
         oConfig = Nothing
         Dim iLoop As Integer
@@ -47,7 +47,7 @@ Partial Public Class Common
         Dim WebsiteName As String = String.Empty
         obj = Nothing
         Dim objDatabase As Pelvera.ARKIIS.Common.DataBase = Nothing
-        ' Replaces the local ServerManager created above with a connection to _serverName.
+        ' Opens a ServerManager connection to _serverName.
         iisServerManager = ServerManager.OpenRemote(_serverName)
         objDatabase = New Pelvera.ARKIIS.Common.DataBase
         Try
@@ -65,7 +65,7 @@ Partial Public Class Common
                         If _IsApplicationLevel = True Then
                             For Each objApplication As Microsoft.Web.Administration.Application In currentSite.Applications
                                 Dim strSelectedNode As String
-                                appcount = currentSite.Applications.Count
+                                appcount = currentSite.Applications.Count - 1
                                 strSelectedNode = objApplication.Path
                                 ' The root path "/" is neither collected nor counted for progress.
                                 If Not strSelectedNode = "/" Then
@@ -79,11 +79,11 @@ Partial Public Class Common
                                         dataCollObject = New Pelvera.ARKIIS.Reporting.dataCollector(cache, _serverName, WebsiteName, WebSiteID, False, virDirPath, strSelectedNode, False, False, True, False)
                                         dataCollObject.getCachingProperties(obj)
                                     End If
-                                    ' index is read before it is incremented, so the first
-                                    ' non-root application reports 0. For example, index 2 of
-                                    ' appcount 4 gives 50. appcount still includes the root
-                                    ' application, which is never counted here.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Output Caching data for '" + strSelectedNode + "'", CInt((CDbl(index) / CDbl(appcount)) * 100))
+                                    ' index counts the applications before this one, so the
+                                    ' first non-root application reports 1 / appcount. For
+                                    ' example, index 2 of appcount 3 gives 100. appcount leaves
+                                    ' out the root application, which is never counted here.
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Output Caching data for '" + strSelectedNode + "'", CInt((CDbl(index + 1) / CDbl(appcount)) * 100))
                                     index = index + 1
                                     dataCollObject = Nothing
                                 End If
@@ -105,6 +105,7 @@ Partial Public Class Common
                                         Else
                                             Me.IscancelVirCollection = True
                                         End If
+                                        objDatabase.CloseConnection(obj)
                                         Return
                                     End If
                                 End If
@@ -112,6 +113,7 @@ Partial Public Class Common
                         Else
                             For Each objApplication As Microsoft.Web.Administration.Application In currentSite.Applications
                                 vDirCount = objApplication.VirtualDirectories.Count - 1
+                                items = 1
                                 For Each objvirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In objApplication.VirtualDirectories
                                     Dim strSelectedNode As String
                                     strSelectedNode = objvirtualDirectory.Path
@@ -142,6 +144,7 @@ Partial Public Class Common
                                             Else
                                                 Me.IscancelVirCollection = True
                                             End If
+                                            objDatabase.CloseConnection(obj)
                                             Return
                                         End If
                                     End If
@@ -160,6 +163,7 @@ Partial Public Class Common
                                         Else
                                             Me.IscancelVirCollection = True
                                         End If
+                                        objDatabase.CloseConnection(obj)
                                         Return
                                     End If
                                 End If
@@ -180,6 +184,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             cache = Nothing
+            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
             objDatabase = Nothing
         End Try
