@@ -20,7 +20,7 @@ Partial Public Class Common
         Dim database As New Pelvera.ARKIIS.Common.DataBase
         columns = String.Empty
         Dim selectedReportID As String
-        Dim filterCondition As String
+        Dim filterCondition As String = String.Empty
         ' Starts empty so that a null field still gives a usable string below, and so the
         ' write-back at the end never restores Nothing.
         Dim siteIndex As String = String.Empty
@@ -673,9 +673,9 @@ Partial Public Class Common
             Restriction = Mid(Restriction, InStr(Restriction, "where"))
             ' The caller gets the base query, without any saved filter and without DISTINCT.
             currentQuery = _currentQuery
-            ' Every path that reaches this line ends with resultQuery set to the base query. A
-            ' filtered query assigned in a branch above does not survive past here.
-            resultQuery = _currentQuery
+            ' When no saved filter query was produced above, resultQuery is set to the base query.
+            ' A filtered query assigned in a branch above is kept.
+            If String.IsNullOrEmpty(filterCondition) Then resultQuery = _currentQuery
             currentDBName = _currentDBName
             serverName = _serverName
             ' Passes back the tableName parameter as received, since no branch assigns it a
