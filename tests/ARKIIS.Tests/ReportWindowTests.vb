@@ -321,6 +321,22 @@ Public Class ReportWindowTests
         Assert.Equal(status, Part(sites, "mnuFilterStatus").Text)
     End Sub
 
+    ' A site's report keeps its quick filter when its tab comes back, and is exported as shown.
+    <Fact>
+    Public Sub FilteredReportOfOneSiteIsExportedAsShown()
+        Click(Menu("WebSitesSettingsToolStripMenuItem"))
+        Dim sites As Form = Report()
+        SelectNode(Part(sites, "websiteTree"), "WEB01|Default Web Site")
+        QuickFilter(sites, "TCP Port", "=", "443")
+        Tab(sites, "TopTab", "CGI")
+        Tab(sites, "TopTab", "General")
+        Assert.Equal({"443"}, Rows(sites, "TCP Port"))
+        main.ExportReport(False, dataFolder, "Site")
+        Dim html As String = File.ReadAllText(Path.Combine(dataFolder, "Site.html"))
+        Assert.Contains("<td>443</td>", html)
+        Assert.DoesNotContain("<td>80</td>", html)
+    End Sub
+
     <Fact>
     Public Sub FilterDialogRewritesTheReportsFilterTable()
         Click(Menu("WebSitesSettingsToolStripMenuItem"))
