@@ -24,7 +24,7 @@ Partial Public Class Common
         ' whose stripped path equals dirName, inside the site whose Id equals selectedWebsiteID.
         ' The globalization and profile collectors below follow the same walk, so a change here
         ' usually belongs in all three.
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim sourcefileconfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim countDirectories As Integer
         Dim ArkiisDB As Pelvera.ARKIIS.Common.DataBase
@@ -129,6 +129,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -138,10 +139,10 @@ Partial Public Class Common
                         Else
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications()
                                 ' Minus one leaves out the root virtual directory, which is
-                                ' skipped below. virDirCount is recomputed for each application,
-                                ' while dircount keeps counting across all applications of the
-                                ' site.
+                                ' skipped below. virDirCount and dircount are both reset for
+                                ' each application.
                                 virDirCount = oCurrentApp.VirtualDirectories.Count - 1
+                                dircount = 1
                                 For Each oCurrentVirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In oCurrentApp.VirtualDirectories
                                     sApid = oCurrentVirtualDirectory.Path
                                     If sApid <> "/" Then
@@ -179,6 +180,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
 
                                             End If
+                                            ArkiisDB.CloseConnection(objDataBaseConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -200,6 +202,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -225,6 +228,7 @@ Partial Public Class Common
             ' Finally runs on every exit, including the Exit Sub paths taken on cancel.
             sourcefileconfig = Nothing
             oConfigSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try
@@ -234,7 +238,7 @@ Partial Public Class Common
     Private Sub CollectVirDirGlobalizationData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         ' Same walk as CollectVirDirCompilationData, but it reads system.web/globalization and
         ' calls getGlobalizationProperties. Keep the two in step.
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim sourcefileconfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim countDirectories As Integer
         Dim ArkiisDB As Pelvera.ARKIIS.Common.DataBase
@@ -320,6 +324,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -328,9 +333,10 @@ Partial Public Class Common
                             Next
                         Else
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications()
-                                ' Minus one excludes the root virtual directory. dircount is not
-                                ' reset between applications.
+                                ' Minus one excludes the root virtual directory. dircount is
+                                ' reset for each application.
                                 virDirCount = oCurrentApp.VirtualDirectories.Count - 1
+                                dircount = 1
                                 For Each oCurrentVirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In oCurrentApp.VirtualDirectories
                                     sApid = oCurrentVirtualDirectory.Path
                                     If sApid <> "/" Then
@@ -365,6 +371,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
 
                                             End If
+                                            ArkiisDB.CloseConnection(objDataBaseConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -384,6 +391,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -406,6 +414,7 @@ Partial Public Class Common
 
             sourcefileconfig = Nothing
             oConfigSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try
@@ -416,7 +425,7 @@ Partial Public Class Common
     Private Sub CollectVirDirProfileData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         ' Same walk as the compilation and globalization collectors, reading system.web/profile
         ' and calling getProfileProperties. Keep all three in step.
-        Dim iisManager As New ServerManager
+        Dim iisManager As ServerManager = Nothing
         Dim sourcefileconfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim countDirectories As Integer
         Dim ArkiisDB As Pelvera.ARKIIS.Common.DataBase
@@ -501,6 +510,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -509,10 +519,10 @@ Partial Public Class Common
                             Next
                         Else
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications()
-                                ' Minus one excludes the root virtual directory. dircount keeps
-                                ' counting across applications while virDirCount is per
-                                ' application.
+                                ' Minus one excludes the root virtual directory. dircount and
+                                ' virDirCount are both per application.
                                 virDirCount = oCurrentApp.VirtualDirectories.Count - 1
+                                dircount = 1
                                 For Each oCurrentVirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In oCurrentApp.VirtualDirectories
                                     sApid = oCurrentVirtualDirectory.Path
                                     If sApid <> "/" Then
@@ -549,6 +559,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
 
                                             End If
+                                            ArkiisDB.CloseConnection(objDataBaseConnection)
                                             Exit Sub
                                         End If
                                     End If
@@ -568,6 +579,7 @@ Partial Public Class Common
                                             IscancelVirCollection = True
 
                                         End If
+                                        ArkiisDB.CloseConnection(objDataBaseConnection)
                                         Exit Sub
                                     End If
                                 End If
@@ -590,6 +602,7 @@ Partial Public Class Common
 
             sourcefileconfig = Nothing
             oConfigSection = Nothing
+            If iisManager IsNot Nothing Then iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try
