@@ -24,7 +24,7 @@ Partial Public Class Common
         Dim appCount As Integer
 
         ' Variables for Configuration Class
-        Dim manager As New ServerManager()
+        Dim manager As ServerManager = Nothing
         Dim objConfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim sectionFH As ConfigurationSection = Nothing
         Dim VirDirCollector As Object = Nothing
@@ -130,6 +130,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        DataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -152,10 +153,10 @@ Partial Public Class Common
 
                                 ' Count - 1 leaves out the virtual directory at "/", which the
                                 ' loop below skips. With 3 directories the denominator is 2, so
-                                ' the first application reports 50 and 100. displayCounter is not
-                                ' reset per application, so later applications keep counting from
-                                ' there.
+                                ' the first application reports 50 and 100. displayCounter is
+                                ' reset per application, so later applications count from 1 too.
                                 intDirectorCount = app.VirtualDirectories.Count - 1
+                                displayCounter = 1
 
                                 For Each vDir As VirtualDirectory In app.VirtualDirectories
 
@@ -198,6 +199,7 @@ Partial Public Class Common
                                     If (processStatusUpdater.IsCancelRequested) Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            DataBase.CloseConnection(iisConnection)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -218,6 +220,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        DataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -251,9 +254,10 @@ Partial Public Class Common
         Finally
 
 
-            ' Only drops references. Nothing here is closed or disposed.
+            ' Disposes the server manager and drops references.
             objConfiguration = Nothing
             sectionFH = Nothing
+            If manager IsNot Nothing Then manager.Dispose()
             manager = Nothing
             DataBase = Nothing
         End Try
@@ -271,7 +275,7 @@ Partial Public Class Common
         Dim appCount As Integer
 
         ' Variables for Configuration Class
-        Dim manager As New ServerManager()
+        Dim manager As ServerManager = Nothing
         Dim objConfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim sectionFH As ConfigurationSection = Nothing
         Dim VirDirCollector As Object = Nothing
@@ -360,6 +364,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -380,6 +385,7 @@ Partial Public Class Common
                             For Each app As Microsoft.Web.Administration.Application In site.Applications
 
                                 intDirectorCount = app.VirtualDirectories.Count - 1
+                                displayCounter = 1
 
                                 For Each vDir As VirtualDirectory In app.VirtualDirectories
 
@@ -420,6 +426,7 @@ Partial Public Class Common
                                     If (processStatusUpdater.IsCancelRequested) Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            dataBase.CloseConnection(iisConnection)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -438,6 +445,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -469,6 +477,7 @@ Partial Public Class Common
 
             objConfiguration = Nothing
             sectionFH = Nothing
+            If manager IsNot Nothing Then manager.Dispose()
             manager = Nothing
             dataBase = Nothing
         End Try
@@ -486,7 +495,7 @@ Partial Public Class Common
         Dim appCount As Integer
 
         ' Variables for Configuration Class
-        Dim manager As New ServerManager()
+        Dim manager As ServerManager = Nothing
         Dim objConfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim sectionFH As ConfigurationSection = Nothing
         Dim vDirDataCollector As Object = Nothing
@@ -574,6 +583,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        DataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -595,6 +605,7 @@ Partial Public Class Common
                             For Each app As Microsoft.Web.Administration.Application In site.Applications
 
                                 intDirectorCount = app.VirtualDirectories.Count - 1
+                                displayCounter = 1
 
                                 For Each vDir As VirtualDirectory In app.VirtualDirectories
 
@@ -637,6 +648,7 @@ Partial Public Class Common
                                     If (processStatusUpdater.IsCancelRequested) Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            DataBase.CloseConnection(iisConnection)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -655,6 +667,7 @@ Partial Public Class Common
                                 If (processStatusUpdater.IsCancelRequested) Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        DataBase.CloseConnection(iisConnection)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -685,6 +698,7 @@ Partial Public Class Common
 
             objConfiguration = Nothing
             sectionFH = Nothing
+            If manager IsNot Nothing Then manager.Dispose()
             manager = Nothing
             DataBase = Nothing
         End Try
