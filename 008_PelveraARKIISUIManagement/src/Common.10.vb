@@ -83,7 +83,7 @@ Partial Public Class Common
                                 For Each currentApplication In mgr.Sites(tempCount).Applications
                                     ' Recomputed for each application, but the value stays the
                                     ' same within one site.
-                                    appsCount = mgr.Sites(tempCount).Applications.Count
+                                    appsCount = mgr.Sites(tempCount).Applications.Count - 1
                                     appNameNew = currentApplication.Path
                                     ' Mid on "/" would leave an empty name, so the root entry is
                                     ' skipped.
@@ -112,9 +112,9 @@ Partial Public Class Common
                                             ' dataCollector fails only when this line runs, and
                                             ' that failure is caught and logged below.
                                             dataCollectorObj.getDefaultDocument(conn)
-                                            ' appsCount includes the root application, which is
+                                            ' appsCount leaves out the root application, which is
                                             ' skipped above. With four applications the updates
-                                            ' therefore read 25, 50 and 75. CInt rounds halves to
+                                            ' therefore read 33, 67 and 100. CInt rounds halves to
                                             ' even, so 2.5 gives 2.
                                             processStatusUpdater.OnProcessStatusUpdate("Processing '" & appNameNew & "'", CInt((counter / appsCount) * 100))
                                             counter = counter + 1
@@ -263,7 +263,7 @@ Partial Public Class Common
                         If dbInstance.OpenConnection(conn, _mdbPath) Then
                             If _IsApplicationLevel Then
                                 For Each currentApplication In mgr.Sites(tempCount).Applications
-                                    appsCount = mgr.Sites(tempCount).Applications.Count
+                                    appsCount = mgr.Sites(tempCount).Applications.Count - 1
                                     appNameNew = currentApplication.Path
                                     If appNameNew <> "/" Then
                                         appNameNew = Mid(appNameNew, InStrRev(appNameNew, "/") + 1)

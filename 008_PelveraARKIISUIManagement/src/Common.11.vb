@@ -36,7 +36,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         db = New Pelvera.ARKIIS.Common.DataBase
         Try
             ' Counters start at 1 so the first processed item already reports a share. Example: 4
-            ' applications report 25 after the first.
+            ' applications besides the root report 25 after the first.
             ierrocount = 1
             errocount = 1
             count = iisMgr.Sites.Count
@@ -52,10 +52,10 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                     If db.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each application In website.Applications
-                                ' This count includes the root application, which is skipped
+                                ' This count leaves out the root application, which is skipped
                                 ' without advancing ierrocount. Example: root plus three
-                                ' applications gives 4, so progress reads 25, 50, 75.
-                                virdircount = website.Applications.Count
+                                ' applications gives 3, so progress reads 33, 67, 100.
+                                virdircount = website.Applications.Count - 1
                                 appPath = application.Path
                                 ' "/" is the site root; only child applications and directories
                                 ' are collected.
@@ -211,7 +211,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                     If db.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each application In website.Applications
-                                virdircount = website.Applications.Count
+                                virdircount = website.Applications.Count - 1
                                 appPath = application.Path
                                 If appPath <> "/" Then
                                     appPath = Mid(appPath, InStrRev(appPath, "/") + 1)
@@ -341,7 +341,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                     If db.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each application In website.Applications
-                                virdircount = website.Applications.Count
+                                virdircount = website.Applications.Count - 1
                                 appPath = application.Path
                                 If appPath <> "/" Then
                                     appPath = Mid(appPath, InStrRev(appPath, "/") + 1)

@@ -75,10 +75,10 @@ Partial Public Class Common
                             
                             While (objApplicationEnumerator.MoveNext() = True)
                                 objApplication = objApplicationEnumerator.Current
-                                ' i counts every application, including the root "/" one that is
+                                ' i counts every application except the root "/" one that is
                                 ' skipped below. With four applications, the three processed ones
-                                ' report 25, 50 and 75.
-                                i = objWebSite.Applications.Count
+                                ' report 33, 67 and 100.
+                                i = objWebSite.Applications.Count - 1
                                 applicationName = objApplication.Path
                                 If (applicationName <> "/") Then
                                     ' Keeps only the last path segment. For "/shop/cart" InStrRev
@@ -233,7 +233,7 @@ Partial Public Class Common
                             objApplicationEnumerator = objWebSite.Applications.GetEnumerator()
                             While (objApplicationEnumerator.MoveNext() = True)
                                 objApplication = objApplicationEnumerator.Current
-                                i = objWebSite.Applications.Count
+                                i = objWebSite.Applications.Count - 1
                                 applicationName = objApplication.Path
                                 If (applicationName <> "/") Then
                                     quickPath = Mid(applicationName, InStrRev(applicationName, "/") + 1)
@@ -403,9 +403,9 @@ Partial Public Class Common
                             objApplicationEnumerator = objWebSite.Applications.GetEnumerator()
                             While (objApplicationEnumerator.MoveNext() = True)
                                 objApplication = objApplicationEnumerator.Current
-                                ' i includes the skipped root application, so the percentages stay
-                                ' below 100. With four applications they are 25, 50 and 75.
-                                i = objWebSite.Applications.Count
+                                ' i leaves out the skipped root application, so the percentages end
+                                ' at 100. With four applications they are 33, 67 and 100.
+                                i = objWebSite.Applications.Count - 1
                                 applicationName = objApplication.Path
                                 If (applicationName <> "/") Then
                                     quickPath = Mid(applicationName, InStrRev(applicationName, "/") + 1)

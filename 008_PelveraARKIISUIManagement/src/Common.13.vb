@@ -52,7 +52,7 @@ Partial Public Class Common
                         ' application pass returns before the directory pass can run.
                         If _IsApplicationLevel Then
                             For Each app In site.Applications
-                                AppCount = site.Applications.Count
+                                AppCount = site.Applications.Count - 1
                                 Dim strVirtualDirPath As String = app.Path
                                 ' The root application or directory ("/") is never recorded, only
                                 ' nested paths.
@@ -76,9 +76,9 @@ Partial Public Class Common
                                         objDataCollector = New dataCollector(configSection, _serverName, WebsiteName, WebsiteID, False, AppName, strVirtualDirPath, False, False, True, False)
                                         objDataCollector.getCachingProperties(conn)
                                         ' The percentage is count / AppCount * 100, and AppCount
-                                        ' includes the root application, which is skipped. For
+                                        ' leaves out the root application, which is skipped. For
                                         ' example, with three applications, the first non-root one
-                                        ' reports 1 / 3 * 100 = 33.3. A failed read does not
+                                        ' reports 1 / 2 * 100 = 50. A failed read does not
                                         ' advance count.
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & strVirtualDirPath & "'", (count / AppCount) * 100)
                                         count = count + 1

@@ -72,7 +72,7 @@ Partial Public Class Common
                         ' it covers every virtual directory of every application.
                         If _IsApplicationLevel Then
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications
-                                countDirectories = oCurrentSite.Applications.Count
+                                countDirectories = oCurrentSite.Applications.Count - 1
 
 
                                 sApid = oCurrentApp.Path
@@ -102,8 +102,8 @@ Partial Public Class Common
                                     ' Progress is reported for every non-root application, not
                                     ' only the matching one. "/" on Integers yields a Double, so
                                     ' nothing is truncated: 1 of 3 gives 33.33. countDirectories
-                                    ' includes the root, so with four applications the three
-                                    ' non-root ones report 25, 50 and 75.
+                                    ' leaves out the root, so with four applications the three
+                                    ' non-root ones report 33.33, 66.67 and 100.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Compilation data for '" + sApid + "'", intCount / countDirectories * 100)
                                     intCount = intCount + 1
                                     oReportsData = Nothing
@@ -281,7 +281,7 @@ Partial Public Class Common
 
                         If _IsApplicationLevel Then
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications
-                                countDirectories = oCurrentSite.Applications.Count
+                                countDirectories = oCurrentSite.Applications.Count - 1
 
                                 sApid = oCurrentApp.Path
                                 If sApid <> "/" Then
@@ -303,8 +303,8 @@ Partial Public Class Common
                                     End If
 
                                     ' Progress counts every non-root application. The root is
-                                    ' included in countDirectories, so the last entry stays below
-                                    ' 100 when a root application exists.
+                                    ' left out of countDirectories, so the last entry reaches
+                                    ' 100.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Globalization data for '" + sApid + "'", intCount / countDirectories * 100)
                                     intCount = intCount + 1
                                     oReportsData = Nothing
@@ -469,7 +469,7 @@ Partial Public Class Common
 
                         If _IsApplicationLevel Then
                             For Each oCurrentApp As Microsoft.Web.Administration.Application In oCurrentSite.Applications
-                                countDirectories = oCurrentSite.Applications.Count
+                                countDirectories = oCurrentSite.Applications.Count - 1
 
                                 sApid = oCurrentApp.Path
                                 If sApid <> "/" Then
@@ -490,7 +490,7 @@ Partial Public Class Common
 
                                     ' Reported for every non-root application. "/" gives a Double,
                                     ' so with four applications including the root the others
-                                    ' report 25, 50 and 75.
+                                    ' report 33.33, 66.67 and 100.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Profile data for '" + sApid + "'", intCount / countDirectories * 100)
                                     intCount = intCount + 1
                                     oReportsData = Nothing

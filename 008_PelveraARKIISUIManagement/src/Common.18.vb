@@ -73,10 +73,10 @@ Partial Public Class Common
 
                         If (_IsApplicationLevel = True) Then
                             For Each app As Microsoft.Web.Administration.Application In site.Applications
-                                ' Progress denominator counts every application, the root
-                                ' included. With 5 applications and the root skipped, the four
-                                ' updates read 20, 40, 60 and 80.
-                                appCount = site.Applications.Count
+                                ' Progress denominator counts every application except the
+                                ' skipped root. With 5 applications, the four updates read 25,
+                                ' 50, 75 and 100.
+                                appCount = site.Applications.Count - 1
 
                                 virDirNameWithPath = app.Path
 
@@ -320,7 +320,7 @@ Partial Public Class Common
 
                         If (_IsApplicationLevel = True) Then
                             For Each app As Microsoft.Web.Administration.Application In site.Applications
-                                appCount = site.Applications.Count
+                                appCount = site.Applications.Count - 1
 
                                 virDirNameWithPath = app.Path
 
@@ -541,7 +541,7 @@ Partial Public Class Common
                         If (_IsApplicationLevel = True) Then
 
                             For Each app As Microsoft.Web.Administration.Application In site.Applications
-                                appCount = site.Applications.Count
+                                appCount = site.Applications.Count - 1
 
                                 virDirNameWithPath = app.Path
 

@@ -61,10 +61,10 @@ Partial Public Class Common
                     If objdatabase.OpenConnection(conStr, _mdbPath) = True Then
                         If _IsApplicationLevel Then
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
-                                ' The divisor is the site's full application count, root included,
-                                ' while the root reports no step. With 4 applications, the other
-                                ' three report 25, 50 and 75.
-                                intVirtDirCnt = webSite.Applications.Count
+                                ' The divisor is the site's application count less the root,
+                                ' which reports no step. With 4 applications, the other
+                                ' three report 33.33, 66.67 and 100.
+                                intVirtDirCnt = webSite.Applications.Count - 1
                                 Dim webAPPname As String = objapp.Path
                                 ' The root application "/" is neither read nor reported, but the
                                 ' cancel check below still runs for it.
@@ -263,7 +263,7 @@ Partial Public Class Common
                     If objdatabase.OpenConnection(conStr, _mdbPath) = True Then
                         If _IsApplicationLevel Then
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
-                                intVirtDirCnt = webSite.Applications.Count
+                                intVirtDirCnt = webSite.Applications.Count - 1
                                 Dim webAPPname As String = objapp.Path
                                 If Not webAPPname = "/" Then
                                     webAPPname = StripStartTags(webAPPname)
@@ -276,7 +276,7 @@ Partial Public Class Common
                                     End If
 
                                     ' The same progress rule as in CollectVirDirMachineKeyData:
-                                    ' the root counts in the divisor but reports no step.
+                                    ' the root is left out of the divisor and reports no step.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Error Pages data for '" & webAPPname & "'", intOtherCount / intVirtDirCnt * 100)
                                     intOtherCount += 1
 
@@ -429,7 +429,7 @@ Partial Public Class Common
                     If objdatabase.OpenConnection(conStr, _mdbPath) = True Then
                         If _IsApplicationLevel Then
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
-                                intVirtDirCnt = webSite.Applications.Count
+                                intVirtDirCnt = webSite.Applications.Count - 1
                                 Dim webAPPname As String = objapp.Path
                                 If Not webAPPname = "/" Then
                                     webAPPname = StripStartTags(webAPPname)

@@ -23,7 +23,7 @@ Partial Public Class Common
     ''' written through dataCollector to the database at _mdbPath.
     ''' </summary>
     Private Sub CollectVirDirSessionStateData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManager As New ServerManager
+        Dim ServerManager As ServerManager = Nothing
         Dim virDirs As VirtualDirectory
         Dim webDirs As Configuration = Nothing
         Dim app As Microsoft.Web.Administration.Application
@@ -42,7 +42,7 @@ Partial Public Class Common
         Dim fullPath As String
         Dim dbObject As Object = Nothing
         Dim dbConObj As DataBase = Nothing
-        ' OpenRemote replaces the instance created at declaration, so every site and
+        ' OpenRemote creates the instance, so every site and
         ' configuration read goes to _serverName.
         ServerManager = ServerManager.OpenRemote(_serverName)
         dbConObj = New DataBase
@@ -65,8 +65,8 @@ Partial Public Class Common
                         If _IsApplicationLevel = True Then
                             For Each app In site.Applications
                                 ' Reassigned on every pass with the same value. It counts all
-                                ' applications, including the root that is skipped below.
-                                j = site.Applications.Count
+                                ' applications except the root that is skipped below.
+                                j = site.Applications.Count - 1
                                 virDirPath = app.Path
                                 ' The root path "/" is never collected and never advances the
                                 ' progress count.
@@ -108,6 +108,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         ' The mode flags are checked in a fixed order:
                                         ' ISPowerExport wins over IsComparisonReports, and
                                         ' IscancelVirCollection is the fallback. Exactly one
@@ -127,11 +128,12 @@ Partial Public Class Common
                             Next
                         Else
                             For Each app In site.Applications
-                                ' dirCount is recomputed per application, but counter is never
-                                ' reset between applications. With two applications of three
-                                ' directories each (root included), dirCount is 2 and counter
-                                ' runs 1 to 4, giving 50, 100, 150, 200.
+                                ' dirCount is recomputed and counter reset per application.
+                                ' With two applications of three directories each (root
+                                ' included), dirCount is 2 and counter runs 1 to 2 in each,
+                                ' giving 50, 100.
                                 dirCount = app.VirtualDirectories.Count - 1
+                                counter = 1
                                 For Each virDirs In app.VirtualDirectories
                                     virDirPath = virDirs.Path
                                     If virDirPath <> "/" Then
@@ -153,6 +155,7 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            dbConObj.CloseConnection(dbObject)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -172,6 +175,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -207,6 +211,7 @@ Partial Public Class Common
         Finally
             webDirs = Nothing
             appSecObj = Nothing
+            If ServerManager IsNot Nothing Then ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try
@@ -217,7 +222,7 @@ Partial Public Class Common
     ''' itself is handed to dataCollector rather than a configuration section.
     ''' </summary>
     Private Sub CollectVirdirGeneralData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManager As New ServerManager
+        Dim ServerManager As ServerManager = Nothing
         Dim virDirs As VirtualDirectory
         Dim app As Microsoft.Web.Administration.Application
         Dim site As Microsoft.Web.Administration.Site
@@ -250,10 +255,10 @@ Partial Public Class Common
                     If dbConObj.OpenConnection(dbObject, _mdbPath) = True Then
                         If _IsApplicationLevel = True Then
                             For Each app In site.Applications
-                                ' Unlike the session-state and ASP passes, the divisor here is
+                                ' As in the session-state and ASP passes, the divisor here is
                                 ' Count - 1. With five applications of which one is root, i
                                 ' ends at 4 and the last report is 4 / 4 * 100 = 100. The
-                                ' session-state pass would end at 4 / 5 * 100 = 80.
+                                ' session-state pass also ends at 4 / 4 * 100 = 100.
                                 j = site.Applications.Count - 1
                                 virDirPath = app.Path
                                 If virDirPath <> "/" Then
@@ -272,6 +277,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -288,6 +294,7 @@ Partial Public Class Common
                         Else
                             For Each app In site.Applications
                                 dirCount = app.VirtualDirectories.Count - 1
+                                counter = 1
                                 For Each virDirs In app.VirtualDirectories
                                     virDirPath = virDirs.Path
                                     If virDirPath <> "/" Then
@@ -306,6 +313,7 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            dbConObj.CloseConnection(dbObject)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -322,6 +330,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -346,6 +355,7 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirGeneralData", objException.Message)
             dbConObj.CloseConnection(dbObject)
         Finally
+            If ServerManager IsNot Nothing Then ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try
@@ -356,7 +366,7 @@ Partial Public Class Common
     ''' instead.
     ''' </summary>
     Private Sub CollectVirDirASPSettingData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManager As New ServerManager
+        Dim ServerManager As ServerManager = Nothing
         Dim virDirs As VirtualDirectory
         Dim webDirs As Configuration = Nothing
         Dim app As Microsoft.Web.Administration.Application
@@ -378,10 +388,11 @@ Partial Public Class Common
         ServerManager = ServerManager.OpenRemote(_serverName)
         dbConObj = New DataBase
         Try
-            ' Only counter is initialised here; i keeps the Integer default of zero. The first
-            ' non-root application therefore reports 0 / cnt * 100 = 0, and with five
-            ' applications the last reports 3 / 5 * 100 = 60.
+            ' Both counter and i start at 1. With five applications of which one is root,
+            ' the first non-root application reports 1 / 4 * 100 = 25 and the last
+            ' reports 4 / 4 * 100 = 100.
             counter = 1
+            i = 1
 
             ' Here j holds the site count and cnt the application count, the reverse of the
             ' other two collectors.
@@ -396,7 +407,7 @@ Partial Public Class Common
 
                         If _IsApplicationLevel = True Then
                             For Each app In site.Applications
-                                cnt = site.Applications.Count
+                                cnt = site.Applications.Count - 1
                                 virDirPath = app.Path
                                 If virDirPath <> "/" Then
                                     virDirPath = StripStartTags(virDirPath)
@@ -418,6 +429,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -434,6 +446,7 @@ Partial Public Class Common
                         Else
                             For Each app In site.Applications
                                 dirCount = app.VirtualDirectories.Count - 1
+                                counter = 1
                                 For Each virDirs In app.VirtualDirectories
                                     virDirPath = virDirs.Path
                                     If virDirPath <> "/" Then
@@ -455,6 +468,7 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled Then
+                                            dbConObj.CloseConnection(dbObject)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
                                                 Return
@@ -471,6 +485,7 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled Then
+                                        dbConObj.CloseConnection(dbObject)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
                                             Return
@@ -498,6 +513,7 @@ Partial Public Class Common
         Finally
             webDirs = Nothing
             appSecObj = Nothing
+            If ServerManager IsNot Nothing Then ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try

@@ -56,6 +56,7 @@ Partial Public Class Common
         objDbCommon = New Pelvera.ARKIIS.Common.DataBase
         Try
             iCounter = 1
+            lc_Count = 1
             vdirCount = objServerManager.Sites.Count
             For vdirNumber = 0 To vdirCount - 1 Step 1
                 siteName = objServerManager.Sites.Item(vdirNumber).Name
@@ -71,7 +72,7 @@ Partial Public Class Common
                         ' application; dirName is matched against that kind of path.
                         If _IsApplicationLevel Then
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
-                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count
+                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count - 1
                                 urlpath = appcol.Path
                                 If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
                                     urlpath = StripStartTags(urlpath)
@@ -90,10 +91,10 @@ Partial Public Class Common
                                         row.getAuthenticationProperties(objConfig, connection)
                                     End If
                                     ' Progress is reported for every non-root application, whether
-                                    ' it matched or not. lc_Count starts at 0 and the root still
-                                    ' counts in the divisor, so with four applications including
-                                    ' the root the other three report 0, 25 and 50. VB "/" divides
-                                    ' as Double, so nothing is truncated.
+                                    ' it matched or not. lc_Count starts at 1 and the root is left
+                                    ' out of the divisor, so with four applications including
+                                    ' the root the other three report 33.33, 66.67 and 100. VB "/"
+                                    ' divides as Double, so nothing is truncated.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Authentication data for '" + urlpath + "'", lc_Count / vDirInternalCount * 100)
                                     lc_Count = lc_Count + 1
                                     row = Nothing
@@ -220,6 +221,7 @@ Partial Public Class Common
         objDbCommon = New Pelvera.ARKIIS.Common.DataBase
         Try
             iCounter = 1
+            lc_Count = 1
             vdirCount = objServerManager.Sites.Count
             For vdirNumber = 0 To vdirCount - 1 Step 1
                 siteID = objServerManager.Sites.Item(vdirNumber).Id
@@ -228,7 +230,7 @@ Partial Public Class Common
                     If objDbCommon.OpenConnection(connection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
-                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count
+                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count - 1
                                 urlpath = appcol.Path
                                 If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
                                     urlpath = StripStartTags(urlpath)
@@ -243,7 +245,7 @@ Partial Public Class Common
                                         row.getCGIProperties(connection)
                                     End If
                                     ' Same progress rule as the authentication pass: lc_Count
-                                    ' starts at 0 and the root counts in the divisor.
+                                    ' starts at 1 and the root is left out of the divisor.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing CGI data for '" + urlpath + "'", lc_Count / vDirInternalCount * 100)
                                     lc_Count = lc_Count + 1
                                     row = Nothing
@@ -357,6 +359,7 @@ Partial Public Class Common
         objDbCommon = New Pelvera.ARKIIS.Common.DataBase
         Try
             iCounter = 1
+            lc_Count = 1
             vdirCount = objServerManager.Sites.Count
             For vdirNumber = 0 To vdirCount - 1 Step 1
                 siteID = objServerManager.Sites.Item(vdirNumber).Id
@@ -365,7 +368,7 @@ Partial Public Class Common
                     If objDbCommon.OpenConnection(connection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
-                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count
+                                vDirInternalCount = objServerManager.Sites.Item(vdirNumber).Applications.Count - 1
                                 urlpath = appcol.Path
                                 If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
                                     urlpath = StripStartTags(urlpath)
@@ -380,7 +383,7 @@ Partial Public Class Common
                                         row.getCompressionProperties(connection)
                                     End If
                                     ' Same progress rule as the authentication pass: lc_Count
-                                    ' starts at 0 and the root counts in the divisor.
+                                    ' starts at 1 and the root is left out of the divisor.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Compression data for '" + urlpath + "'", lc_Count / vDirInternalCount * 100)
                                     lc_Count = lc_Count + 1
                                     row = Nothing

@@ -59,10 +59,10 @@ Partial Public Class Common
                     If dbControl.OpenConnection(MdbReader, _mdbPath) = True Then
                         If _IsApplicationLevel = True Then
                             For Each app As Microsoft.Web.Administration.Application In webSite.Applications
-                                ' This is the total number of applications, the root included. The
-                                ' root is skipped below but still counted here, so with 5
-                                ' applications the last update reports 4 / 5 * 100 = 80.
-                                iCnt = webSite.Applications.Count
+                                ' This is the number of applications without the root, which is
+                                ' skipped below, so with 5 applications the last update reports
+                                ' 4 / 4 * 100 = 100.
+                                iCnt = webSite.Applications.Count - 1
                                 Dim strPath As String
                                 strPath = app.Path
                                 ' The site root "/" is never collected here.
@@ -234,7 +234,7 @@ Partial Public Class Common
                     If dbControl.OpenConnection(MdbReader, _mdbPath) = True Then
                         If _IsApplicationLevel = True Then
                             For Each app As Microsoft.Web.Administration.Application In webSite.Applications
-                                iCnt = webSite.Applications.Count
+                                iCnt = webSite.Applications.Count - 1
                                 Dim strPath As String
                                 strPath = app.Path
                                 If strPath <> "/" Then
@@ -384,7 +384,7 @@ Partial Public Class Common
                     If dbControl.OpenConnection(MdbReader, _mdbPath) = True Then
                         If _IsApplicationLevel = True Then
                             For Each app As Microsoft.Web.Administration.Application In webSite.Applications
-                                iCnt = webSite.Applications.Count
+                                iCnt = webSite.Applications.Count - 1
                                 Dim strPath As String
                                 strPath = app.Path
                                 If strPath <> "/" Then

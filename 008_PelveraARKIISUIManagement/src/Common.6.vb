@@ -70,7 +70,7 @@ Partial Public Class Common
 					' each virtual directory inside each application.
 					If _IsApplicationLevel Then
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
-							intProgress = temp.Applications.Count
+							intProgress = temp.Applications.Count - 1
 							Dim strTemp As String = tmpApplication.Path
 							' The root path "/" is skipped, so only child applications are
 							' recorded. The cancel check below still runs for the root.
@@ -95,7 +95,7 @@ Partial Public Class Common
 									' virtual directory branch reverses both.
 									dc = New dataCollector(defaultTrustElement, _serverName, websiteName, siteID, False, locationPath, strTemp, True, False, True, False)
 									dc.getTrustProperties(dbConnection)
-									' Percent equals the success count over the number of
+									' Percent equals the success count over the number of non-root
 									' applications. For example, the 3rd success of 4 gives
 									' CInt(0.75 * 100) = 75.
 									processStatusUpdater.OnProcessStatusUpdate("Processing '" & strTemp & "'", CInt((intProgressCount / intProgress) * 100))
@@ -245,7 +245,7 @@ Partial Public Class Common
 
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
 
-							intProgress = temp.Applications.Count
+							intProgress = temp.Applications.Count - 1
 
 							Dim strTemp As String = tmpApplication.Path
 							If Not strTemp = "/" Then
@@ -395,7 +395,7 @@ Partial Public Class Common
 					End If
 					If _IsApplicationLevel Then
 						For Each tmpApplication As Microsoft.Web.Administration.Application In temp.Applications
-							intProgress = temp.Applications.Count
+							intProgress = temp.Applications.Count - 1
 							Dim strTemp As String = tmpApplication.Path
 							If Not strTemp = "/" Then
 								strTemp = Mid(strTemp, InStrRev(strTemp, "/") + 1)

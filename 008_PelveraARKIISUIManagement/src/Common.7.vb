@@ -57,10 +57,10 @@ Partial Public Class Common
                     If objDatabase.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each app As Microsoft.Web.Administration.Application In website.Applications
-                                ' This count includes the root application, which is skipped. With
+                                ' This count leaves out the root application, which is skipped. With
                                 ' a root and three child applications, the last update reports 3 /
-                                ' 4 * 100 = 75.
-                                appCount = website.Applications.Count
+                                ' 3 * 100 = 100.
+                                appCount = website.Applications.Count - 1
                                 Dim appname As String
                                 appname = app.Path
                                 ' The root application "/" is never recorded. Only child
@@ -243,7 +243,7 @@ Partial Public Class Common
                     If objDatabase.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each app As Microsoft.Web.Administration.Application In website.Applications
-                                appCount = website.Applications.Count
+                                appCount = website.Applications.Count - 1
                                 Dim appname As String
                                 appname = app.Path
                                 If appname = "/" Then
@@ -392,7 +392,7 @@ Partial Public Class Common
                     If objDatabase.OpenConnection(conn, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each app As Microsoft.Web.Administration.Application In website.Applications
-                                appCount = website.Applications.Count
+                                appCount = website.Applications.Count - 1
                                 Dim appname As String
                                 appname = app.Path
                                 If appname = "/" Then

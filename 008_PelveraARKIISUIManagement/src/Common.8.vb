@@ -55,10 +55,10 @@ Partial Public Class Common
                     If db.OpenConnection(connection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each app In currentSite.Applications
-                                ' This count includes the root application, which is skipped
+                                ' This count leaves out the root application, which is skipped
                                 ' below; with three applications, the two stored ones report
-                                ' 33 and 67 percent.
-                                Dim currentAppCount As Integer = currentSite.Applications.Count
+                                ' 50 and 100 percent.
+                                Dim currentAppCount As Integer = currentSite.Applications.Count - 1
                                 'note:I'm not taking all directory at application level,Just first level virtual dir alone
                                 Dim virDpath As String = app.Path
                                 ' The root "/" has no last segment to name. For "/shop/cart",
@@ -205,7 +205,7 @@ Partial Public Class Common
                             For Each app In currentSite.Applications
                                 'note:I'm not taking all directory at application level,Just first level virtual dir  alone
                                 Dim appnum As Integer
-                                ' Unlike the session state and ASP methods, this divides by
+                                ' As in the session state and ASP methods, this divides by
                                 ' Count - 1; with three applications including the root, the
                                 ' two stored ones report 50 and 100 percent.
                                 appnum = currentSite.Applications.Count - 1
@@ -320,7 +320,7 @@ Partial Public Class Common
                     If db.OpenConnection(connection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each app In currentSite.Applications
-                                Dim currentAppCount As Integer = currentSite.Applications.Count
+                                Dim currentAppCount As Integer = currentSite.Applications.Count - 1
                                 'note:I'm not taking all directory at application level,Just first level virtual dir alone
                                 Dim virDpath As String = app.Path
                                 If CStr(virDpath) <> "/" Then

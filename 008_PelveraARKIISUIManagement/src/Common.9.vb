@@ -59,7 +59,7 @@ Partial Public Class Common
                     If objDBCommon.OpenConnection(oDBConnection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each objApplication In objSite.Applications
-                                mycount2 = objSite.Applications.Count
+                                mycount2 = objSite.Applications.Count - 1
                                 VDirPhyPath = objApplication.Path
                                 ' The root path "/" is skipped, so the site's own settings are
                                 ' never recorded here.
@@ -80,9 +80,9 @@ Partial Public Class Common
                                     ' the whole collection in the outer Catch, unlike the CGI and
                                     ' compression collectors.
                                     mobjdataCollector.getAuthenticationProperties(Config, oDBConnection)
-                                    ' mycount counts only processed applications, while mycount2
-                                    ' counts all of them. With 4 applications, one of them the
-                                    ' root, the reports read 25, 50 and 75. CInt rounds halves to
+                                    ' mycount counts only processed applications, and mycount2
+                                    ' leaves out the root. With 4 applications, one of them the
+                                    ' root, the reports read 33, 67 and 100. CInt rounds halves to
                                     ' even, so 2.5 becomes 2.
                                     processStatusUpdater.OnProcessStatusUpdate("Processing '" & VDirPhyPath & "'", CInt(mycount / mycount2 * 100))
                                     mycount = mycount + 1
@@ -208,7 +208,7 @@ Partial Public Class Common
                     If objDBCommon.OpenConnection(oDBConnection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each objApplication In objSite.Applications
-                                mycount2 = objSite.Applications.Count
+                                mycount2 = objSite.Applications.Count - 1
 
                                 VDirPhyPath = objApplication.Path
                                 If VDirPhyPath <> "/" Then
@@ -347,7 +347,7 @@ Partial Public Class Common
                     If objDBCommon.OpenConnection(oDBConnection, _mdbPath) Then
                         If _IsApplicationLevel Then
                             For Each objApplication In objSite.Applications
-                                mycount2 = objSite.Applications.Count
+                                mycount2 = objSite.Applications.Count - 1
 
                                 VDirPhyPath = objApplication.Path
                                 If VDirPhyPath <> "/" Then
