@@ -15,7 +15,7 @@ Partial Public Class Common
     ''' Collects error page data for a selected website.
     ''' </summary>
     Private Sub CollectVirDirErrorPageData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManagerObject As New ServerManager()
+        Dim ServerManagerObject As ServerManager = Nothing
         Dim virtualdirectoryCount As Integer
         Dim virtualdirectoryObject As Microsoft.Web.Administration.VirtualDirectory
         Dim clientVirrDirCount As Integer
@@ -64,10 +64,9 @@ Partial Public Class Common
                     If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
-                                ' Counts every application, root included, while countValue counts
-                                ' only non-root ones. With the root plus 3 applications, progress
-                                ' goes 0, 25, 50 (countValue/4*100) and never shows 100.
-                                applicationCount = websiteObject.Applications.Count
+                                ' Counts only the non-root applications, matching countValue. With
+                                ' the root plus 3 applications, progress goes 33, 67, 100.
+                                applicationCount = websiteObject.Applications.Count - 1
                                 path1 = applicationObject.Path
                                 ' The root application is skipped, and it neither advances
                                 ' progress nor sends a status update.
@@ -91,9 +90,9 @@ Partial Public Class Common
                                         errorpages = New Pelvera.ARKIIS.Reporting.dataCollector(HttpErrorsSection, _serverName, sitename, siteid, False, siteName1, path1, False, False, True, False)
                                         errorpages.getErrorPageProperties(OpenDtafObject)
                                     End If
-                                    ' Reported before the counter moves, so the first status shows
-                                    ' 0 percent.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Error Pages data for '" & path1 & "'", CInt((countValue / applicationCount) * 100))
+                                    ' Reported with the current entry counted, so the last status
+                                    ' shows 100 percent.
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Error Pages data for '" & path1 & "'", CInt(((countValue + 1) / applicationCount) * 100))
                                     countValue = countValue + 1
                                     errorpages = Nothing
                                 End If
@@ -129,12 +128,12 @@ Partial Public Class Common
                             Next
                         Else
                             For Each applicationObject In websiteObject.Applications
-                                ' Recomputed for each application, while directoryCounter starts
-                                ' at 1 and is never reset. For the first application with the root
+                                ' Recomputed for each application, and directoryCounter restarts
+                                ' at 1 for each one. For an application with the root
                                 ' and 2 other virtual directories, the divisor is 2, so progress
-                                ' reads 50 then 100. Later applications continue counting from
-                                ' where the previous one stopped.
+                                ' reads 50 then 100.
                                 virtualdirectoryCount = applicationObject.VirtualDirectories.Count - 1
+                                directoryCounter = 1
                                 For Each virtualdirectoryObject1 In applicationObject.VirtualDirectories
                                     path = virtualdirectoryObject1.Path
                                     If path <> "/" Then
@@ -224,11 +223,12 @@ Partial Public Class Common
             ' Closes the connection on failure too, since the normal close above is skipped.
             databaseObject.CloseConnection(OpenDtafObject)
         Finally
-            ' Clears references only; the ServerManager is not disposed here.
+            ' Clears references and disposes the remote ServerManager.
             webconfiguration = Nothing
 
             HttpErrorsSection = Nothing
 
+            If ServerManagerObject IsNot Nothing Then ServerManagerObject.Dispose()
             ServerManagerObject = Nothing
             databaseObject = Nothing
         End Try
@@ -239,7 +239,7 @@ Partial Public Class Common
     ''' Collects failed request tracing data for a selected website.
     ''' </summary>
     Private Sub CollectVirDirFailedRequestData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManagerObject As New ServerManager()
+        Dim ServerManagerObject As ServerManager = Nothing
         Dim virtualdirectoryCount As Integer
         Dim virtualdirectoryObject As Microsoft.Web.Administration.VirtualDirectory
         Dim clientVirrDirCount As Integer
@@ -281,9 +281,9 @@ Partial Public Class Common
                     If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
-                                ' Includes the root application, so progress stops short of 100.
+                                ' Leaves out the root application, so progress ends at 100.
                                 ' See the error page collection for the numbers.
-                                applicationCount = websiteObject.Applications.Count
+                                applicationCount = websiteObject.Applications.Count - 1
                                 path1 = applicationObject.Path
                                 If path1 <> "/" Then
                                     path1 = mVariables.StripStartTags(path1)
@@ -298,7 +298,7 @@ Partial Public Class Common
                                         ' connection.
                                         tr.getFailedRequestTracing(OpenDtafObject)
                                     End If
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Failed Request Tracing Rules data for '" & path1 & "'", CInt((countValue / applicationCount) * 100))
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Failed Request Tracing Rules data for '" & path1 & "'", CInt(((countValue + 1) / applicationCount) * 100))
                                     countValue = countValue + 1
                                     tr = Nothing
                                 End If
@@ -332,9 +332,10 @@ Partial Public Class Common
                             Next
                         Else
                             For Each applicationObject In websiteObject.Applications
-                                ' Divisor is per application and directoryCounter carries over
-                                ' between applications, as in the error page collection.
+                                ' Divisor and directoryCounter are per application, as in the
+                                ' error page collection.
                                 virtualdirectoryCount = applicationObject.VirtualDirectories.Count - 1
+                                directoryCounter = 1
                                 For Each virtualdirectoryObject1 In applicationObject.VirtualDirectories
                                     path = virtualdirectoryObject1.Path
                                     If path <> "/" Then
@@ -421,6 +422,7 @@ Partial Public Class Common
 
             failedRequestConfigurationSection = Nothing
 
+            If ServerManagerObject IsNot Nothing Then ServerManagerObject.Dispose()
             ServerManagerObject = Nothing
             databaseObject = Nothing
         End Try
@@ -431,7 +433,7 @@ Partial Public Class Common
     ''' Collects handler mapping data for a selected website.
     ''' </summary>
     Private Sub CollectVirDirHandlerMappingData(ByVal selectedWebsiteID As String, ByVal dirName As String)
-        Dim ServerManagerObject As New ServerManager()
+        Dim ServerManagerObject As ServerManager = Nothing
         Dim virtualdirectoryCount As Integer
         Dim virtualdirectoryObject As Microsoft.Web.Administration.VirtualDirectory
         Dim clientVirrDirCount As Integer
@@ -473,9 +475,9 @@ Partial Public Class Common
                     If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
-                                ' Counts the root application, which is skipped below, so the
-                                ' final percentage is below 100.
-                                applicationCount = websiteObject.Applications.Count
+                                ' Leaves out the root application, which is skipped below, so the
+                                ' final percentage is 100.
+                                applicationCount = websiteObject.Applications.Count - 1
                                 path1 = applicationObject.Path
                                 If path1 <> "/" Then
                                     path1 = mVariables.StripStartTags(path1)
@@ -490,7 +492,7 @@ Partial Public Class Common
                                         ' connection.
                                         tr.getHandlerMappingProperties(OpenDtafObject)
                                     End If
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Handler Mappings data for '" & path1 & "'", CInt((countValue / applicationCount) * 100))
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Handler Mappings data for '" & path1 & "'", CInt(((countValue + 1) / applicationCount) * 100))
                                     countValue = countValue + 1
                                     tr = Nothing
                                 End If
@@ -523,9 +525,10 @@ Partial Public Class Common
                             Next
                         Else
                             For Each applicationObject In websiteObject.Applications
-                                ' Per-application divisor, paired with a counter that is not reset
-                                ' between applications.
+                                ' Per-application divisor, paired with a counter that is reset
+                                ' for each application.
                                 virtualdirectoryCount = applicationObject.VirtualDirectories.Count - 1
+                                directoryCounter = 1
                                 For Each virtualdirectoryObject1 In applicationObject.VirtualDirectories
                                     path = virtualdirectoryObject1.Path
                                     If path <> "/" Then
