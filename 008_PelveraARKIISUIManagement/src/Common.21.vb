@@ -41,7 +41,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirAuthenticationData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         'To get all the web directories in a particular webserver and checks whether the selected website name(siteName) equals to the seleced dir name which we got from the grid.
-        Dim objServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim objServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim objConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim lc_Count As Integer, vdirCount As Integer, vdirNumber As Integer
         Dim urlpath As String
@@ -50,8 +50,8 @@ Partial Public Class Common
         Dim siteName As String = String.Empty, siteID As String = String.Empty
         Dim iCounter As Integer, vDirInternalCount As Integer, vDirUpperBound As Integer
         Dim objDbCommon As Pelvera.ARKIIS.Common.DataBase = Nothing
-        ' OpenRemote returns a separate ServerManager bound to _serverName, replacing the one
-        ' created by New; everything below reads that server's configuration.
+        ' OpenRemote returns a ServerManager bound to _serverName; everything below reads that
+        ' server's configuration.
         objServerManager = objServerManager.OpenRemote(_serverName)
         objDbCommon = New Pelvera.ARKIIS.Common.DataBase
         Try
@@ -115,6 +115,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -122,9 +123,10 @@ Partial Public Class Common
                         Else
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
                                 ' Taken per application before its directories are walked, so the
-                                ' divisor changes from one application to the next while iCounter
-                                ' does not restart.
+                                ' divisor changes from one application to the next and iCounter
+                                ' restarts with it.
                                 vDirUpperBound = appcol.VirtualDirectories.Count - 1
+                                iCounter = 1
                                 For Each virDirCol As Microsoft.Web.Administration.VirtualDirectory In appcol.VirtualDirectories
                                     urlpath = virDirCol.Path
                                     If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
@@ -137,8 +139,8 @@ Partial Public Class Common
                                             row = New dataCollector(_serverName, siteName, siteID, True, webDirDisplayPath, urlpath, False, False, False)
                                             row.getAuthenticationProperties(objConfig, connection)
                                         End If
-                                        ' iCounter starts at 1 and keeps counting across all
-                                        ' applications of the site, while the divisor is Count - 1
+                                        ' iCounter restarts at 1 for each application of the
+                                        ' site, and the divisor is Count - 1
                                         ' of the current application only. With one application
                                         ' holding the root plus two virtual directories, the two
                                         ' report 50 and 100.
@@ -157,6 +159,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
                                             End If
 
+                                            objDbCommon.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -174,6 +177,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -195,6 +199,7 @@ Partial Public Class Common
             Call objDbCommon.CloseConnection(connection)
         Finally
             objConfig = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try
@@ -207,7 +212,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirCGIData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         'To get all the web directories in a particular webserver and checks whether the selected website name(siteName) equals to the seleced dir name which we got from the grid.
-        Dim objServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim objServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim objConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim lc_Count As Integer, vdirCount As Integer, vdirNumber As Integer
         Dim urlpath As String
@@ -260,6 +265,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -267,6 +273,7 @@ Partial Public Class Common
                         Else
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
                                 vDirUpperBound = appcol.VirtualDirectories.Count - 1
+                                iCounter = 1
                                 For Each virDirCol As Microsoft.Web.Administration.VirtualDirectory In appcol.VirtualDirectories
                                     urlpath = virDirCol.Path
                                     If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
@@ -279,7 +286,7 @@ Partial Public Class Common
                                             row.getCGIProperties(connection)
                                         End If
                                         ' Same progress rule as the authentication pass: iCounter
-                                        ' runs across applications while the divisor is per
+                                        ' restarts per application, as the divisor is per
                                         ' application.
                                         processStatusUpdater.OnProcessStatusUpdate("Processing CGI data for '" + urlpath + "'", iCounter / vDirUpperBound * 100)
                                         iCounter = iCounter + 1
@@ -296,6 +303,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
                                             End If
 
+                                            objDbCommon.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -310,6 +318,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -332,6 +341,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             section = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try
@@ -345,7 +355,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirCompression(ByVal selectedWebsiteID As String, ByVal dirName As String)
         'To get all the web directories in a particular webserver and checks whether the selected website name(siteName) equals to the seleced dir name which we got from the grid.
-        Dim objServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim objServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim objConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim lc_Count As Integer, vdirCount As Integer, vdirNumber As Integer
         Dim urlpath As String
@@ -398,6 +408,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -405,6 +416,7 @@ Partial Public Class Common
                         Else
                             For Each appcol As Microsoft.Web.Administration.Application In objServerManager.Sites.Item(vdirNumber).Applications
                                 vDirUpperBound = appcol.VirtualDirectories.Count - 1
+                                iCounter = 1
                                 For Each virDirCol As Microsoft.Web.Administration.VirtualDirectory In appcol.VirtualDirectories
                                     urlpath = virDirCol.Path
                                     If urlpath <> "/" Then ' WORKAROUND used to remove root entry value
@@ -417,7 +429,7 @@ Partial Public Class Common
                                             row.getCompressionProperties(connection)
                                         End If
                                         ' Same progress rule as the authentication pass: iCounter
-                                        ' runs across applications while the divisor is per
+                                        ' restarts per application, as the divisor is per
                                         ' application.
                                         processStatusUpdater.OnProcessStatusUpdate("Processing Compression data for '" + urlpath + "'", iCounter / vDirUpperBound * 100)
                                         iCounter = iCounter + 1
@@ -434,6 +446,7 @@ Partial Public Class Common
                                                 IscancelVirCollection = True
                                             End If
 
+                                            objDbCommon.CloseConnection(connection)
                                             Exit Sub
                                         End If
                                     End If
@@ -448,6 +461,7 @@ Partial Public Class Common
                                         Else
                                             IscancelVirCollection = True
                                         End If
+                                        objDbCommon.CloseConnection(connection)
                                         Exit Sub
                                     End If
                                 End If
@@ -469,6 +483,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             section = Nothing
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try
