@@ -18,7 +18,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirMachineKeyData(ByVal selectedWebsiteID As String, ByVal dirName As String)
 
-        Dim serverManager As New ServerManager
+        Dim serverManager As ServerManager = Nothing
         Dim srvConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim applicationCnt As Integer
         Dim configCount As Integer
@@ -32,8 +32,7 @@ Partial Public Class Common
         Dim conStr As Object = Nothing
         Dim objdatabase As DataBase = Nothing
 
-        ' Every configuration read goes through this remote manager; the instance created at
-        ' declaration is replaced.
+        ' Every configuration read goes through this remote manager, which OpenRemote creates.
         serverManager = ServerManager.OpenRemote(_serverName)
         totDirCnt = 1
 
@@ -126,12 +125,13 @@ Partial Public Class Common
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
                                 ' The progress divisor for this application is its directory count
                                 ' less one, because its root directory "/" is skipped. totDirCnt
-                                ' is not reset per application, so it keeps counting across
-                                ' applications. With 3 directories (the root plus 2), the divisor
+                                ' is reset per application, so it counts only within that
+                                ' application. With 3 directories (the root plus 2), the divisor
                                 ' is 2 and the two steps report 50 and 100. An application with
                                 ' only its root gives 0 here, but that root is skipped, so no step
                                 ' divides by it.
                                 applicationCnt = (objapp.VirtualDirectories.Count) - 1
+                                totDirCnt = 1
                                 For Each vd As VirtualDirectory In objapp.VirtualDirectories
                                     Dim webAPPname As String = vd.Path
                                     ' Each application's root directory has the path "/", so every
@@ -215,9 +215,11 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirMachineKeyData", ex.Message)
             objdatabase.CloseConnection(conStr)
         Finally
-            ' Runs on every exit, including the cancel returns, and only clears references.
+            ' Runs on every exit, including the cancel returns, releases the server manager and
+            ' clears references.
             srvConfig = Nothing
             clientConfigurationSection = Nothing
+            If serverManager IsNot Nothing Then serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -228,7 +230,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirPagesData(ByVal selectedWebsiteID As String, ByVal dirName As String)
 
-        Dim serverManager As New ServerManager
+        Dim serverManager As ServerManager = Nothing
         Dim srvConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim applicationCnt As Integer
         Dim configCount As Integer
@@ -307,8 +309,9 @@ Partial Public Class Common
                         Else
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
                                 ' The same divisor as in CollectVirDirMachineKeyData, with
-                                ' totDirCnt carried across applications.
+                                ' totDirCnt reset per application.
                                 applicationCnt = (objapp.VirtualDirectories.Count) - 1
+                                totDirCnt = 1
                                 For Each vd As VirtualDirectory In objapp.VirtualDirectories
                                     Dim webAPPname As String = vd.Path
                                     If Not webAPPname = "/" Then
@@ -384,6 +387,7 @@ Partial Public Class Common
         Finally
             srvConfig = Nothing
             clientConfigurationSection = Nothing
+            If serverManager IsNot Nothing Then serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -394,7 +398,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectVirDirProviderData(ByVal selectedWebsiteID As String, ByVal dirName As String)
 
-        Dim serverManager As New ServerManager
+        Dim serverManager As ServerManager = Nothing
         Dim srvConfig As Microsoft.Web.Administration.Configuration = Nothing
         Dim applicationCnt As Integer
         Dim configCount As Integer
@@ -472,6 +476,7 @@ Partial Public Class Common
                         Else
                             For Each objapp As Microsoft.Web.Administration.Application In webSite.Applications
                                 applicationCnt = (objapp.VirtualDirectories.Count) - 1
+                                totDirCnt = 1
                                 For Each vd As VirtualDirectory In objapp.VirtualDirectories
                                     Dim webAPPname As String = vd.Path
                                     If Not webAPPname = "/" Then
@@ -547,6 +552,7 @@ Partial Public Class Common
             objdatabase.CloseConnection(conStr)
         Finally
             srvConfig = Nothing
+            If serverManager IsNot Nothing Then serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try
