@@ -318,7 +318,7 @@ Partial Public Class ApplicationPools
     End Sub
 
     Private Sub CollectAppPoolsData()
-        Dim SM As New ServerManager()
+        Dim SM As ServerManager = Nothing
         Dim Config As Configuration = Nothing
         Dim oListOfDefaultSite As Object = Nothing
         Dim oItem As String
@@ -331,7 +331,7 @@ Partial Public Class ApplicationPools
 
         ' One ServerManager connection is used for every pool. It is disposed in Finally, which
         ' also runs on the cancel Exit Sub.
-        SM = SM.OpenRemote(_serverName)
+        SM = ServerManager.OpenRemote(_serverName)
         DB = New DataBase
 
         Try

@@ -415,7 +415,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirHandlerMappingData(ByVal selectedWebsiteID As String)
 
-        Dim serverMgr As ServerManager = New ServerManager()
+        Dim serverMgr As ServerManager = Nothing
         Dim configObj As Configuration = Nothing
         Dim vdsRowCount As Integer
         Dim vdsRowCount1 As Integer
@@ -430,7 +430,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverMgr = serverMgr.OpenRemote(_serverName)
+        serverMgr = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             vdsRowCount = 1

@@ -29,7 +29,7 @@ Partial Public Class WebSites
     ''' only when a cancel request is confirmed.
     ''' </summary>
     Private Sub CollectDirectoryBrowsingData()
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -128,7 +128,7 @@ Partial Public Class WebSites
     ''' through getErrorPageProperties.
     ''' </summary>
     Private Sub CollectErrorPageData()
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -206,7 +206,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectFRTracingData()
 
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -281,7 +281,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectHandlerMappingData()
 
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -357,7 +357,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectHTTPHeadersData()
 
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -438,7 +438,7 @@ Partial Public Class WebSites
     ''' through getIsAPIFilterProperties.
     ''' </summary>
     Private Sub CollectISAPIFiltersData()
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing
@@ -512,7 +512,7 @@ Partial Public Class WebSites
     ''' through getMIMETypePropeties.
     ''' </summary>
     Private Sub CollectMIMETypeData()
-        Dim _sourceServerManager As New Microsoft.Web.Administration.ServerManager
+        Dim _sourceServerManager As Microsoft.Web.Administration.ServerManager = Nothing
         Dim _mdbConnection As Common.DataBase = Nothing
         Dim _itemsCount As Integer
         Dim _oconnection As Object = Nothing

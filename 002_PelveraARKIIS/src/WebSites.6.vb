@@ -22,7 +22,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' site.
     ''' </summary>
     Private Sub CollectConnectionStringsData()
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objConnectionStringsInfo As ConfigurationSection
         Dim siteColl As SiteCollection = Nothing
         Dim objSite As Site = Nothing
@@ -110,7 +110,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' section.
     ''' </summary>
     Private Sub CollectMachineKeyData()
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objMachineKeyInfo As ConfigurationSection
         Dim siteColl As SiteCollection = Nothing
         Dim objSite As Site = Nothing
@@ -176,7 +176,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' Same per-site pattern, for the system.web/pages section.
     ''' </summary>
     Private Sub CollectPagesData()
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objPagesInfo As ConfigurationSection
         Dim siteColl As SiteCollection = Nothing
         Dim objSite As Site = Nothing
@@ -243,7 +243,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' Same per-site pattern, but for provider data taken from the site's whole web configuration.
     ''' </summary>
     Private Sub CollectProviderData()
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objProviderInfo As Configuration
         Dim siteColl As SiteCollection = Nothing
         Dim objSite As Site = Nothing
@@ -312,7 +312,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' Same per-site pattern, for the system.web/sessionState section.
     ''' </summary>
     Private Sub CollectSessionStateData()
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objSessionStateInfo As ConfigurationSection
         Dim siteColl As SiteCollection = Nothing
         Dim objSite As Site = Nothing
@@ -381,7 +381,7 @@ Partial Public Class WebSites : Inherits System.Windows.Forms.Form
     ''' equals selectedWebsiteID. Other sites are skipped.
     ''' </summary>
     Private Sub CollectVirDirCompilationData(ByVal selectedWebsiteID As String)
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim objDatabase As DataBase = Nothing
         Dim objConfiguration As Configuration = Nothing
         Dim applicationCount, iCount As Integer

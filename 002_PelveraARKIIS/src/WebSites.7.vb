@@ -187,7 +187,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirProfileData(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim webConfig As Configuration = Nothing
         Dim wsDataCollector As ConfigurationSection = Nothing
         Dim wsCount As Integer
@@ -300,7 +300,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirTrustData(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim webConfig As Configuration = Nothing
         Dim wsDataCollector As ConfigurationSection = Nothing
         Dim wsCount As Integer
@@ -412,7 +412,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirApplicationSetting(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim webConfig As Configuration = Nothing
         Dim wsDataCollector As ConfigurationSection = Nothing
         Dim wsCount As Integer
@@ -527,7 +527,7 @@ Partial Public Class WebSites
     ''' </summary>
     Private Sub CollectVirDirConnectionStringsData(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim webConfig As Configuration = Nothing
         Dim wsDataCollector As ConfigurationSection = Nothing
         Dim wsCount As Integer

@@ -22,7 +22,7 @@ Partial Public Class WebSites
     ''' a confirmed cancel it stops early and sets IscancelVirCollection.
     ''' </summary>
     Private Sub CollectVirDirProviderData(ByVal selectedWebsiteID As String)
-        Dim _sm As ServerManager = New ServerManager()
+        Dim _sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appsCount As Integer
         Dim conObject As Object = Nothing
@@ -31,10 +31,9 @@ Partial Public Class WebSites
         Dim mymdb As Object = Nothing
         Dim DB As DataBase = Nothing
 
-        ' Replaces the ServerManager created above, so all sites and configuration come from
+        ' OpenRemote creates the ServerManager, so all sites and configuration come from
         ' the server named by _serverName. OpenRemote runs outside the Try, so a failed
         ' connection is not logged here and propagates to the caller.
-        _sm.Dispose()
         _sm = ServerManager.OpenRemote(_serverName)
         DB = New DataBase()
         Try
@@ -139,7 +138,7 @@ Partial Public Class WebSites
     ''' each directory to the collector.
     ''' </summary>
     Private Sub CollectVirDirSessionStateData(ByVal selectedWebsiteID As String)
-        Dim _sm As ServerManager = New ServerManager()
+        Dim _sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appsCount As Integer
         Dim exeSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
@@ -224,7 +223,7 @@ Partial Public Class WebSites
     ''' directory to the collector.
     ''' </summary>
     Private Sub CollectVirDirPagesData(ByVal selectedWebsiteID As String)
-        Dim _sm As ServerManager = New ServerManager()
+        Dim _sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appsCount As Integer
         Dim exeSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
@@ -309,7 +308,7 @@ Partial Public Class WebSites
     ''' each directory to the collector.
     ''' </summary>
     Private Sub CollectVirDirMachineKeyData(ByVal selectedWebsiteID As String)
-        Dim _sm As ServerManager = New ServerManager()
+        Dim _sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim appsCount As Integer
         Dim exeSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
@@ -393,7 +392,7 @@ Partial Public Class WebSites
     ''' No configuration is read, so there is none to clear in Finally.
     ''' </summary>
     Private Sub CollectVirdirGeneralData(ByVal selectedWebsiteID As String)
-        Dim _sm As ServerManager = New ServerManager()
+        Dim _sm As ServerManager = Nothing
         Dim appsCount As Integer
         Dim conObject As Object = Nothing
         Dim selectedappsNodeID As String = String.Empty

@@ -33,7 +33,7 @@ Partial Public Class [WebSites]
 
 
 
-        Dim objServerManager As ServerManager = New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim collGlobalAuth As ConfigurationSection = Nothing
         Dim struGlobalAuth As Configuration = Nothing
         Dim Count As Integer
@@ -44,7 +44,7 @@ Partial Public Class [WebSites]
         Dim websiteName As String = String.Empty
         Dim connection As Object = Nothing
         Dim myDataBase As DataBase = Nothing
-        ' This replaces the local ServerManager made above, so all reads in this method come
+        ' OpenRemote creates the ServerManager, so all reads in this method come
         ' from the server named in _serverName.
         objServerManager = ServerManager.OpenRemote(_serverName)
         myDataBase = New DataBase
@@ -147,7 +147,7 @@ Partial Public Class [WebSites]
     ''' not picked here.
     ''' </summary>
     Private Sub CollectVirDirAuthenticationData(ByVal selectedWebsiteID As String)
-        Dim objServerManager As ServerManager = New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim struGlobalAuth As Configuration = Nothing
         Dim Count As Integer
         Dim Count2 As Integer
@@ -234,7 +234,7 @@ Partial Public Class [WebSites]
     ''' each non-root virtual directory.
     ''' </summary>
     Private Sub CollectVirDirCGIData(ByVal selectedWebsiteID As String)
-        Dim objServerManager As ServerManager = New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim collGlobalAuth As ConfigurationSection = Nothing
         Dim struGlobalAuth As Configuration = Nothing
         Dim Count As Integer
@@ -327,7 +327,7 @@ Partial Public Class [WebSites]
     ''' </summary>
     Private Sub CollectVirDirCompression(ByVal selectedWebsiteID As String)
 
-        Dim objServerManager As ServerManager = New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim collGlobalCompression As ConfigurationSection = Nothing
         Dim struGlobalCompression As Configuration = Nothing
         Dim Count As Integer
@@ -418,7 +418,7 @@ Partial Public Class [WebSites]
     ''' </summary>
     Private Sub CollectVirDirDefaultDocData(ByVal selectedWebsiteID As String)
 
-        Dim objServerManagerDefaultDoc As ServerManager = New ServerManager()
+        Dim objServerManagerDefaultDoc As ServerManager = Nothing
         Dim struGlobalAuthDefaultDoc As Configuration = Nothing
         Dim collGlobalAuthDefaultDoc As ConfigurationSection = Nothing
         Dim Count As Integer

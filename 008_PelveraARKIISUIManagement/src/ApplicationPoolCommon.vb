@@ -535,7 +535,7 @@ Public Class ApplicationPoolCommon
     ''' when not exporting.
     ''' </summary>
     Private Sub CollectAppPoolsData()
-        Dim iisManager As ServerManager = New ServerManager()
+        Dim iisManager As ServerManager = Nothing
         Dim appPoolCollect As Microsoft.Web.Administration.Configuration = Nothing
         Dim appPool As Object = Nothing
         Dim appPoolCollector As Object = Nothing
@@ -609,7 +609,7 @@ Public Class ApplicationPoolCommon
     ''' goes to the database under _applicationPathforPowerExport. Progress still spans every pool.
     ''' </summary>
     Private Sub CollectAppPoolsData(ByVal selectedPoolName As String)
-        Dim iisManager As ServerManager = New ServerManager()
+        Dim iisManager As ServerManager = Nothing
         Dim appPoolCollect As Microsoft.Web.Administration.Configuration = Nothing
         Dim appPool As Object = Nothing
         Dim appPoolCollector As Object = Nothing

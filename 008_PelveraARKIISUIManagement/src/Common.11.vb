@@ -18,7 +18,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim errocount As Integer
         Dim format As String
         Dim webconfig As Configuration = Nothing
-        Dim iisMgr As New ServerManager
+        Dim iisMgr As ServerManager = Nothing
         Dim appPath As String
         Dim count As Integer
         Dim virdircount As Integer
@@ -30,7 +30,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim webSITEName As String = String.Empty
         Dim conn As Object = Nothing
         Dim db As Pelvera.ARKIIS.Common.DataBase = Nothing
-        ' Replaces the local manager from the declaration, so every site, application and
+        ' OpenRemote creates the manager, so every site, application and
         ' configuration read below targets the server named by _serverName.
         iisMgr = ServerManager.OpenRemote(_serverName)
         db = New Pelvera.ARKIIS.Common.DataBase
@@ -183,7 +183,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim errocount As Integer
         Dim format As String
         Dim webconfig As Configuration = Nothing
-        Dim iisMgr As New ServerManager
+        Dim iisMgr As ServerManager = Nothing
         Dim appPath As String
         Dim count As Integer
         Dim virdircount As Integer
@@ -314,7 +314,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim errocount As Integer
         Dim format As String
         Dim webconfig As Configuration = Nothing
-        Dim iisMgr As New ServerManager
+        Dim iisMgr As ServerManager = Nothing
         Dim appPath As String
         Dim count As Integer
         Dim virdircount As Integer

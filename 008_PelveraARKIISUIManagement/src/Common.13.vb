@@ -182,7 +182,7 @@ Partial Public Class Common
     ''' reported once per call.
     ''' </summary>
     Public Sub CollectWebSitesGeneralData(ByVal selectedWebSite As String, Optional ByVal isComparisonReports As Boolean = False)
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim conn As Object = Nothing
         Dim objDataBase As DataBase = Nothing
         Dim objDataCollector As dataCollector = Nothing
@@ -271,7 +271,7 @@ Partial Public Class Common
     ''' Stores the size of one site, looked up by name, through the data collector.
     ''' </summary>
     Private Sub CollectWebSiteSize(ByVal selectedWebSite As String)
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim conn As Object = Nothing
         Dim objDataBase As DataBase = Nothing
         Dim objDataCollector As dataCollector = Nothing
@@ -425,7 +425,7 @@ Partial Public Class Common
     ''' Stores the authentication settings of one site, looked up by name.
     ''' </summary>
     Private Sub CollectAuthenticationData(ByVal selectedWebSite As String)
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim conn As Object = Nothing
         Dim objDataBase As DataBase = Nothing
         Dim siteobject As Site = Nothing
@@ -500,7 +500,7 @@ Partial Public Class Common
     ''' Stores the CGI settings of one site, looked up by name.
     ''' </summary>
     Private Sub CollectCGIData(ByVal selectedWebSite As String)
-        Dim objServerManager As New ServerManager()
+        Dim objServerManager As ServerManager = Nothing
         Dim conn As Object = Nothing
         Dim objDataBase As DataBase = Nothing
         Dim siteobject As Site = Nothing

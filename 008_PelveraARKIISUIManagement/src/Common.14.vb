@@ -13,7 +13,7 @@ Partial Public Class Common
     ''' the name used to look the site up in the server's site collection.
     ''' </summary>
     Private Sub CollectCompressionData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -108,7 +108,7 @@ Partial Public Class Common
     ''' Same steps as CollectCompressionData, for the defaultDocument section.
     ''' </summary>
     Private Sub CollectDefaultDocumentData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -178,7 +178,7 @@ Partial Public Class Common
     ''' Same steps as CollectCompressionData, for the directoryBrowse section.
     ''' </summary>
     Private Sub CollectDirectoryBrowsingData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -249,7 +249,7 @@ Partial Public Class Common
     ''' Same steps as CollectCompressionData, for the httpErrors section.
     ''' </summary>
     Private Sub CollectErrorPageData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -320,7 +320,7 @@ Partial Public Class Common
     ''' system.webServer/tracing.
     ''' </summary>
     Private Sub CollectFRTracingData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -390,7 +390,7 @@ Partial Public Class Common
     ''' Same steps as CollectCompressionData, for the handlers section.
     ''' </summary>
     Private Sub CollectHandlerMappingData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site
@@ -461,7 +461,7 @@ Partial Public Class Common
     ''' handed over instead of a single section.
     ''' </summary>
     Private Sub CollectHTTPHeadersData(ByVal selectedWebSite As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim dbObject As DataBase
         Dim mdbConnection As Object
         Dim currentSite As Site

@@ -33,7 +33,7 @@ Partial Public Class Common
         ' Each Collect method opens its own remote ServerManager and its own database
         ' connection, and releases both in the outer Finally. The only state shared between
         ' calls is the class fields.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -140,7 +140,7 @@ Partial Public Class Common
     Private Sub CollectMIMETypeData(ByVal selectedWebSite As String)
         ' Same steps and rules as CollectISAPIFiltersData, applied to
         ' system.webServer/staticContent.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -226,7 +226,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectModuleData(ByVal selectedWebSite As String)
         ' Same steps as CollectISAPIFiltersData, applied to system.webServer/modules.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -309,7 +309,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectOutputCachingData(ByVal selectedWebSite As String)
         ' Same steps as CollectISAPIFiltersData, applied to system.webServer/caching.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -391,7 +391,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectCompilationData(ByVal selectedWebSite As String)
         ' Same steps as CollectISAPIFiltersData, applied to system.web/compilation.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -477,7 +477,7 @@ Partial Public Class Common
     Private Sub CollectGlobalizationData(ByVal selectedWebSite As String)
         ' Same steps as CollectISAPIFiltersData, applied to system.web/globalization. It
         ' passes the same True eighth argument as CollectCompilationData.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty
@@ -560,7 +560,7 @@ Partial Public Class Common
     Private Sub CollectProfileData(ByVal selectedWebSite As String)
         ' Same steps as CollectISAPIFiltersData, applied to system.web/profile. It passes the
         ' same True eighth argument as the other system.web sections.
-        Dim oServerManager As ServerManager = New ServerManager
+        Dim oServerManager As ServerManager = Nothing
         Dim oConfiguration As DataBase
         Dim siteName As String = String.Empty
         Dim siteId As String = String.Empty

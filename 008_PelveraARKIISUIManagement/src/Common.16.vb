@@ -28,7 +28,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectTrustData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -129,7 +129,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectApplicationSettingData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -205,7 +205,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectConnectionStringsData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -278,7 +278,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectMachineKeyData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -354,7 +354,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectPagesData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -429,7 +429,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectProviderData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String
@@ -509,7 +509,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectSessionStateData(ByVal selectedWebSite As String)
         Dim DB As DataBase
-        Dim iisObj As New ServerManager
+        Dim iisObj As ServerManager = Nothing
         Dim cnDB As Object
         Dim siteObj As Site
         Dim siteId As String

@@ -23,7 +23,7 @@ Partial Public Class Common
     ''' accepted.
     ''' </summary>
     Private Sub CollectDefaultDocumentData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalSitesLocdocument As Integer
         Dim dbcn As Object
@@ -113,7 +113,7 @@ Partial Public Class Common
     ''' site.
     ''' </summary>
     Private Sub CollectDirectoryBrowsingData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalSitesDirB As Integer
         Dim dbcn As Object
@@ -178,7 +178,7 @@ Partial Public Class Common
     ''' Same flow as CollectDefaultDocumentData, reading system.webServer/httpErrors for each site.
     ''' </summary>
     Private Sub CollectErrorPageData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalSitesErrorPage As Integer
         Dim dbcn As Object
@@ -244,7 +244,7 @@ Partial Public Class Common
     ''' system.webServer/tracing/traceFailedRequests for each site.
     ''' </summary>
     Private Sub CollectFRTracingData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalSitesFRTracing As Integer
         Dim dbcn As Object
@@ -309,7 +309,7 @@ Partial Public Class Common
     ''' Same flow as CollectDefaultDocumentData, reading system.webServer/handlers for each site.
     ''' </summary>
     Private Sub CollectHandlerMappingData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalSitesHandlerMap As Integer
         Dim dbcn As Object
@@ -377,7 +377,7 @@ Partial Public Class Common
     ''' web configuration is handed to the collector instead.
     ''' </summary>
     Private Sub CollectHTTPHeadersData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totalHeader As Integer
         Dim dbcn As Object
@@ -447,7 +447,7 @@ Partial Public Class Common
     ''' site.
     ''' </summary>
     Private Sub CollectISAPIFiltersData()
-        Dim mnger As ServerManager = New ServerManager
+        Dim mnger As ServerManager = Nothing
         Dim dgu As DataBase
         Dim totaliSAPI As Integer
         Dim dbcn As Object

@@ -29,7 +29,7 @@ Partial Public Class Common
     ''' processed.
     ''' </summary>
     Private Sub CollectMIMETypeData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -149,7 +149,7 @@ Partial Public Class Common
     ''' getModuleCollectionProperties.
     ''' </summary>
     Private Sub CollectModuleData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -244,7 +244,7 @@ Partial Public Class Common
     ''' getCachingProperties.
     ''' </summary>
     Private Sub CollectOutputCachingData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -338,7 +338,7 @@ Partial Public Class Common
     ''' getCompilationProperties.
     ''' </summary>
     Private Sub CollectCompilationData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -432,7 +432,7 @@ Partial Public Class Common
     ''' getGlobalizationProperties.
     ''' </summary>
     Private Sub CollectGlobalizationData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -524,7 +524,7 @@ Partial Public Class Common
     ''' Same flow as CollectMIMETypeData, for system.web/profile, stored by getProfileProperties.
     ''' </summary>
     Private Sub CollectProfileData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer
@@ -616,7 +616,7 @@ Partial Public Class Common
     ''' Same flow as CollectMIMETypeData, for system.web/trust, stored by getTrustProperties.
     ''' </summary>
     Private Sub CollectTrustData()
-        Dim manager As ServerManager = New ServerManager
+        Dim manager As ServerManager = Nothing
         Dim arkDB As DataBase
 
         Dim totalCount, index As Integer

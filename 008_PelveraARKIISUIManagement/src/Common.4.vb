@@ -28,7 +28,7 @@ Partial Public Class Common
         ' Reads the appSettings section of every site on _serverName and writes it through one
         ' shared database connection. A failure on one site is logged and the loop moves on to
         ' the next.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 
@@ -127,7 +127,7 @@ Partial Public Class Common
     Private Sub CollectConnectionStringsData()
         ' Same flow as CollectApplicationSettingData, reading the connectionStrings section.
         ' Per-site failures are logged under "WebSites" and the loop continues.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 
@@ -202,7 +202,7 @@ Partial Public Class Common
     Private Sub CollectMachineKeyData()
         ' Same flow as CollectApplicationSettingData, reading the system.web/machineKey
         ' section.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 
@@ -277,7 +277,7 @@ Partial Public Class Common
     'Collect Pages Data from each site's web config
     Private Sub CollectPagesData()
         ' Same flow as CollectApplicationSettingData, reading the system.web/pages section.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 
@@ -353,7 +353,7 @@ Partial Public Class Common
         ' Same flow, except that the whole site Configuration, not a single section, is passed
         ' to getProviderProperties. The dataCollector constructor used here takes no section
         ' argument.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 
@@ -432,7 +432,7 @@ Partial Public Class Common
     Private Sub CollectSessionStateData()
         ' Same flow as CollectApplicationSettingData, reading the system.web/sessionState
         ' section.
-        Dim serMgr As ServerManager = New ServerManager()
+        Dim serMgr As ServerManager = Nothing
         Dim totalSites As Integer
         Dim currSite As Integer = 0
 

@@ -19,7 +19,7 @@ Partial Public Class Common
         ' database. Only the site whose Id equals selectedWebsiteID is read. If no site matches,
         ' nothing is written. _IsApplicationLevel chooses between a walk over applications and a
         ' walk over virtual directories.
-        Dim serverMgr As ServerManager = New ServerManager
+        Dim serverMgr As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim webSiteCnt As Integer
         Dim virNo As Integer
@@ -35,8 +35,8 @@ Partial Public Class Common
 
         MdbReader = Nothing
         dbControl = Nothing
-        ' OpenRemote replaces the ServerManager built in the declaration, so every read below goes
-        ' to _serverName and not to the local machine.
+        ' OpenRemote creates the ServerManager, so every read below goes to _serverName and not to
+        ' the local machine.
         serverMgr = ServerManager.OpenRemote(_serverName)
         dbControl = New DataBase
 
@@ -200,7 +200,7 @@ Partial Public Class Common
         ' Same walk as CollectVirDirCompilationData, with the same site matching, skipping,
         ' progress and cancellation rules. It reads system.web/globalization and hands it to
         ' getGlobalizationProperties.
-        Dim serverMgr As ServerManager = New ServerManager
+        Dim serverMgr As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim webSiteCnt As Integer
         Dim virNo As Integer
@@ -349,7 +349,7 @@ Partial Public Class Common
         ' Same walk as CollectVirDirCompilationData, with the same site matching, skipping,
         ' progress and cancellation rules. It reads system.web/profile and hands it to
         ' getProfileProperties.
-        Dim serverMgr As ServerManager = New ServerManager
+        Dim serverMgr As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim webSiteCnt As Integer
         Dim virNo As Integer

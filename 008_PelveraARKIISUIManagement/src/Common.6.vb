@@ -20,7 +20,7 @@ Partial Public Class Common
 	''' </summary>
 	Private Sub CollectVirDirTrustData(ByVal selectedWebsiteID As String)
 
-		Dim serverManager As ServerManager = New ServerManager()
+		Dim serverManager As ServerManager = Nothing
 		Dim appConfiguration As Configuration = Nothing
 		Dim tempDBObj As DataBase
 
@@ -201,7 +201,7 @@ Partial Public Class Common
 	''' </summary>
 	Private Sub CollectVirDirApplicationSetting(ByVal selectedWebsiteID As String)
 
-		Dim serverManager As ServerManager = New ServerManager()
+		Dim serverManager As ServerManager = Nothing
 		Dim appConfiguration As Configuration = Nothing
 
 		Dim currentProgressID As Integer
@@ -353,7 +353,7 @@ Partial Public Class Common
 	''' </summary>
 	Private Sub CollectVirDirConnectionStringsData(ByVal selectedWebsiteID As String)
 
-		Dim serverManager As ServerManager = New ServerManager()
+		Dim serverManager As ServerManager = Nothing
 		Dim appConfiguration As Configuration = Nothing
 		Dim tempDBObj As DataBase
 

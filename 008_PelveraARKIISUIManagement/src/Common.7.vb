@@ -35,7 +35,7 @@ Partial Public Class Common
         Dim websiteID As String = String.Empty
         Dim websitename As String = String.Empty
         Dim currentWebsiteCount As Integer
-        Dim iis As New ServerManager
+        Dim iis As ServerManager = Nothing
         ' This call is outside the Try, so an unreachable server raises to the caller instead of
         ' being logged.
         iis = ServerManager.OpenRemote(_serverName)
@@ -228,7 +228,7 @@ Partial Public Class Common
         Dim websiteID As String = String.Empty
         Dim websitename As String = String.Empty
         Dim currentWebsiteCount As Integer
-        Dim iis As New ServerManager
+        Dim iis As ServerManager = Nothing
         iis = ServerManager.OpenRemote(_serverName)
         objDatabase = New DataBase
         Try
@@ -377,7 +377,7 @@ Partial Public Class Common
         Dim websiteID As String = String.Empty
         Dim websitename As String = String.Empty
         Dim currentWebsiteCount As Integer
-        Dim iis As New ServerManager
+        Dim iis As ServerManager = Nothing
         iis = ServerManager.OpenRemote(_serverName)
         objDatabase = New DataBase
         Try

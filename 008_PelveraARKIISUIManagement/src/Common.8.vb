@@ -20,7 +20,7 @@ Partial Public Class Common
     ''' Access database, using one connection for the whole site.
     ''' </summary>
     Private Sub CollectVirDirSessionStateData(ByVal selectedWebsiteID As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim section As ConfigurationSection = Nothing
         Dim SessionStateProperties As Object = Nothing
@@ -177,7 +177,7 @@ Partial Public Class Common
     ''' error ends the run through the outer Catch.
     ''' </summary>
     Private Sub CollectVirdirGeneralData(ByVal selectedWebsiteID As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim db As DataBase = Nothing
         Dim vgendata As Object = Nothing
         Dim websiteID As String = String.Empty
@@ -292,7 +292,7 @@ Partial Public Class Common
     ''' dataCollector argument is False here where session state passes True.
     ''' </summary>
     Private Sub CollectVirDirASPSettingData(ByVal selectedWebsiteID As String)
-        Dim sm As New ServerManager
+        Dim sm As ServerManager = Nothing
         Dim config As Configuration = Nothing
         Dim section As ConfigurationSection = Nothing
         Dim aspSettingocl As Object = Nothing

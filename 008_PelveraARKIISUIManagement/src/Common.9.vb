@@ -19,7 +19,7 @@ Partial Public Class Common
 
     '''''''''''''''''''''''''' Authentication information collector'''''''''''''''''''''''
     Private Sub CollectVirDirAuthenticationData(ByVal selectedWebsiteID As String)
-        Dim oServerMgr As New ServerManager
+        Dim oServerMgr As ServerManager = Nothing
         Dim Config As Configuration = Nothing
         Dim mycount As Integer
         Dim mobjdataCollector As Object = Nothing
@@ -171,7 +171,7 @@ Partial Public Class Common
     ''' each application or virtual directory.
     ''' </summary>
     Private Sub CollectVirDirCGIData(ByVal selectedWebsiteID As String)
-        Dim oServerMgr As New ServerManager
+        Dim oServerMgr As ServerManager = Nothing
         Dim Config As Configuration = Nothing
         Dim mycount As Integer
         Dim oConfigSection As ConfigurationSection = Nothing
@@ -310,7 +310,7 @@ Partial Public Class Common
     ''' instead.
     ''' </summary>
     Private Sub CollectVirDirCompression(ByVal selectedWebsiteID As String)
-        Dim oServerMgr As New ServerManager
+        Dim oServerMgr As ServerManager = Nothing
         Dim Config As Configuration = Nothing
         Dim mycount As Integer
         Dim oConfigSection As ConfigurationSection = Nothing

@@ -152,7 +152,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectWebSitesGeneralData()
         Dim db As DataBase = Nothing
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim [syncLock] As New Object()
         Dim connection As Object = Nothing
         Dim webSiteName As [String] = String.Empty
@@ -231,7 +231,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectWebSiteSize()
         Dim db As DataBase = Nothing
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim connection As Object = Nothing
         Dim webSiteName As [String] = String.Empty
         Dim webSiteID As [String] = String.Empty
@@ -367,7 +367,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectAuthenticationData()
         Dim db As DataBase = Nothing
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim connection As Object = Nothing
         Dim webSiteName As [String] = String.Empty
         Dim webSiteID As [String] = String.Empty
@@ -444,7 +444,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectCGIData()
         Dim db As DataBase = Nothing
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim connection As Object = Nothing
         Dim webSiteName As [String] = String.Empty
         Dim webSiteID As [String] = String.Empty
@@ -518,7 +518,7 @@ Partial Public Class Common
     ''' </summary>
     Private Sub CollectCompressionData()
         Dim db As DataBase = Nothing
-        Dim iisServerManager As New ServerManager()
+        Dim iisServerManager As ServerManager = Nothing
         Dim connection As Object = Nothing
         Dim webSiteName As [String] = String.Empty
         Dim webSiteID As [String] = String.Empty
