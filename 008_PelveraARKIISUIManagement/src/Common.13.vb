@@ -201,6 +201,7 @@ Partial Public Class Common
                     ' Exit Sub still runs the outer Finally, so the connection is closed and the
                     ' remote manager disposed. No data is written and no progress is reported for
                     ' a site that cannot be found.
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectWebSitesGeneralData- " & selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
 
@@ -287,6 +288,7 @@ Partial Public Class Common
                 Try
                     siteobject = objServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectWebSitesSize- " & selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
 
@@ -359,6 +361,7 @@ Partial Public Class Common
                 Try
                     siteobject = objServerManager.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", "CollectASPData - " & selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
 
@@ -439,6 +442,7 @@ Partial Public Class Common
                 Try
                     siteobject = objServerManager.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", "CollectAuthenticationData- " & selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim config As Configuration = Nothing
@@ -514,6 +518,7 @@ Partial Public Class Common
                 Try
                     siteobject = objServerManager.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", "CollectCGIData - " & selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim configSection As ConfigurationSection = Nothing

@@ -35,6 +35,7 @@ Partial Public Class Common
                     ' Exit Sub inside this Try still runs the outer Finally, so the server is
                     ' disposed and the database connection is closed. No progress update is sent
                     ' for this site, because the inner Try below is never entered.
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectCompressionData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -127,6 +128,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectDefaultDocumentData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -197,6 +199,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectDirectoryBrowsingData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -268,6 +271,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectErrorPageData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -339,6 +343,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectFRTracingData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -409,6 +414,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectHandlerMappingData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 Dim SectionInfo As ConfigurationSection = Nothing
@@ -480,6 +486,7 @@ Partial Public Class Common
                 Try
                     currentSite = sm.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectHTTPHeadersData - " + selectedWebSite, ex.Message)
                     Exit Sub
                 End Try
                 ' Holds the whole site configuration, not one section. The dataCollector below is

@@ -49,11 +49,12 @@ Partial Public Class Common
             ' reported. The outer Finally still runs.
             If oConfiguration.OpenConnection(oConnection, _mdbPath) Then
                 Try
-                    ' A lookup that throws returns at once, with no log entry and no progress
+                    ' A lookup that throws is logged and returns at once, with no progress
                     ' update. The Return still passes through the outer Finally, which
                     ' disposes the manager and closes the connection.
                     inputSite = CType(oServerManager.Sites(selectedWebSite), Site)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectISAPIFiltersData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -154,6 +155,7 @@ Partial Public Class Common
                 Try
                     inputSite = CType(oServerManager.Sites(selectedWebSite), Site)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectMIMETypeData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -241,6 +243,7 @@ Partial Public Class Common
                     ' No CType here: Sites already returns a Site.
                     inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectModuleData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -323,6 +326,7 @@ Partial Public Class Common
                 Try
                     inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectOutputCachingData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -405,6 +409,7 @@ Partial Public Class Common
                 Try
                     inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectCompilationData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -493,6 +498,7 @@ Partial Public Class Common
                     ' progress update.
                     inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectGlobalizationData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration
@@ -574,6 +580,7 @@ Partial Public Class Common
                 Try
                     inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectProfileData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 'Declaration

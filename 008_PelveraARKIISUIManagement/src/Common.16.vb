@@ -47,9 +47,10 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
-                    ' A failed site lookup returns before the inner Try is entered, so nothing
-                    ' is logged and no progress update is sent for that site. The outer
+                    ' A failed site lookup is logged and returns before the inner Try is
+                    ' entered, so no progress update is sent for that site. The outer
                     ' Finally still disposes iisObj and closes the database connection.
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectTrustData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim x2 As ConfigurationSection = Nothing
@@ -146,6 +147,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectApplicationSettingData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim X2 As ConfigurationSection = Nothing
@@ -222,6 +224,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectConnectionStringsData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim x2 As ConfigurationSection = Nothing
@@ -295,6 +298,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectMachineKeyData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim mackch As ConfigurationSection = Nothing
@@ -371,6 +375,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectPagesData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim x2 As ConfigurationSection = Nothing
@@ -446,6 +451,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectProviderData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim x2 As Microsoft.Web.Administration.Configuration = Nothing
@@ -526,6 +532,7 @@ Partial Public Class Common
                 Try
                     siteObj = iisObj.Sites.Item(selectedWebSite)
                 Catch ex As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectSessionStateData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
                 Dim x2 As ConfigurationSection = Nothing
