@@ -210,8 +210,6 @@ System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, excp.Message)
                 If intmodifiedrows < strcomparedstream.Length AndAlso strcomparedstream(intmodifiedrows) <> "" Then _
                     modifiedDatarow("Compared" + Space(1) + objreportSelectionInfo.CompareResource) = strcomparedstream(intmodifiedrows)
 
-                ' This index assumes the reference column array has at least as many entries as
-                ' the reference value array, because both are built in the same branch.
                 If intmodifiedrows < stramscolumn.Length AndAlso stramscolumn(intmodifiedrows) <> "" Then _
                     modifiedDatarow(objreportSelectionInfo.CompareResource + "(s)") = stramscolumn(intmodifiedrows)
                 tblmodifiedrecords.Rows.Add(modifiedDatarow)

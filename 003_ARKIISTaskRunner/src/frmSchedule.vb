@@ -506,11 +506,10 @@ Public Class frmSchedule
             min = timer.Elapsed.Minutes
             hrs = timer.Elapsed.Hours
             lblElapsedTime.Text = "Elapsed Time: " & hrs & ":" & min & ":" & sec
-            objDataBase.CloseConnection(cnInfo)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
-            objDataBase.CloseConnection(cnInfo)
         Finally
+            objDataBase.CloseConnection(cnInfo)
 
             objDataBase = Nothing
             cnInfo = Nothing
@@ -1584,7 +1583,6 @@ Public Class frmSchedule
                         ' The trailing ")" closes the group that the first condition opened with "
                         ' AND ( ".
                         ResultQuery = "Select Distinct " & filterTname & " from " & tableName & " where [Server Name] = " & objDataBase.Quotes(_serverName) & " " & updatedFields & ")"
-                        objDataBase.CloseConnection(cnAdvancedFilters)
 
                     End If
 
@@ -1598,6 +1596,7 @@ Public Class frmSchedule
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
             GetSavedFilterFieldsandConditionsforvirtualdirectory = String.Empty
         Finally
+            objDataBase.CloseConnection(cnAdvancedFilters)
             objDataBase = Nothing
         End Try
 
@@ -1729,7 +1728,6 @@ Public Class frmSchedule
                         Else
                             ResultQuery = "Select Distinct " & filterTname & " from " & tableName & " " & advancedFilterWhereClause & " " & updatedFields & ")"
                         End If
-                        objDataBase.CloseConnection(cnAdvancedFilters)
 
 
 
@@ -1743,6 +1741,7 @@ Public Class frmSchedule
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
             GetSavedFilterFieldsandConditions = String.Empty
         Finally
+            objDataBase.CloseConnection(cnAdvancedFilters)
             objDataBase = Nothing
         End Try
 

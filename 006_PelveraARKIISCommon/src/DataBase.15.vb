@@ -218,6 +218,7 @@ Partial Public Class DataBase
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("ConnectServer", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            Throw
         Finally
             Adp = Nothing
             Call clsDataBase.CloseConnection(CN)
@@ -656,6 +657,7 @@ Partial Public Class DataBase
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            Throw
         Finally
             Me.CloseConnection(CN)
             If Not dbBuilderAdp.InsertCommand Is Nothing Then

@@ -121,6 +121,7 @@ Partial Public Class DataBase
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             CloseConnection(cnCreateTable)
+            Throw
         Finally
             CloseConnection(cnCreateTable)
             arryDefaultFields = Nothing

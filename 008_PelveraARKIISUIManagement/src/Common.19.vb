@@ -103,19 +103,17 @@ Partial Public Class Common
                                     ' IscancelVirCollection is set. Each cancel sets only one
                                     ' flag.
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -160,18 +158,16 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
+                                            objdatabase.CloseConnection(conStr)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -182,18 +178,16 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -288,19 +282,17 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -334,18 +326,16 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
+                                            objdatabase.CloseConnection(conStr)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -354,18 +344,16 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -455,19 +443,17 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
 
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If
@@ -500,18 +486,16 @@ Partial Public Class Common
                                     If processStatusUpdater.IsCancelRequested Then
                                         processStatusUpdater.CancelProcess()
                                         If isCanceled = True Then
+                                            objdatabase.CloseConnection(conStr)
                                             If ISPowerExport = True Then
                                                 IsCancelPowerExportScheduling = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             If IsComparisonReports = True Then
                                                 IsCancelComparisonReports = True
-                                                objdatabase.CloseConnection(conStr)
                                                 Exit Sub
                                             End If
                                             IscancelVirCollection = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                     End If
@@ -520,18 +504,16 @@ Partial Public Class Common
                                 If processStatusUpdater.IsCancelRequested Then
                                     processStatusUpdater.CancelProcess()
                                     If isCanceled = True Then
+                                        objdatabase.CloseConnection(conStr)
                                         If ISPowerExport = True Then
                                             IsCancelPowerExportScheduling = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         If IsComparisonReports = True Then
                                             IsCancelComparisonReports = True
-                                            objdatabase.CloseConnection(conStr)
                                             Exit Sub
                                         End If
                                         IscancelVirCollection = True
-                                        objdatabase.CloseConnection(conStr)
                                         Exit Sub
                                     End If
                                 End If

@@ -104,18 +104,16 @@ Partial Public Class Common
 
                                         ' Power export takes precedence over comparison reports.
                                         ' Exiting here skips CloseConnection after the loops, so
-                                        ' each exit closes the connection first.
+                                        ' the connection is closed first.
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -161,17 +159,15 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -187,17 +183,15 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -309,17 +303,15 @@ Partial Public Class Common
                                     ' depends on which report mode is active.
                                     If isCanceled = True Then
 
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -358,17 +350,15 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -384,17 +374,15 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -502,17 +490,15 @@ Partial Public Class Common
                                     ' A cancel request has no effect unless isCanceled is True.
                                     If isCanceled = True Then
 
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else
@@ -551,17 +537,15 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
+                                            databaseObject.CloseConnection(OpenDtafObject)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             ElseIf IsComparisonReports Then
                                                 IsCancelComparisonReports = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             Else
                                                 IscancelVirCollection = True
-                                                databaseObject.CloseConnection(OpenDtafObject)
                                                 Exit Sub
                                             End If
                                         Else
@@ -577,17 +561,15 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
+                                        databaseObject.CloseConnection(OpenDtafObject)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         ElseIf IsComparisonReports Then
                                             IsCancelComparisonReports = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         Else
                                             IscancelVirCollection = True
-                                            databaseObject.CloseConnection(OpenDtafObject)
                                             Exit Sub
                                         End If
                                     Else

@@ -112,13 +112,6 @@ Public Class CollectionTests
                      Rows("AppPoolDataDB.mdb", "SELECT [Application Pool Name],[DOT NET Framework Version],[Managed Pipeline Mode],[Queue Length],[Start Automatically] FROM tblAppPoolGeneral WHERE [Server name] = 'WEB01'").Select(Function(r) String.Join(" ", r)))
         Assert.Equal({"ShopPool 03:00:00", "ShopPool 15:30:00"},
                      Rows("AppPoolDataDB.mdb", "SELECT [Application Pool Name],[Specific Times] FROM tblPeriodicRestart WHERE [Specific Times] <> '' ORDER BY [Specific Times]").Select(Function(r) String.Join(" ", r)))
-    End Sub
-
-    <Fact>
-    Public Sub EveryPoolIdentityIsStoredByName()
-        Dim pools As New ApplicationPoolCommon()
-        pools.DisplayAppPoolsProperties(form, "WEB01", "General", "", "AppPoolDataDB.mdb", "tblAppPoolGeneral", grid, currentQuery, resultQuery, field, dbName, reportID, refreshServer, whereClause)
-
         Assert.Equal({"DefaultAppPool ApplicationPoolIdentity", "ShopPool SpecificUser", "IntranetPool NetworkService", "ExtranetPool LocalService"},
                      Rows("AppPoolDataDB.mdb", "SELECT [Application Pool Name],[Identity] FROM tblProcessModelSettings WHERE [Server name] = 'WEB01'").Select(Function(r) String.Join(" ", r)))
     End Sub
