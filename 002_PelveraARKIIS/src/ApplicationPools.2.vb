@@ -185,7 +185,6 @@ Partial Public Class ApplicationPools
                 AppPoolRecycleTab.Visible = True
                 ' A saved bottom tab (the one the user picked) is selected again; else "General".
                 If Not _bottomTabTag = -1 Then
-                    AppPoolRecycleTab.SelectTab(_bottomTabTag)
                     _bottomSelectedTabName = AppPoolRecycleTab.TabPages(_bottomTabTag).Text
                     AppPoolRecycleTab.SelectTab(_bottomTabTag)
                 Else
@@ -331,7 +330,7 @@ Partial Public Class ApplicationPools
 
         ' One ServerManager connection is used for every pool. It is disposed in Finally, which
         ' also runs on the cancel Exit Sub.
-        SM = ServerManager.OpenRemote(_serverName)
+        SM = SM.OpenRemote(_serverName)
         DB = New DataBase
 
         Try

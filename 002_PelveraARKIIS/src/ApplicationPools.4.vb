@@ -326,7 +326,7 @@ Partial Public Class ApplicationPools
     ''' server was reached. A blank or whitespace-only name returns False without trying to connect.
     ''' </summary>
     Private Function IsValidServer(ByVal serverName As String) As Boolean
-        Dim objServerManager As New ServerManager
+        Dim objServerManager As ServerManager = Nothing
         Dim IsValid As Boolean
         IsValid = False
         Cursor.Current = Cursors.WaitCursor
@@ -335,7 +335,6 @@ Partial Public Class ApplicationPools
             Dim objSiteCollection As SiteCollection
             ' Len returns a nonzero length, which VB converts to True.
             If Len(serverName) Then
-                objServerManager.Dispose()
                 objServerManager = ServerManager.OpenRemote(serverName)
                 objSiteCollection = objServerManager.Sites
                 IsValidServer = True
@@ -357,7 +356,7 @@ Partial Public Class ApplicationPools
             Cursor.Current = Cursors.Default
             IsValidServer = False
         Finally
-            objServerManager.Dispose()
+            If objServerManager IsNot Nothing Then objServerManager.Dispose()
         End Try
     End Function
 

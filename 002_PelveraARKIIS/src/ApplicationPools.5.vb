@@ -169,7 +169,7 @@ Partial Public Class ApplicationPools
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod.Name, exception.Message)
             DisplayAdvancedFilterCondition = String.Empty
         Finally
-            If connection IsNot Nothing Then connection.Dispose()
+            If connection IsNot Nothing Then db.CloseConnection(connection)
             db = Nothing
 
         End Try

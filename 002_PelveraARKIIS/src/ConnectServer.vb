@@ -64,7 +64,7 @@ Public Class ConnectServer
     ''' list buttons. The ServerManager is always disposed in Finally.
     ''' </summary>
     Private Sub AddServer(ByVal servername As String)
-        Dim m_svrManger As Microsoft.Web.Administration.ServerManager = New Microsoft.Web.Administration.ServerManager
+        Dim m_svrManger As Microsoft.Web.Administration.ServerManager = Nothing
         Dim checkConnection As Boolean
         Try
             checkConnection = False
@@ -81,8 +81,6 @@ Public Class ConnectServer
             Try
                 ' Reading Sites makes the probe actually access the remote configuration. Any
                 ' exception here means the server is not added.
-                m_svrManger.Dispose()
-                m_svrManger = Nothing
                 m_svrManger = Microsoft.Web.Administration.ServerManager.OpenRemote(servername)
                 Dim sites As Microsoft.Web.Administration.SiteCollection
                 sites = m_svrManger.Sites

@@ -28,9 +28,8 @@ Partial Public Class SavedFilter
                 ' first step will be deleting the existing columns list for the given filter on the table
                 If Len(Trim(strFilterName)) > 0 Then
                     ' Rows are keyed by filter name, report type, report ID and table name;
-                    ' deleting the match first keeps one column-list row per key. 128 runs the
-                    ' statement without returning records.
-                    objConnection.Execute("Delete * from [tblSavedFilterColumnsList] where [Filter Name] = " & Quotes(strFilterName) & " and [Report Type] = " & ReportTypeValue & " and " & IIf(Len(Trim(strReportID)) > 0, "[Report ID] = " & Quotes(strReportID), "([Report ID] Is Null Or [Report ID] = " & Quotes(strReportID) & ")") & " and [Table Name] = " & Quotes(strTableName),  , 128)
+                    ' deleting the match first keeps one column-list row per key.
+                    DeleteSavedFilterRows(objConnection, "tblSavedFilterColumnsList", strFilterName, ReportTypeValue, strReportID, strTableName)
                 End If
 
                 ' save the fields lists

@@ -550,8 +550,8 @@ L0:
 
     ''' <summary>
     ''' This works like SaveFilter but takes the columns and conditions as values instead of list
-    ''' controls. The rename path below checks again for a duplicate before the header row is
-    ''' written.
+    ''' controls. A new or renamed filter name is checked for a duplicate before the header row
+    ''' is written.
     ''' </summary>
     Public Function SaveFilterFromArray(ByVal strFilterName As String, ByRef varFilterConditions As Object, _
                             ByRef varCommaSeparatedFieldsList As Object, _
@@ -602,8 +602,8 @@ L0:
             LookupField = SavedFilterLookupField.SavedFilterLookupFieldTableName
         End If
 
-        ' If saving a new filter name, check whether it already exists
-        If (IsNothing(strFilterName) = False) AndAlso (Mode = SavedFilterModeEnum.SavedFilterModeNew) Then
+        ' If saving a new or renamed filter name, check whether it already exists
+        If (IsNothing(strFilterName) = False) AndAlso (Mode = SavedFilterModeEnum.SavedFilterModeNew Or LCase(mstrSavedFilterName) <> LCase(strFilterName)) Then
             If Me.IsSavedFilterExists(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, strLookupFieldValue, LookupField, ReportTypeValue) = True Then
                 MsgBox("A saved filter called " & Quotes(strFilterName) & " already exists.", MsgBoxStyle.Exclamation, MsgBoxCaption)
                 Exit Function
@@ -618,11 +618,6 @@ L0:
         If (Mode = SavedFilterModeEnum.SavedFilterModeNew Or LCase(mstrSavedFilterName) <> LCase(strFilterName)) Then
 
             ' Save Filter
-            If Me.IsSavedFilterExists(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, strLookupFieldValue, LookupField, ReportTypeValue) = True Then
-                MsgBox("A saved filter called " & Quotes(strFilterName) & " already exists.", MsgBoxStyle.Exclamation, MsgBoxCaption)
-                SaveFilterFromArray = False
-                Exit Function
-            End If
             Me.SaveFilterInDB(CurrentPath(SAVED_FILTER_DATABASE_NAME), strFilterName, mstrReportTableName, "02.10.00", mstrReportID, ReportTypeValue, FilterTypeValue, False)
 
         End If

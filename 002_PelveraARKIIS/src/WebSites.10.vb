@@ -41,7 +41,7 @@ Partial Public Class WebSites
 
         ' OpenRemote sits outside the Try, so a failure to reach the server is not logged here and
         ' propagates to the caller.
-        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
+        serverManager = serverManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -154,7 +154,7 @@ Partial Public Class WebSites
         Dim virtualPath As String = String.Empty
         Dim webConnection As Object = Nothing
 
-        serverMgr = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
+        serverMgr = serverMgr.OpenRemote(_serverName)
         database = New DataBase()
         Try
             vectionRowCount = 1
@@ -248,7 +248,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
+        serverManager = serverManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -338,7 +338,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverManager = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
+        serverManager = serverManager.OpenRemote(_serverName)
         database = New DataBase()
         Try
             sectionCount = 1
@@ -430,7 +430,7 @@ Partial Public Class WebSites
         Dim database As DataBase = Nothing
 
 
-        serverMgr = Global.Microsoft.Web.Administration.ServerManager.OpenRemote(_serverName)
+        serverMgr = serverMgr.OpenRemote(_serverName)
         database = New DataBase()
         Try
             vdsRowCount = 1

@@ -194,9 +194,7 @@ Partial Public Class WebSites
             ' text still shows the old filter.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Web Sites", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
-            If cnn IsNot Nothing Then
-                cnn.Dispose()
-            End If
+            If cnn IsNot Nothing Then DB.CloseConnection(cnn)
         End Try
     End Sub
 

@@ -357,10 +357,7 @@ Partial Public Class WebSites
             Return String.Empty
         Finally
             If DaFilter IsNot Nothing Then DaFilter.Dispose()
-            If ConStr IsNot Nothing Then
-                ConStr.Close()
-                ConStr.Dispose()
-            End If
+            If ConStr IsNot Nothing Then objDb.CloseConnection(ConStr)
             objDb = Nothing
         End Try
     End Function

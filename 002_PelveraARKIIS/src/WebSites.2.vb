@@ -203,7 +203,7 @@ Partial Public Class WebSites
     ''' logged and gives False.
     ''' </summary>
     Private Function IsValidServer(ByVal serverName As String) As Boolean
-        Dim sm As New ServerManager()
+        Dim sm As ServerManager = Nothing
         Dim bstate As Boolean = False
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -212,7 +212,6 @@ Partial Public Class WebSites
             If Len(serverName) = 0 Then GoTo end_proc
             ' Reading Sites makes the remote configuration be read, so an unreachable server fails
             ' inside this Try rather than later.
-            sm.Dispose()
             sm = ServerManager.OpenRemote(serverName)
             Dim sts As SiteCollection = sm.Sites
             Return True
