@@ -56,6 +56,7 @@ Partial Public Class WebSites
                             ' directories including "/" leave four to process, reported as 25,
                             ' 50, 75 and 100 percent.
                             VirDirCount = applications.VirtualDirectories.Count - 1
+                            index = 1
                             For Each current_VirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In applications.VirtualDirectories
                                 Dim virDirName As String = current_VirtualDirectory.Path
                                 If Not (virDirName = "/") Then
@@ -97,7 +98,6 @@ Partial Public Class WebSites
                                     End If
                                 End If
                             Next
-                            index = 1
                             ' Repeats the check between applications, since an application
                             ' with no directories never reaches the inner check.
                             If processStatusUpdater.IsCancelRequested Then
@@ -162,6 +162,7 @@ Partial Public Class WebSites
                     If DB.OpenConnection(mymdb, _mdbPath) = True Then
                         For Each applications As Microsoft.Web.Administration.Application In current_Site.Applications
                             VirDirCount = applications.VirtualDirectories.Count - 1
+                            index = 1
                             For Each current_VirtualDirectory As Microsoft.Web.Administration.VirtualDirectory In applications.VirtualDirectories
                                 Dim virDirName As String = current_VirtualDirectory.Path
                                 If Not (virDirName = "/") Then
@@ -187,7 +188,6 @@ Partial Public Class WebSites
                                     End If
                                 End If
                             Next
-                            index = 1
                             If processStatusUpdater.IsCancelRequested Then
                                 processStatusUpdater.CancelProcess()
                                 If isCanceled Then

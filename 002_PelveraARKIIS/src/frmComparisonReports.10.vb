@@ -199,9 +199,7 @@ Partial Public Class frmComparisonReports
             ' The cursor reset at the end of the Try is skipped on error, so it is repeated here.
             Cursor.Current = Cursors.Default
         Finally
-            If objConn IsNot Nothing Then
-                mVariables.CloseConnection(objConn)
-            End If
+            mVariables.CloseConnection(objConn)
             IISGlobalDB = Nothing
         End Try
 

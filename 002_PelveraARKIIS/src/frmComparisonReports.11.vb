@@ -170,7 +170,7 @@ Partial Public Class frmComparisonReports
         Catch ex As Exception
             ' A failure is only logged. The tree keeps whatever nodes were added before it.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmComparisonReports", GetCurrentMethod.Name, ex.Message)
-            If (Not aDataBase Is Nothing) Then CloseConnection(aDataBase)
+            CloseConnection(aDataBase)
             Cursor.Current = Cursors.Default
         Finally
             aPowerReportSettings = Nothing

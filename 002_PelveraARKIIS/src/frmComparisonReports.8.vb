@@ -247,7 +247,7 @@ Partial Public Class frmComparisonReports
     End Sub
 
     Private Function IsValidServer(ByVal serverName As String) As Boolean
-        Dim objServer As New Microsoft.Web.Administration.ServerManager
+        Dim objServer As Microsoft.Web.Administration.ServerManager = Nothing
         Dim flag As Boolean = False
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -257,7 +257,6 @@ Partial Public Class frmComparisonReports
                 MsgBox("Please enter server name.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly)
                 Exit Function
             End If
-            objServer.Dispose()
             objServer = ServerManager.OpenRemote(serverName)
             ' Reading Sites makes the remote configuration load. An unreachable or refused server
             ' therefore fails here and lands in the Catch below, before this returns True.
@@ -282,7 +281,7 @@ Partial Public Class frmComparisonReports
             Cursor.Current = Cursors.Default
             Return False
         Finally
-            objServer.Dispose()
+            If objServer IsNot Nothing Then objServer.Dispose()
         End Try
     End Function
 
@@ -388,7 +387,6 @@ Partial Public Class frmComparisonReports
         Dim frm As New ConnectServer
         Dim Temp As Integer
         Dim objSql As New DataBase
-        Dim frmview As New frmViewExcludedLists
         Dim compareInfo As CompareInfo = CultureInfo.InvariantCulture.CompareInfo
         Try
             Cursor.Current = Cursors.WaitCursor
@@ -458,7 +456,6 @@ Partial Public Class frmComparisonReports
             Cursor.Current = Cursors.Default
         Finally
             frm.Dispose()
-            frmview.Dispose()
             frm = Nothing
             objSql = Nothing
             Cursor.Current = Cursors.Default

@@ -437,7 +437,6 @@ Partial Public Class frmComparisonReports
 
               Next
               objDB.CloseConnection(oConnection)
-              oConnection = Nothing
             End If
           End If
           ' New children are appended after the "Loading" placeholder, so the first visible child

@@ -178,11 +178,8 @@ Public Class frmFavorites
                 System.Windows.Forms.Application.DoEvents()
                 LockWindowUpdate(tvwFavorites.Handle)
                 _serverName = e.Node.Text
-                Try
-                    EnumWebSite()
-                Finally
-                    LockWindowUpdate(IntPtr.Zero)
-                End Try
+                EnumWebSite()
+                LockWindowUpdate(IntPtr.Zero)
 
                 ' Removing the placeholder after the sites are added stops later expansions from
                 ' enumerating again.
@@ -191,6 +188,7 @@ Public Class frmFavorites
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmFavorites", "TreeView1_AfterExpand", ex.Message)
+            LockWindowUpdate(IntPtr.Zero)
 
         Finally
             Cursor.Current = Cursors.Default
@@ -677,7 +675,7 @@ Public Class frmFavorites
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmFavorites", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Finally
-            If OleConnect IsNot Nothing Then OleConnect.Close()
+            If OleConnect IsNot Nothing Then database.CloseConnection(OleConnect)
             OleConnect = Nothing
             ds = Nothing
             dataAdapter = Nothing

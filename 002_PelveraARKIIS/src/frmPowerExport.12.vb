@@ -182,9 +182,7 @@ Partial Public Class frmPowerExport
             ' failed.
             Cursor.Current = Cursors.Default
             daPowerExport.Dispose()
-            If adocmdParentReport IsNot Nothing Then
-                adocmdParentReport.Close()
-            End If
+            If adocmdParentReport IsNot Nothing Then DB.CloseConnection(adocmdParentReport)
             DB = Nothing
             'Increment the Index value
             Index = Index + 1

@@ -333,9 +333,7 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Finally
-            If OleDbCon IsNot Nothing AndAlso OleDbCon.State <> ConnectionState.Closed Then
-                dataBase.CloseConnection(OleDbCon)
-            End If
+            If OleDbCon IsNot Nothing Then dataBase.CloseConnection(OleDbCon)
         End Try
     End Function
 
@@ -410,9 +408,7 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Finally
-            If OleDbCon IsNot Nothing AndAlso OleDbCon.State <> ConnectionState.Closed Then
-                dataBase.CloseConnection(OleDbCon)
-            End If
+            If OleDbCon IsNot Nothing Then dataBase.CloseConnection(OleDbCon)
             dataBase = Nothing
         End Try
     End Function

@@ -186,9 +186,7 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmBuiltinReports", MethodBase.GetCurrentMethod().Name & "-" & "ShowBuiltinReportsTreeview", ex.Message)
             ' Restores the cursor, since the success path that resets it was not reached.
             Cursor.Current = Cursors.Default
-            If connection IsNot Nothing Then
-                CloseConnection(connection)
-            End If
+            CloseConnection(connection)
         End Try
 
 

@@ -226,9 +226,7 @@ Partial Public Class frmPowerExport
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", MethodInfo.GetCurrentMethod.Name, exp.Message)
             Cursor.Current = Cursors.Default
         Finally
-            If VirtualPowerExportConnection IsNot Nothing Then
-                CloseConnection(VirtualPowerExportConnection)
-            End If
+            CloseConnection(VirtualPowerExportConnection)
         End Try
 
     End Sub

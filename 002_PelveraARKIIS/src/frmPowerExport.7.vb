@@ -330,9 +330,7 @@ Partial Public Class frmPowerExport
             ' Any failure stops the build with the tree partly filled. The cursor is reset here as
             ' well as on the success path.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
-            If conPowerReports IsNot Nothing Then
-                mVariables.CloseConnection(conPowerReports)
-            End If
+            mVariables.CloseConnection(conPowerReports)
             Cursor.Current = Cursors.Default
         End Try
     End Sub

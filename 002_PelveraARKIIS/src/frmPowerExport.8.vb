@@ -125,9 +125,7 @@ GetNextTopTab:
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmPowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
-            If cnnDBConnection IsNot Nothing Then
-                CloseConnection(cnnDBConnection)
-            End If
+            CloseConnection(cnnDBConnection)
             Cursor.Current = Cursors.Default
 
         End Try

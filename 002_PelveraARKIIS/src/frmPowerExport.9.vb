@@ -361,9 +361,7 @@ Partial Public Class frmPowerExport
             ' Any failure lands here, including a lookup of a category node that was never added;
             ' it is logged and the cursor is restored.
             Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmBuiltinReports", System.Reflection.MethodBase.GetCurrentMethod().Name & "-" & "ShowBuiltinReportsTreeview", Ex.Message)
-            If DBConnection IsNot Nothing Then
-                CloseConnection(DBConnection)
-            End If
+            CloseConnection(DBConnection)
             System.Windows.Forms.Cursor.Current = Cursors.Default
         End Try
     End Sub

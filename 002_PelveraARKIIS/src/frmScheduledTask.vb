@@ -1495,8 +1495,6 @@ Partial Public Class frmScheduledTask
                         errorStatus = ARKIISObj.DeleteTask(taskName)
 
                         If errorStatus Then
-                            'Set the status to success.
-                            errorStatus = True
                         Else
                             MessageBox.Show(text:="'" & SelectedTaskName & "' is not able to Delete.", _
                                         caption:="ARKIIS", buttons:=MessageBoxButtons.OK, icon:=MessageBoxIcon.Information)

@@ -162,7 +162,7 @@ Public Class frmViewExcludedLists
             ' it got.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmViewExcludedLists", "TreeView1_AfterExpand", ex.Message)
         Finally
-            If objConnection IsNot Nothing AndAlso objConnection.State <> ConnectionState.Closed Then
+            If (Not objConnection Is Nothing) Then
                 objDataBase.CloseConnection(objConnection)
             End If
             objCommand = Nothing
@@ -312,7 +312,7 @@ Public Class frmViewExcludedLists
     ''' <param name="selectedNode">The currently selected tree Node</param>
     ''' <param name="selectedIndex">The site Index of currently selected node</param>
     Private Sub EnumVirtualDirectoryfullInfo(ByVal selectedNode As TreeNode, ByVal selectedIndex As Integer)
-        Dim serverMgr As ServerManager = New ServerManager
+        Dim serverMgr As ServerManager = Nothing
         Dim app As Application = Nothing
         Dim vDirectory As VirtualDirectory = Nothing
         Dim strdatabasepath, sSiteIndex, strSiteName As String
@@ -325,7 +325,6 @@ Public Class frmViewExcludedLists
 
             ' Connects to whichever server _ServerName holds at the time of the call; the caller
             ' sets it before each enumeration.
-            serverMgr.Dispose()
             serverMgr = ServerManager.OpenRemote(_ServerName)
             For i As Integer = 0 To serverMgr.Sites.Count - 1 Step 1
                 sitedetails = serverMgr.Sites(i)
