@@ -120,7 +120,7 @@ Partial Public  Class Common
                                     ' The site or pool condition is wrapped in parentheses so an
                                     ' OR inside it stays grouped under the AND with the server
                                     ' match.
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -147,7 +147,7 @@ Partial Public  Class Common
                             End If
                             If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 If Not SelectedSiteorPool = String.Empty Then
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -169,7 +169,7 @@ Partial Public  Class Common
                             End If
                             If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 If Not SelectedSiteorPool = String.Empty Then
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -209,7 +209,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -245,7 +245,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -281,7 +281,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -317,7 +317,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -353,7 +353,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -389,7 +389,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -425,7 +425,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -466,7 +466,7 @@ Partial Public  Class Common
                             End If
                             If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 If Not SelectedSiteorPool = String.Empty Then
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -488,7 +488,7 @@ Partial Public  Class Common
                             End If
                             If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 If Not SelectedSiteorPool = String.Empty Then
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -510,7 +510,7 @@ Partial Public  Class Common
                             End If
                             If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 If Not SelectedSiteorPool = String.Empty Then
-                                    DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                                    DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                                 Else
                                     DB.ReadRecord(_currentQuery, datagrid, MDBName)
                                 End If
@@ -547,7 +547,7 @@ Partial Public  Class Common
                     End If
                     If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(reportNo) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                         If Not SelectedSiteorPool = String.Empty Then
-                            DB.ReadRecord(_currentQuery & " AND (" & SelectedSiteorPool & ")", datagrid, MDBName)
+                            DB.ReadRecord(_currentQuery & If(_isGroupLevel, " WHERE (", " AND (") & SelectedSiteorPool & ")", datagrid, MDBName)
                         Else
                             DB.ReadRecord(_currentQuery, datagrid, MDBName)
                         End If
@@ -570,7 +570,7 @@ Partial Public  Class Common
                 ' where [Server name] = 'WEB01'" gives "where [Server name] = 'WEB01'", with the
                 ' quoting done by DB.Quotes. The first match is the clause added above only as
                 ' long as the table name itself does not contain that text.
-                wherequery = Mid(wherequery, InStr(wherequery, "where"))
+                wherequery = If(InStr(wherequery, "where") > 0, Mid(wherequery, InStr(wherequery, "where")), "")
             Else
                 ' Group-level queries carry no server condition, so the advanced filter receives
                 ' an empty where clause.
