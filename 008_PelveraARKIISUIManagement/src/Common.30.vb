@@ -441,7 +441,7 @@ Partial Public Class Common
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                             _currentQuery = "Select distinct " & felds & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & " AND [Site Index] = " & objDB.Quotes(WebSitesID)
                             If objDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objDB.Quotes(rptID) & " AND [Report Type] = " & objDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
-                                objDB.ReadRecord("Select " & felds & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & " AND [Site Index] = " & objDB.Quotes(WebSitesID), datagrid, MDBName, False, False)
+                                objDB.ReadRecord("Select distinct " & felds & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & " AND [Site Index] = " & objDB.Quotes(WebSitesID), datagrid, MDBName, False, False)
                                 isVirDir = True
                                 resultQuery = _currentQuery
                             Else
