@@ -150,6 +150,8 @@ Partial Public Class Common
             ' Any failure, whether connecting, querying or in a collector, is logged under
             ' "Database" with this method's name and stops the remaining rows.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, exp.Message)
+        Finally
+            objDataConn.Dispose()
         End Try
 
     End Sub
