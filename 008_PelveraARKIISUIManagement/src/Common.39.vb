@@ -28,8 +28,9 @@ Partial Public Class Common
         ' optionally prefixed by a server as "server\site" or "\\server\site". With
         ' isWholeIISServer set, every site is collected and exported twice: first for
         ' referenceServer, then for compareServer. Otherwise it is collected once and exported
-        ' once after the Select Case. Errors are logged and not rethrown, so the caller cannot
-        ' tell a failed run from a finished one.
+        ' once after the Select Case. An error on one site is logged and the loop goes on with
+        ' the next site. Nothing is rethrown, so the caller cannot tell a failed site from a
+        ' finished one.
         Dim nodeName As String = String.Empty
         Dim Webarray() As String
         Dim WebName As String = String.Empty
@@ -48,8 +49,7 @@ Partial Public Class Common
             End If
 
             ' This is the 1-based position of the site being processed and is raised after each
-            ' site. After three sites it reads 4. After an exception it still holds the position
-            ' of the failing site.
+            ' site, also after one that failed. After three sites it reads 4.
             CountSelectedSite = 1
 
             ' WebName is reassigned inside the loop; the enumerator still supplies the next key,
@@ -63,11 +63,12 @@ Partial Public Class Common
                     Exit Sub
                 End If
 
+                Try
                 ' Splitting on "\" yields the server and the site. "\\WEB01\Default Web Site"
                 ' gives "", "", "WEB01" and "Default Web Site", so indexes 2 and 3 are used.
                 ' "WEB01\Default Web Site" gives indexes 0 and 1. Parts beyond those are ignored.
                 ' A key with a single leading backslash, such as "\Site", has only two parts, so
-                ' index 2 throws and the Catch ends the whole run, not just that site.
+                ' index 2 throws and the Catch below skips that site only.
                 If WebName.Contains("\") Then
                     ' Webarray keeps the last split between sites, but it is only read right after
                     ' a fresh Split.
@@ -630,16 +631,18 @@ Partial Public Class Common
                 If _isWholeIISServerComparison = False Then
                     ExportDataforWebSitesorVirDir(isreferenceWebSite, isCompareWebSite, _topSelectedTabName, _bottomSelectedTabName, True, False, isWebSiteSetting, isDotNetSetting, WebName, _serverName, isWholeIISServer, referenceServer, compareServer)
                 End If
-                ' Reached only when the site finished without an exception or cancellation. Both
-                ' of those leave the loop before this line.
+                Catch siteEx As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod().Name, siteEx.Message)
+                End Try
+                ' A failed site is counted too; only a cancel leaves the loop before this line.
                 CountSelectedSite = CountSelectedSite + 1
 
             Next
 
         Catch ex As Exception
-            ' Any exception ends the loop for all remaining sites, not only the failing one. Only
-            ' the message is logged, under "Common" and this method's name, without the stack
-            ' trace.
+            ' Only a failure outside the loop, such as a Nothing dictionary, ends here. Here and
+            ' per site, only the message is logged, under "Common" and this method's name,
+            ' without the stack trace.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
         Finally
             ' Runs on every exit, including the cancel and empty-dictionary Exit Sub paths.
