@@ -86,7 +86,7 @@ Partial Public Class Common
                         If isWebSiteReports Then
                             _referenceWebSiteorVirDirCount = instDatabase.NumberOfRecords("Select count(*) from (Select distinct * from " & strTableName & " where [Server Name] = " & instDatabase.Quotes(serverName) & " AND [Web Site Name] = " & instDatabase.Quotes(webSiteorVirDir) & ")", _MDBName)
                         ElseIf isVirDirReports Then
-                            _referenceWebSiteorVirDirCount = instDatabase.NumberOfRecords("Select count(*) from (select distinct * from " & strTableName & " where [Server Name] = " & instDatabase.Quotes(_serverName) & " AND [Directory Path] = " & instDatabase.Quotes(webSiteorVirDir) & ")", _MDBName)
+                            _referenceWebSiteorVirDirCount = instDatabase.NumberOfRecords("Select count(*) from (select distinct * from " & strTableName & " where [Server Name] = " & instDatabase.Quotes(serverName) & " AND [Directory Path] = " & instDatabase.Quotes(webSiteorVirDir) & ")", _MDBName)
                         End If
                     End If
 
@@ -269,13 +269,14 @@ Partial Public Class Common
                         End If
 
 
-                        If serverName.Contains("\") Then serverName = Replace(serverName, "\", "")
+                        Dim folderServerName As String = serverName
+                        If folderServerName.Contains("\") Then folderServerName = Replace(folderServerName, "\", "")
 
                         If isVirDirReports Then
                             webSiteorVirDir = webSiteorVirDir.Replace("\", "-")
                             webSiteorVirDir = webSiteorVirDir.Replace("/", "-")
                         End If
-                        _serverNameFolder = serverName + "-" + webSiteorVirDir
+                        _serverNameFolder = folderServerName + "-" + webSiteorVirDir
                     If _isWholeIISServerComparison Then
                         If isVirDirReports Then
                             folderName = _timeStampFoler & "\" & "Baseline Virtual Directory"
