@@ -44,13 +44,14 @@ Partial Public Class Common
         Dim strValue As String = String.Empty
         Dim temprowcount As Integer = 0
         Dim navigateToKeyValue As String = String.Empty
-        ' The whole loop sits inside one Try. The first exception from key parsing, a
-        ' collector or an export ends the run for all remaining keys. Inside a whole-server
+        ' The whole loop sits inside one Try, and each key has its own Try inside it. An
+        ' exception from key parsing, a collector or an export ends the work on that key only,
+        ' and the loop moves on to the next key. Inside a whole-server
         ' branch, a failure in the reference pass also skips the compare pass for that key.
-        ' The error is only logged, and the caller gets no indication that the run stopped
-        ' early.
+        ' The error is only logged, and the caller gets no indication that a key failed.
         Try
             For Each strKey In commonValue.Keys
+                Try
                 ' Cancellation is checked once per key, before any work on it. A key already
                 ' being processed finishes both of its passes and exports. Exit For skips the
                 ' current key entirely, including the export after the Select, and every key
@@ -68,8 +69,8 @@ Partial Public Class Common
                         ' empty elements first, so the server is at index 2. Example:
                         ' "\\SRV1\Default Web Site\app" splits to {"", "", "SRV1", "Default
                         ' Web Site", "app"}. A key with fewer than three parts, such as "\x"
-                        ' giving {"", "x"}, makes index 2 throw and ends the run through the
-                        ' Catch.
+                        ' giving {"", "x"}, makes index 2 throw and skips that key through
+                        ' the Catch.
                         If strKey.StartsWith("\") Then
                             ' _serverName is a class field, so the value parsed here outlives
                             ' this call and is what the single-pass export receives.
@@ -1144,6 +1145,9 @@ Partial Public Class Common
                         ExportDataforWebSitesorVirDir(isreferenceVirDir, isCompareVirDir, _topSelectedTabName, _bottomSelectedTabName, False, True, isWebSiteSetting, isDotNetSetting, navigateToKeyValue, _serverName, isWholeIISServer, referenceServer, compareServer)
                     End If
                 End If
+                Catch keyEx As Exception
+                    ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod().Name, keyEx.Message)
+                End Try
             Next
         Catch ex As Exception
             ' Only the exception message is written, under the class label and the method name
