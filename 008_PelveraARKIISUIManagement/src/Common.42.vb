@@ -195,6 +195,7 @@ Partial Public Class Common : Implements ISchedule, Pelvera.ARKIIS.Common.ICusto
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodInfo.GetCurrentMethod.name, ex.Message)
         Finally
             DsSelectedSites = Nothing
+            con.Close()
             con = Nothing
             objDataBaseAdapter = Nothing
             objDB = Nothing
@@ -232,10 +233,9 @@ Partial Public Class Common : Implements ISchedule, Pelvera.ARKIIS.Common.ICusto
                 ' At group level the server is not filtered, so each row supplies its own server
                 ' name.
                 strSql = "Select distinct [Web Site Name],[Server Name] from " & tableName & " where [Group Name] = " & objDB.Quotes(groupName.Trim)
-                ' The count takes distinct site names only, while the select takes distinct name
-                ' and server pairs. At group level the same site name on two servers counts once
-                ' but is read twice, so the count can be lower than the rows walked.
-                countQuery = "Select Count(*) from (Select distinct [Web Site Name] from " & tableName & " where [Group Name] = " & objDB.Quotes(groupName.Trim) & ")"
+                ' The count takes the same distinct name and server pairs as the select, so it
+                ' matches the rows walked.
+                countQuery = "Select Count(*) from (Select distinct [Web Site Name],[Server Name] from " & tableName & " where [Group Name] = " & objDB.Quotes(groupName.Trim) & ")"
             Else
                 strSql = "Select distinct [Web Site Name],[Server Name] from " & tableName & " where [Group Name] = " & objDB.Quotes(groupName.Trim) & " AND [Server Name] = " & objDB.Quotes(_serverName)
                 countQuery = "Select Count(*) from (Select distinct [Web Site Name] from " & tableName & " where [Group Name] = " & objDB.Quotes(groupName.Trim) & " AND [Server Name] = " & objDB.Quotes(_serverName) & ")"
@@ -360,6 +360,8 @@ Partial Public Class Common : Implements ISchedule, Pelvera.ARKIIS.Common.ICusto
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodInfo.GetCurrentMethod.name, ex.Message)
             Return (returnServerName)
         Finally
+            If objdataReader IsNot Nothing Then objdataReader.Close()
+            con.Close()
             con = Nothing
             objDB = Nothing
         End Try
