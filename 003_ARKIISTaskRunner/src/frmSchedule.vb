@@ -1297,6 +1297,7 @@ Public Class frmSchedule
             objDataBase.CloseConnection(_cnSites)
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
+            objDataBase.CloseConnection(_cnSites)
         Finally
             objcommon = Nothing
             objDataBase = Nothing
@@ -1365,6 +1366,7 @@ Public Class frmSchedule
             GetSelectedwebsiteorApppool = delimSites
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
+            objDataBase.CloseConnection(cnInfo)
             GetSelectedwebsiteorApppool = String.Empty
         Finally
             sets = Nothing
@@ -1456,6 +1458,7 @@ Public Class frmSchedule
 
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("frmSchedule", MethodInfo.GetCurrentMethod.Name, ex.Message)
+            newdatabase.CloseConnection(olePrimaryKeyCon)
         End Try
 
 

@@ -200,9 +200,9 @@ Partial Public Class Common
                         ' At group level there is no inherited where clause, so the leading
                         ' connector is turned into "where".
                         If parsedCondition.Trim.StartsWith("AND") Then
-                            parsedCondition = parsedCondition.Replace("AND", " where ")
+                            parsedCondition = " where " & parsedCondition.Trim.Substring(3)
                         ElseIf parsedCondition.Trim.StartsWith("OR") Then
-                            parsedCondition = parsedCondition.Replace("OR", " where ")
+                            parsedCondition = " where " & parsedCondition.Trim.Substring(2)
                         End If
                         Query = "Select Distinct " + fieldName + " from " + tmpTableNames + " " + parsedCondition + ")"
                     End If
@@ -227,6 +227,12 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Return String.Empty
         Finally
+            If objOleDbAdapterLogFile IsNot Nothing Then
+                objOleDbAdapterLogFile.Dispose()
+            End If
+            If objOleDbConnectionLogFile IsNot Nothing Then
+                objOleDbConnectionLogFile.Dispose()
+            End If
             objDataBase = Nothing
         End Try
     End Function
