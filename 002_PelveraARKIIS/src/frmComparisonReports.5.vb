@@ -232,7 +232,7 @@ Partial Public Class frmComparisonReports
                                     ' so the server name is not repeated under the baseline and
                                     ' compare server lines. For example, "SRV-A\Default Web
                                     ' Site\App" prints as "Default Web Site\App".
-                                    strtext = Replace(strtext, arrS(0) & "\", "")
+                                    strtext = Replace(strtext, arrS(0) & "\", "", 1, 1)
                                 End If
                             End If
 
@@ -305,7 +305,7 @@ Partial Public Class frmComparisonReports
                             If strtext.Contains("\") Then
                                 arrS = Split(strtext, "\")
                                 If IsArray(arrS) Then
-                                    strtext = Replace(strtext, arrS(0) & "\", "")
+                                    strtext = Replace(strtext, arrS(0) & "\", "", 1, 1)
                                 End If
                             End If
 
@@ -355,7 +355,7 @@ Partial Public Class frmComparisonReports
                             If strtext.Contains("\") Then
                                 arrS = Split(strtext, "\")
                                 If IsArray(arrS) Then
-                                    strtext = Replace(strtext, arrS(0) & "\", "")
+                                    strtext = Replace(strtext, arrS(0) & "\", "", 1, 1)
                                 End If
                             End If
 

@@ -76,11 +76,11 @@ Module mVariables
                 ' with True only one goes, giving "site\dir".
                 If Not isDirectorypath Then
                     For i As Integer = 0 To 1
-                        item = item.Replace(strArr(i) & "\", "")
+                        If item.StartsWith(strArr(i) & "\") Then item = item.Substring(strArr(i).Length + 1)
                     Next
                 ElseIf isDirectorypath Then
                     For i As Integer = 0 To 0
-                        item = item.Replace(strArr(i) & "\", "")
+                        If item.StartsWith(strArr(i) & "\") Then item = item.Substring(strArr(i).Length + 1)
                     Next
                 End If
             End If
