@@ -135,10 +135,10 @@ Public Class HistoryWindow
                     jtemp(0) = spltval(0).ToString()
                 End If
 
-                ' Shows weekday, short month, day, year and 24-hour time followed by the AM/PM
+                ' Shows weekday, short month, day, year and 12-hour time followed by the AM/PM
                 ' designator.
-                jtemp(2) = Format(tempReferenceDateval, "dddd, MMM d yyyy HH:mm:ss tt")
-                jtemp(4) = Format(tempComparedDateVal, "dddd, MMM d yyyy HH:mm:ss tt")
+                jtemp(2) = Format(tempReferenceDateval, "dddd, MMM d yyyy hh:mm:ss tt")
+                jtemp(4) = Format(tempComparedDateVal, "dddd, MMM d yyyy hh:mm:ss tt")
 
             Next
 

@@ -136,8 +136,8 @@ Public Class HistoryWindow
                 generationDatevalue = CDate(row(2).ToString)
                 'index 4 holds the file modification date
                 modifiedDatevalue = CDate(row(4).ToString)
-                row(2) = Format(generationDatevalue, "dddd, MMM d yyyy HH:mm:ss tt")
-                row(4) = Format(modifiedDatevalue, "dddd, MMM d yyyy HH:mm:ss tt")
+                row(2) = Format(generationDatevalue, "dddd, MMM d yyyy hh:mm:ss tt")
+                row(4) = Format(modifiedDatevalue, "dddd, MMM d yyyy hh:mm:ss tt")
             Next
 
             ' Bind the result table with the datagrid
