@@ -1510,6 +1510,7 @@ Public Class Manager
                             pKey = _listOfPrimaryKeys(i)
                             If Not pKey Is Nothing Then
                                 isContained = resultDataset.Tables(0).Columns.Contains(pKey)
+                                If Not isContained Then Exit For
                             End If
                         Next
                     End If
@@ -1576,7 +1577,7 @@ Public Class Manager
     ''' </summary>
     Private Function WriteToCsv(ByVal fileName As String, ByVal resultDataset As DataSet) As Boolean
         Dim val As String = ""
-        Dim fileWriter As StreamWriter
+        Dim fileWriter As StreamWriter = Nothing
         Dim index As Integer
         Dim rowIndex As Integer
         Dim columnsCount As Integer
@@ -1683,6 +1684,10 @@ Public Class Manager
         Catch ex As Exception
             isDataWritten = False
             WriteToLog(ex.Message, System.Reflection.MethodBase.GetCurrentMethod.Name)
+        Finally
+            If fileWriter IsNot Nothing Then
+                fileWriter.Dispose()
+            End If
         End Try
 
         Return isDataWritten
