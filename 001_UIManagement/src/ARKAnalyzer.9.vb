@@ -282,6 +282,18 @@ Partial Public Class ARKAnalyzer
                     Next
 
                     buffer = Mid(buffer, 1, Len(buffer) - 4)
+
+                    ' Modified rows come ordered by the keys, so both sides list their records in
+                    ' the same key order and the rows of one key sit together.
+                    If comparisonType = ComparisonTypes.Modified Then
+                        buffer = buffer + " " + "ORDER BY"
+                        For Each detectList In _listOfPrimaryKeys
+                            If Not detectList Is Nothing Then
+                                buffer = buffer + " " + "REF" + "." + "[" + detectList.ToString() + "]" + ","
+                            End If
+                        Next
+                        buffer = Mid(buffer, 1, Len(buffer) - 1)
+                    End If
                 End If
             Else
                 buffer = ""

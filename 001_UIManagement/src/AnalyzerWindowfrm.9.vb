@@ -84,6 +84,16 @@ Partial Public Class AnalyzerWindowfrm
                         End If
                     Next
                     query = Mid(query, 1, Len(query) - 4)
+                    ' Modified rows come ordered by the keys, so the rows of one key sit together.
+                    If comparisonType = ComparisonTypes.Modified Then
+                        query = query & " ORDER BY"
+                        For Each key In _listOfPrimaryKeys
+                            If key IsNot Nothing Then
+                                query = query & " REF.[" & key.ToString & "],"
+                            End If
+                        Next
+                        query = Mid(query, 1, Len(query) - 1)
+                    End If
                 End If
             Else
                 query = ""

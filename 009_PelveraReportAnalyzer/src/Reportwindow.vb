@@ -118,6 +118,11 @@ Public Class ReportWindow
 
         Dim filterStatus As Boolean = FilterData(tabFilters.SelectedIndex)
 
+        If filterStatus Then
+
+            HighlightPrimaryKeys()
+        End If
+
         If tabFilters.SelectedIndex = 2 Then
 
             HighlightModifiedValues()
@@ -513,6 +518,22 @@ Public Class ReportWindow
                     ' Removes the trailing " AND" after the join conditions.
                     BuildFilterQuery = Mid(BuildFilterQuery, 1, Len(BuildFilterQuery) - 4)
 
+                    If comparisonType = ComparisonTypes.Modified Then
+
+                        BuildFilterQuery = BuildFilterQuery & " ORDER BY"
+
+                        For Each primaryKey In _listOfPrimaryKeys
+
+                            If Not primaryKey Is Nothing Then
+
+                                BuildFilterQuery = BuildFilterQuery & " REF.[" & primaryKey.ToString() & "],"
+                            End If
+
+                        Next
+
+                        BuildFilterQuery = Mid(BuildFilterQuery, 1, Len(BuildFilterQuery) - 1)
+                    End If
+
                 End If
 
             Else
@@ -729,11 +750,12 @@ Public Class ReportWindow
 
                 For currentRowPosition As Long = 0 To dgReportData.Rows.Count - 1
 
-                    ' Replaces DBNull with "" from column 2 on, so the pairwise compare below sees
-                    ' strings. Writing to bound cells also changes the underlying DataTable.
+                    ' Replaces DBNull with "" in text columns from column 2 on; the pairwise compare
+                    ' below reads every cell as a string. Writing to bound cells also changes the
+                    ' underlying DataTable.
                     For columnIndex = 2 To dgReportData.ColumnCount - 1
 
-                        If IsDBNull(dgReportData.Rows(currentRowPosition).Cells(columnIndex).Value) Then
+                        If IsDBNull(dgReportData.Rows(currentRowPosition).Cells(columnIndex).Value) AndAlso dgReportData.Columns(columnIndex).ValueType Is GetType(String) Then
 
                             dgReportData.Rows(currentRowPosition).Cells(columnIndex).Value = ""
 
@@ -749,11 +771,11 @@ Public Class ReportWindow
                 ' is left unpaired.
                 For currentRowPosition As Long = 0 To dgReportData.Rows.Count - 2 Step 2
 
-                    ' Columns 0 to 2 are never compared or coloured.
-                    For columnIndex = 3 To dgReportData.ColumnCount - 1
+                    ' Columns 0 and 1 are never compared or coloured.
+                    For columnIndex = 2 To dgReportData.ColumnCount - 1
 
 
-                        If dgReportData.Rows(currentRowPosition).Cells(columnIndex).Value <> dgReportData.Rows(currentRowPosition + 1).Cells(columnIndex).Value Then
+                        If Convert.ToString(dgReportData.Rows(currentRowPosition).Cells(columnIndex).Value) <> Convert.ToString(dgReportData.Rows(currentRowPosition + 1).Cells(columnIndex).Value) Then
 
                             dgReportData.Rows(currentRowPosition).Cells(columnIndex).Style.ForeColor = System.Drawing.Color.Red
                             dgReportData.Rows(currentRowPosition + 1).Cells(columnIndex).Style.ForeColor = System.Drawing.Color.Red
