@@ -75,6 +75,7 @@ Public Class Processor : Implements IDisposable
                         ' settings row.
                         processedReferenceFile = PrepareProcessedFile(referenceFile, reportName, "REF", productName)
                         processedTargetFile = PrepareProcessedFile(targetFile, reportName, "TGT", productName)
+                        success = processedReferenceFile IsNot Nothing AndAlso processedTargetFile IsNot Nothing
                         ' The caller gets the same array object as ListOfPrimaryKeys. Dispose
                         ' clears only the field, not the caller's reference.
                         primaryKeysList = ListOfPrimaryKeys
@@ -358,6 +359,7 @@ Public Class Processor : Implements IDisposable
                 writer.Flush()
             End If
         Catch ex As Exception
+            outputFileName = Nothing
             WriteToLog(ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name)
         Finally
             If Not writer Is Nothing Then
@@ -369,8 +371,8 @@ Public Class Processor : Implements IDisposable
                 reader.Dispose()
             End If
         End Try
-        ' Errors are logged, not thrown. The path is returned even if writing stopped partway.
-        ' Nothing is returned when sourceFilePath is empty or no path could be built.
+        ' Errors are logged, not thrown. Nothing is returned when writing fails, when
+        ' sourceFilePath is empty or when no path could be built.
         Return outputFileName
     End Function
 
@@ -383,6 +385,7 @@ Public Class Processor : Implements IDisposable
         Dim currentTimeString As String = Nothing
         Dim FinalDate As String = Nothing
         Dim currentDateTime As DateTime = Nothing
+        Dim fileIndex As Integer = 1
 
         Try
             If Not Directory.Exists(_clientApplicationFolder + "\ProcessedFiles") Then
@@ -391,12 +394,15 @@ Public Class Processor : Implements IDisposable
             ' Output names look like REF(day-Mon-year h'm's).csv with no zero padding, and the
             ' month abbreviation follows the current culture. The time uses apostrophes because
             ' colons are not allowed in Windows file names. Names only change once per second, so
-            ' two runs for the same reportId in the same second share a name, and the later run
-            ' overwrites the file.
+            ' when a file with that name already exists a numbered suffix is added to keep it.
             currentDateString = Now.Day & "-" & MonthName(Now.Month, True) & "-" & Now.Year
             currentTimeString = Now.Hour & "'" & Now.Minute & "'" & Now.Second
             FinalDate = currentDateString + " " + currentTimeString
             processedFilePath = _clientApplicationFolder + "\ProcessedFiles\" + reportId + "(" + FinalDate + ").csv"
+            While File.Exists(processedFilePath)
+                processedFilePath = _clientApplicationFolder + "\ProcessedFiles\" + reportId + "(" + FinalDate + ")_" + fileIndex.ToString + ".csv"
+                fileIndex = fileIndex + 1
+            End While
         Catch ex As Exception
             WriteToLog(ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name)
         Finally
