@@ -255,9 +255,9 @@ Partial Public Class Common
                 processStatusUpdater = New ProcessStatusUpdater(True)
                 isCanceled = False
                 processStatusUpdater.StartProcess(activeForm, "", Nothing)
-                db.ReadRecord(_currentQuery, datagrid, _webSiteMDBName, False, False)
 
             End If
+            db.ReadRecord(_currentQuery, datagrid, _webSiteMDBName, False, False)
             If processStatusUpdater IsNot Nothing Then
                 processStatusUpdater = Nothing
             End If
