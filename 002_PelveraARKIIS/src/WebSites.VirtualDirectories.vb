@@ -411,6 +411,7 @@ Partial Public Class frmPowerExport
                 myAdapter.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = WebSiteId
                 myAdapter.InsertCommand.Parameters.Add("@Directory Level", OleDbType.VarChar, 1024, "Directory Level").Value = directoryLevel
                 myAdapter.InsertCommand.ExecuteNonQuery()
+                CollectVirDirectoryInfo = True
             End If
         Catch ex As Exception
             Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("frmpowerExport", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
@@ -437,6 +438,7 @@ Partial Public Class frmPowerExport
                 myAdapter.InsertCommand.Parameters.Add("@Application Name", OleDbType.VarChar, 1024, "Application Name").Value = ApplicationName
                 myAdapter.InsertCommand.Parameters.Add("@Site Index", OleDbType.VarChar, 1024, "Site Index").Value = WebSiteId
                 myAdapter.InsertCommand.ExecuteNonQuery()
+                CollectApplicationInfo = True
             End If
         Catch ex As Exception
             Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectApplicationInfo", ex.Message)

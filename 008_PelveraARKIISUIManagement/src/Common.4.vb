@@ -534,6 +534,7 @@ Partial Public Class Common
                 ' Executed directly rather than through the adapter's Update, so the source
                 ' column names given to the parameters are not used.
                 dataAdapter.InsertCommand.ExecuteNonQuery()
+                result = True
 
             End If
 
