@@ -97,6 +97,20 @@ Public Class AnalyzerTests
         Assert.Contains("Port||8082", vertical)
     End Sub
 
+    ''' <summary>Each modified record is set beside its own earlier state, also when its key is not the first field (issue 29).</summary>
+    <Fact>
+    Public Sub ModifiedRecordsArePairedByTheirKey()
+        Dim folder As String = Prepare("CUSTOM")
+        File.WriteAllLines(Path.Combine(folder, "Reference", "WebSites.csv"), {"Web Sites,WEB01,12/14/2026", "Physical Path,Site Name", "C:\a,Alpha", "C:\z,Beta"})
+        File.WriteAllLines(Path.Combine(folder, "Compared", "WebSites.csv"), {"Web Sites,WEB02,12/14/2026", "Physical Path,Site Name", "C:\y,Alpha", "C:\b,Beta"})
+        Dim result As DataSet = Nothing
+        Call New UI_Management.ARKAnalyzer(Nothing).CompareReportsOnly("WebSites", Path.Combine(folder, "Reference", "WebSites.csv"),
+            Path.Combine(folder, "Compared", "WebSites.csv"), "CUSTOM", "Server", True, False, False, result, ErrorLog.ActiveErrorLogWriter.ErrorLogFile, AppFolder)
+
+        Dim vertical = result.Tables("ModifiedVertical").Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v))))
+        Assert.Equal({"Physical Path|C:\a|C:\y", "Physical Path|C:\z|C:\b", "Site Name|Alpha|Alpha", "Site Name|Beta|Beta"}, vertical.OrderBy(Function(v) v))
+    End Sub
+
     <Fact>
     Public Sub DirectComparisonShowsTheModifiedValuesInTheAnalyzerWindowAndKeepsTheResult()
         Dim folder As String = Prepare("CUSTOM")
