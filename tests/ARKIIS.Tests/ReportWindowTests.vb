@@ -486,5 +486,22 @@ Public Class ReportWindowTests
         DirectCast(Part(sites, "tvwFavorites"), TreeView).SelectedNode = DirectCast(Part(sites, "tvwFavorites"), TreeView).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text.StartsWith("Empty"))
         Click(Part(sites, "toolDelete"))
         Assert.Equal({"Production (2)"}, Groups(sites))
+
+        ' A saved filter of two ANDed conditions narrows the group's report, also when its tab comes back.
+        SelectNode(Part(sites, "tvwFavorites"), "Production (2)")
+        Dim steps As (String, Action(Of Form))() = FilterSteps("Intranet on WEB02", {"Server name", "Web Site Name", "Site Index", "TCP Port"})
+        steps(2) = ("frmAdvancedFilter", Sub(dialog)
+                                             For Each condition In {("[Web Site Name]", "Intranet"), ("[Server name]", "WEB02")}
+                                                 Pick(Part(dialog, "cboField"), condition.Item1)
+                                                 Pick(Part(dialog, "cboOperator"), "=")
+                                                 Part(dialog, "cboValue").Text = condition.Item2
+                                                 Part(dialog, "cmdAdd").PerformClick()
+                                             Next
+                                             Part(dialog, "cmdOK").PerformClick()
+                                         End Sub)
+        Click(Part(sites, "cmdCreateNewFilter"), steps)
+        Tab(sites, "TopTab", "CGI")
+        Tab(sites, "TopTab", "General")
+        Assert.Equal({"WEB02|Intranet|8080"}, Rows(sites, "Server name", "Web Site Name", "TCP Port"))
     End Sub
 End Class
