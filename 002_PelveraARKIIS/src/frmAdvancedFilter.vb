@@ -354,7 +354,7 @@ Public Class frmAdvancedFilter
             cmdOK.Enabled = True
         Finally
             If adapter IsNot Nothing Then adapter.Dispose()
-            If connection IsNot Nothing Then connection.Dispose()
+            If connection IsNot Nothing Then mydb.CloseConnection(connection)
             activeChild = Nothing
         End Try
     End Sub
