@@ -84,7 +84,6 @@ Partial Public Class frmPowerExport
 
 
     Private Function EnumerateTreeNodes(ByVal tvwnode As TreeNode) As Boolean
-        Dim objAddSite As New frmAddServer
         Dim ChildtreeNode As TreeNode
         Dim webSiteName As String = String.Empty
         Dim selectedparentVirtualorapplicationName As String = String.Empty
