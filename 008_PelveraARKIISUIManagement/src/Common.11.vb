@@ -166,7 +166,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
             ' Runs on normal completion, on exception and on every cancel Exit Sub.
             webconfig = Nothing
             MbTraceEnabledSection = Nothing
-            If iisMgr IsNot Nothing Then iisMgr.Dispose()
+            iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
         End Try
@@ -297,7 +297,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Finally
             webconfig = Nothing
             MbTraceEnabledSection = Nothing
-            If iisMgr IsNot Nothing Then iisMgr.Dispose()
+            iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
         End Try

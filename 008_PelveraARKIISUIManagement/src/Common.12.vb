@@ -180,7 +180,7 @@ Partial Public Class Common
             objdatabase.CloseConnection(objdb)
         Finally
             objConfig = Nothing
-            If objserverManager IsNot Nothing Then objserverManager.Dispose()
+            objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -349,7 +349,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             MIMESection = Nothing
-            If objserverManager IsNot Nothing Then objserverManager.Dispose()
+            objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -513,7 +513,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             ModuleSection = Nothing
-            If objserverManager IsNot Nothing Then objserverManager.Dispose()
+            objserverManager.Dispose()
             objserverManager = Nothing
             objdatabase = Nothing
         End Try

@@ -167,7 +167,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             configSection = Nothing
-            If objServerManager IsNot Nothing Then objServerManager.Dispose()
+            objServerManager.Dispose()
             objServerManager = Nothing
             objDataBase = Nothing
         End Try

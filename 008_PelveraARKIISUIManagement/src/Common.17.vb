@@ -228,7 +228,7 @@ Partial Public Class Common
             ' Finally runs on every exit, including the Exit Sub paths taken on cancel.
             sourcefileconfig = Nothing
             oConfigSection = Nothing
-            If iisManager IsNot Nothing Then iisManager.Dispose()
+            iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try
@@ -414,7 +414,7 @@ Partial Public Class Common
 
             sourcefileconfig = Nothing
             oConfigSection = Nothing
-            If iisManager IsNot Nothing Then iisManager.Dispose()
+            iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try
@@ -602,7 +602,7 @@ Partial Public Class Common
 
             sourcefileconfig = Nothing
             oConfigSection = Nothing
-            If iisManager IsNot Nothing Then iisManager.Dispose()
+            iisManager.Dispose()
             iisManager = Nothing
             ArkiisDB = Nothing
         End Try

@@ -257,7 +257,7 @@ Partial Public Class Common
             ' Disposes the server manager and drops references.
             objConfiguration = Nothing
             sectionFH = Nothing
-            If manager IsNot Nothing Then manager.Dispose()
+            manager.Dispose()
             manager = Nothing
             DataBase = Nothing
         End Try
@@ -477,7 +477,7 @@ Partial Public Class Common
 
             objConfiguration = Nothing
             sectionFH = Nothing
-            If manager IsNot Nothing Then manager.Dispose()
+            manager.Dispose()
             manager = Nothing
             dataBase = Nothing
         End Try
@@ -698,7 +698,7 @@ Partial Public Class Common
 
             objConfiguration = Nothing
             sectionFH = Nothing
-            If manager IsNot Nothing Then manager.Dispose()
+            manager.Dispose()
             manager = Nothing
             DataBase = Nothing
         End Try

@@ -213,7 +213,7 @@ Partial Public Class Common
             ' clears references.
             srvConfig = Nothing
             clientConfigurationSection = Nothing
-            If serverManager IsNot Nothing Then serverManager.Dispose()
+            serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -375,7 +375,7 @@ Partial Public Class Common
         Finally
             srvConfig = Nothing
             clientConfigurationSection = Nothing
-            If serverManager IsNot Nothing Then serverManager.Dispose()
+            serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try
@@ -534,7 +534,7 @@ Partial Public Class Common
             objdatabase.CloseConnection(conStr)
         Finally
             srvConfig = Nothing
-            If serverManager IsNot Nothing Then serverManager.Dispose()
+            serverManager.Dispose()
             serverManager = Nothing
             objdatabase = Nothing
         End Try

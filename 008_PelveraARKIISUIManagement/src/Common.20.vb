@@ -211,7 +211,7 @@ Partial Public Class Common
         Finally
             webDirs = Nothing
             appSecObj = Nothing
-            If ServerManager IsNot Nothing Then ServerManager.Dispose()
+            ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try
@@ -355,7 +355,7 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirGeneralData", objException.Message)
             dbConObj.CloseConnection(dbObject)
         Finally
-            If ServerManager IsNot Nothing Then ServerManager.Dispose()
+            ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try
@@ -513,7 +513,7 @@ Partial Public Class Common
         Finally
             webDirs = Nothing
             appSecObj = Nothing
-            If ServerManager IsNot Nothing Then ServerManager.Dispose()
+            ServerManager.Dispose()
             ServerManager = Nothing
             dbConObj = Nothing
         End Try

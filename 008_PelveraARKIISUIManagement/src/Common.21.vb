@@ -199,7 +199,7 @@ Partial Public Class Common
             Call objDbCommon.CloseConnection(connection)
         Finally
             objConfig = Nothing
-            If objServerManager IsNot Nothing Then objServerManager.Dispose()
+            objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try
@@ -341,7 +341,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             section = Nothing
-            If objServerManager IsNot Nothing Then objServerManager.Dispose()
+            objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try
@@ -483,7 +483,7 @@ Partial Public Class Common
         Finally
             objConfig = Nothing
             section = Nothing
-            If objServerManager IsNot Nothing Then objServerManager.Dispose()
+            objServerManager.Dispose()
             objServerManager = Nothing
             objDbCommon = Nothing
         End Try

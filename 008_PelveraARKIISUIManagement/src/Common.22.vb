@@ -198,7 +198,7 @@ Partial Public Class Common
             ' above.
             config = Nothing
             documentsSection = Nothing
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try
@@ -359,7 +359,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             documentsSection = Nothing
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try
@@ -472,7 +472,7 @@ Partial Public Class Common
             ObjDb.CloseConnection(oConnection)
             Exit Sub
         Finally
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             ObjDb = Nothing
         End Try

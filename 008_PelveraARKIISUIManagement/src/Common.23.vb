@@ -222,7 +222,7 @@ Partial Public Class Common
 
             HttpErrorsSection = Nothing
 
-            If ServerManagerObject IsNot Nothing Then ServerManagerObject.Dispose()
+            ServerManagerObject.Dispose()
             ServerManagerObject = Nothing
             databaseObject = Nothing
         End Try
@@ -410,7 +410,7 @@ Partial Public Class Common
 
             failedRequestConfigurationSection = Nothing
 
-            If ServerManagerObject IsNot Nothing Then ServerManagerObject.Dispose()
+            ServerManagerObject.Dispose()
             ServerManagerObject = Nothing
             databaseObject = Nothing
         End Try

@@ -227,7 +227,7 @@ Partial Public Class Common
         Finally
             ' The server manager is disposed; the others only drop references.
             oConfig = Nothing
-            If oServerManager IsNot Nothing Then oServerManager.Dispose()
+            oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try
@@ -426,7 +426,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             oconfigSec = Nothing
-            If oServerManager IsNot Nothing Then oServerManager.Dispose()
+            oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try
@@ -617,7 +617,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             oconfigSec = Nothing
-            If oServerManager IsNot Nothing Then oServerManager.Dispose()
+            oServerManager.Dispose()
             oServerManager = Nothing
             oDBHelper = Nothing
         End Try

@@ -184,7 +184,7 @@ Partial Public Class Common
         Finally
             oConfig = Nothing
             cache = Nothing
-            If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
+            iisServerManager.Dispose()
             iisServerManager = Nothing
             objDatabase = Nothing
         End Try

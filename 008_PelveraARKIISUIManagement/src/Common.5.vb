@@ -183,7 +183,7 @@ Partial Public Class Common
             ' connection is not closed in this block.
             config = Nothing
             compilationSection = Nothing
-            If serverMgr IsNot Nothing Then serverMgr.Dispose()
+            serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try
@@ -332,7 +332,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             globalizationSection = Nothing
-            If serverMgr IsNot Nothing Then serverMgr.Dispose()
+            serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try
@@ -481,7 +481,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             profileSection = Nothing
-            If serverMgr IsNot Nothing Then serverMgr.Dispose()
+            serverMgr.Dispose()
             serverMgr = Nothing
             dbControl = Nothing
         End Try

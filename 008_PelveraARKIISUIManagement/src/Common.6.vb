@@ -185,7 +185,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultTrustElement = Nothing
-			If serverManager IsNot Nothing Then serverManager.Dispose()
+			serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try
@@ -337,7 +337,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultApplicationSettingsElement = Nothing
-			If serverManager IsNot Nothing Then serverManager.Dispose()
+			serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try
@@ -484,7 +484,7 @@ Partial Public Class Common
 		Finally
 			appConfiguration = Nothing
 			defaultConnectionStringsElement = Nothing
-			If serverManager IsNot Nothing Then serverManager.Dispose()
+			serverManager.Dispose()
 			serverManager = Nothing
 			tempDBObj = Nothing
 		End Try

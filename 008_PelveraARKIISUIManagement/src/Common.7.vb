@@ -203,7 +203,7 @@ Partial Public Class Common
             ' paths above, not here.
             Config = Nothing
             objWebConfigSection = Nothing
-            If iis IsNot Nothing Then iis.Dispose()
+            iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try
@@ -353,7 +353,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             objWebConfigSection = Nothing
-            If iis IsNot Nothing Then iis.Dispose()
+            iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try
@@ -488,7 +488,7 @@ Partial Public Class Common
             objDatabase.CloseConnection(conn)
         Finally
             Config = Nothing
-            If iis IsNot Nothing Then iis.Dispose()
+            iis.Dispose()
             iis = Nothing
             objDatabase = Nothing
         End Try

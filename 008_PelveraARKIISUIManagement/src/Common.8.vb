@@ -166,7 +166,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             section = Nothing
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try
@@ -280,7 +280,7 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirdirGeneralData", ex.Message)
             db.CloseConnection(connection)
         Finally
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try
@@ -410,7 +410,7 @@ Partial Public Class Common
         Finally
             config = Nothing
             section = Nothing
-            If sm IsNot Nothing Then sm.Dispose()
+            sm.Dispose()
             sm = Nothing
             db = Nothing
         End Try

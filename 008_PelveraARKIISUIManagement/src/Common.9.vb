@@ -159,7 +159,7 @@ Partial Public Class Common
             objDBCommon.CloseConnection(oDBConnection)
         Finally
             Config = Nothing
-            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
+            oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
@@ -299,7 +299,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             oConfigSection = Nothing
-            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
+            oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
@@ -435,7 +435,7 @@ Partial Public Class Common
         Finally
             Config = Nothing
             oConfigSection = Nothing
-            If oServerMgr IsNot Nothing Then oServerMgr.Dispose()
+            oServerMgr.Dispose()
             oServerMgr = Nothing
             objDBCommon = Nothing
         End Try
