@@ -257,8 +257,7 @@ Partial Public Class Common
                             For Each app In site.Applications
                                 ' As in the session-state and ASP passes, the divisor here is
                                 ' Count - 1. With five applications of which one is root, i
-                                ' ends at 4 and the last report is 4 / 4 * 100 = 100. The
-                                ' session-state pass also ends at 4 / 4 * 100 = 100.
+                                ' ends at 4 and the last report is 4 / 4 * 100 = 100.
                                 j = site.Applications.Count - 1
                                 virDirPath = app.Path
                                 If virDirPath <> "/" Then
