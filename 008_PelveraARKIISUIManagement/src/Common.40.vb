@@ -269,14 +269,11 @@ Partial Public Class Common
                         End If
 
 
-                        Dim folderServerName As String = serverName
-                        If folderServerName.Contains("\") Then folderServerName = Replace(folderServerName, "\", "")
-
                         If isVirDirReports Then
                             webSiteorVirDir = webSiteorVirDir.Replace("\", "-")
                             webSiteorVirDir = webSiteorVirDir.Replace("/", "-")
                         End If
-                        _serverNameFolder = folderServerName + "-" + webSiteorVirDir
+                        _serverNameFolder = Replace(serverName, "\", "") + "-" + webSiteorVirDir
                     If _isWholeIISServerComparison Then
                         If isVirDirReports Then
                             folderName = _timeStampFoler & "\" & "Baseline Virtual Directory"
