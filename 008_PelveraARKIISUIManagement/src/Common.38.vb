@@ -151,7 +151,7 @@ Partial Public Class Common
             ' "Database" with this method's name and stops the remaining rows.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, exp.Message)
         Finally
-            objDataConn.Dispose()
+            dataBase.CloseConnection(objDataConn)
         End Try
 
     End Sub

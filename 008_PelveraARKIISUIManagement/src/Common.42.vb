@@ -195,7 +195,7 @@ Partial Public Class Common : Implements ISchedule, Pelvera.ARKIIS.Common.ICusto
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodInfo.GetCurrentMethod.name, ex.Message)
         Finally
             DsSelectedSites = Nothing
-            con.Close()
+            objDB.CloseConnection(con)
             con = Nothing
             objDataBaseAdapter = Nothing
             objDB = Nothing
@@ -361,7 +361,7 @@ Partial Public Class Common : Implements ISchedule, Pelvera.ARKIIS.Common.ICusto
             Return (returnServerName)
         Finally
             If objdataReader IsNot Nothing Then objdataReader.Close()
-            con.Close()
+            objDB.CloseConnection(con)
             con = Nothing
             objDB = Nothing
         End Try

@@ -227,12 +227,8 @@ Partial Public Class Common
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
             Return String.Empty
         Finally
-            If objOleDbAdapterLogFile IsNot Nothing Then
-                objOleDbAdapterLogFile.Dispose()
-            End If
-            If objOleDbConnectionLogFile IsNot Nothing Then
-                objOleDbConnectionLogFile.Dispose()
-            End If
+            If objOleDbAdapterLogFile IsNot Nothing Then objOleDbAdapterLogFile.Dispose()
+            If objOleDbConnectionLogFile IsNot Nothing Then objDataBase.CloseConnection(objOleDbConnectionLogFile)
             objDataBase = Nothing
         End Try
     End Function
