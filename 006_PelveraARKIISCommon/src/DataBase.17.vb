@@ -495,7 +495,7 @@ Partial Public Class DataBase
             If dbCommand IsNot Nothing Then
                 dbCommand.Dispose()
             End If
-            Call CloseConnection(connBase)
+            If connBase IsNot Nothing Then Call CloseConnection(connBase)
             Return String.Empty
         Finally
             objDataBase = Nothing
