@@ -1,4 +1,0 @@
-Partial Class AnalyzerWindowfrm
-    Inherits System.Windows.Forms.Form
-
-End Class
