@@ -107,12 +107,7 @@ Partial Public Class ARKAnalyzer
                 dc += 1
             Next
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-
-            Dim logCode As String = "ARKAT-" & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, ex.Message)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog("ARKAT-" & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, ex.Message)
         End Try
         Return objTable
     End Function
@@ -172,10 +167,7 @@ Partial Public Class ARKAnalyzer
             Next
             ChildWindow.tvwreports.SelectedNode = ChildWindow.tvwreports.Nodes(0).FirstNode
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
     End Sub
 
@@ -276,12 +268,7 @@ Partial Public Class ARKAnalyzer
                 End If
             End If
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
     End Sub
 
@@ -309,12 +296,7 @@ Partial Public Class ARKAnalyzer
             objAnalyzerWindow.ToolStripSeparator1.Visible = isvisible
             objAnalyzerWindow.ToolStripSeparator2.Visible = isvisible
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
     End Sub
 
@@ -336,12 +318,7 @@ Partial Public Class ARKAnalyzer
                 objAnalyzerWindow.tabFilters.TabPages.RemoveByKey("TabPage5")
             End If
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
     End Sub
 
@@ -396,10 +373,7 @@ Partial Public Class ARKAnalyzer
                 activeWindow.Nodatalabel.Visible = False
             End If
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         Finally
             resultInfo = Nothing
             activeWindow = Nothing
@@ -420,10 +394,7 @@ Partial Public Class ARKAnalyzer
             activewindow.ExportContextMenu.Enabled = False
             Disablecontrols = True
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
 
     End Function
@@ -450,10 +421,7 @@ Partial Public Class ARKAnalyzer
                 Next
             Next
         Catch ex As Exception
-            Dim activeErrorLogWriter As IErrorLogWriter = ErrorLog.ActiveErrorLogWriter
-            Dim logCode As String = System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName
-            Dim logDescription As String = System.Reflection.MethodBase.GetCurrentMethod().Name
-            activeErrorLogWriter.WriteToLog(logCode, logDescription, Err.Number, ex.Message)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, ex.Message)
         Finally
             primaryKey = Nothing
             objanalyzerWindow = Nothing

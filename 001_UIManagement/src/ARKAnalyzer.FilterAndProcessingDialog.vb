@@ -77,9 +77,8 @@ Partial Public Class ARKAnalyzer
                 objAnalyzer.HighlightModifiedValues()
             End If
         Catch ex As Exception
-            Dim errLog As Pelvera.Office.Application.Logging.IErrorLogWriter = Pelvera.Office.Application.Logging.ErrorLog.ActiveErrorLogWriter
             ' Errors are logged and not rethrown, so the click handler always returns normally.
-            errLog.WriteToLog(System.Reflection.MethodInfo.GetCurrentMethod.ReflectedType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Number, Err.Description)
+            ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodInfo.GetCurrentMethod.ReflectedType.FullName, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Number, Err.Description)
         Finally
             dtbeforeFilter.Dispose()
             objfilterclass.Dispose()
