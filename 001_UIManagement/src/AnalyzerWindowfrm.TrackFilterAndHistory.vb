@@ -397,8 +397,7 @@ Partial Public Class AnalyzerWindowfrm
         ' Every process starts with cancelling disabled and a marquee bar.
         processStatusUpdater.CanCancel = False
         processStatusUpdater.MarqueeStyle = True
-        Dim objProcess As String = e.ProcessName
-        Select Case objProcess
+        Select Case e.ProcessName
             ' An empty process name stands for the Select Report command.
             Case ""  ''For Select Report Command
                 SelectionProcessStart(Me)
