@@ -194,7 +194,7 @@ Public Class HistoryWindow
                     referenceReportFolderPath = dgHistory(dgHistory.Columns("Reference_Folder").Index, e.RowIndex).ToolTipText
                     comparedReportFolderPath = dgHistory(dgHistory.Columns("Compared_Folder").Index, e.RowIndex).ToolTipText
                     outputFile = dgHistory(dgHistory.Columns("Compared_Results").Index, e.RowIndex).Value
-                    Dim tmdimage As String = dgHistory(dgHistory.Columns("Compared_Results_Generated_On").Index, e.RowIndex).Value
+                    Dim outputCreatedDateInString As String = dgHistory(dgHistory.Columns("Compared_Results_Generated_On").Index, e.RowIndex).Value
 
                     If File.Exists(outputFile) Then
                         If UpdateDataInGridView(referenceReportFolderPath, comparedReportFolderPath, outputFile) Then
@@ -202,7 +202,7 @@ Public Class HistoryWindow
                             ' text, so a result file changed since the comparison opens nothing
                             ' and shows no message. Both sides go through CStr, so the match
                             ' depends on the same culture formatting.
-                            If tmdimage = CStr(GetFileLastModifiedTime(outputFile)) Then
+                            If outputCreatedDateInString = CStr(GetFileLastModifiedTime(outputFile)) Then
                                 anlyser.IsHistroyWindowEnabled = True
                                 anlyser.OutputFile = outputFile
                                 anlyser.targetfile = comparedReportFolderPath
