@@ -1,4 +1,0 @@
-Partial Class WebSites
-    Inherits System.Windows.Forms.Form
-
-End Class
