@@ -367,11 +367,11 @@ Partial Public Class WebSites
         Dim _objConnectServer As New ConnectServer
         Try
             _objCreateFrmFavorites.ShowDialog()
-            _isSavedGroup = CType(_objCreateFrmFavorites, IFavoriteGroupsInfo).isSavedGroup
+            _isSavedGroup = _objCreateFrmFavorites.isSavedGroup
             If _isSavedGroup = True Then
                 Me.Invoke(New EnumerateFavoritesGroup(AddressOf EnumerateFavorites))
                 If _objCreateFrmFavorites.DialogResult = System.Windows.Forms.DialogResult.OK Then
-                    _groupName = CType(_objCreateFrmFavorites, IFavoriteGroupsInfo).groupName
+                    _groupName = _objCreateFrmFavorites.groupName
                     _isWebSiteTreeLevel = False
                     _isFavoriteTreelevel = True
                 End If

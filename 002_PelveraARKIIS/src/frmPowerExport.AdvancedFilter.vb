@@ -291,7 +291,7 @@ Partial Public Class frmPowerExport
                 dataAdaptor.Fill(ds)
                 ' Cleared first, so a report with no settings row leaves AllFields as Nothing and
                 ' does not keep the previous report's fields.
-                Me.AllFields = CType(Nothing, String())
+                Me.AllFields = Nothing
                 For Each RegKeyrowvalue In ds.Tables(0).Rows
                     For Each fieldValue In ds.Tables(0).Columns
                         AllFieldsStr = RegKeyrowvalue(0).ToString

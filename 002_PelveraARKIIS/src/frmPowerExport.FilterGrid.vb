@@ -281,7 +281,7 @@ Partial Public Class frmPowerExport
             If Filterdatagrid.Columns(e.ColumnIndex).HeaderText = mVariables.FILTER Then
                 ' AllFields is cleared on every Filter click, so the dialog never receives fields
                 ' left over from a previous row unless they are set again after this point.
-                AllFields = CType(Nothing, String())
+                AllFields = Nothing
                 Dim rowIndex As Integer = e.RowIndex
                 reportType = CType(Filterdatagrid.Rows(rowIndex).Cells("Report Type").Value, String)
                 ' CustReportType keeps the report type exactly as it is stored in the table,

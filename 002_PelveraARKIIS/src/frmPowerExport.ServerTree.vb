@@ -25,7 +25,7 @@ Partial Public Class frmPowerExport
             Dim strApplicationStartupPath As String = Trim(Product.GetApplicationStartupPath)
             ' The trailing "\" is trimmed so joining the file name never doubles the separator.
             ' For example, "C:\Tool\" becomes "C:\Tool\WebSiteVirDirData.mdb".
-            strApplicationStartupPath = strApplicationStartupPath.TrimEnd(CType("\", Char))
+            strApplicationStartupPath = strApplicationStartupPath.TrimEnd("\"c)
             Dim webSiteVirDirMDBPath As String = strApplicationStartupPath + "\" + "WebSiteVirDirData.mdb"
 
             ' The expanded node is selected first because the code below and the failure handlers
@@ -137,7 +137,7 @@ Partial Public Class frmPowerExport
                             currentName = Trim(CType(dr.Item(2), String))
                             splitPath = ""
                             arrSplit = Split(currentDirectoryPath, "\")
-                            If CBool(currentDirectoryPath.StartsWith("\")) Then
+                            If currentDirectoryPath.StartsWith("\") Then
                                 If Information.IsArray(arrSplit) Then
                                     totalLength = arrSplit.Length
                                     If totalLength > 1 Then

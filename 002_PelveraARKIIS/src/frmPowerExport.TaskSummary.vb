@@ -310,7 +310,7 @@ Partial Public Class frmPowerExport
                     ' The prefix is added only when both the argument and MainForm.IsCustomReports
                     ' are True. For example, " Sites " becomes "Custom Reports-Sites".
                     If isCustomReports = True AndAlso MainForm.IsCustomReports Then
-                        reportName = "Custom Reports".ToString + "-" + reportName.Trim
+                        reportName = "Custom Reports" + "-" + reportName.Trim
                     End If
                     Call Me.InsertSummaryValues(strServerName, ReportType, reportName, filter, filterName)
 

@@ -450,7 +450,7 @@ Partial Public Class frmPowerExport
                 ' empty element, which is why the trimmed string is tested rather than the array
                 ' length.
                 servers = Split(serverlist, ",")
-                If CStr(serverlist.Trim) <> String.Empty Then
+                If serverlist.Trim <> String.Empty Then
                     tvwWebSiteCollection.ImageList = imgWebSiteReports
                     tvwWebSiteCollection.ShowRootLines = True
                     tvwWebSiteCollection.HideSelection = False
