@@ -428,7 +428,6 @@ ExitOnError:
                     ' the trimmed and untrimmed string, because nothing leading is removed.
                     strDays = strDays.Trim.Substring(0, strDays.LastIndexOf(","))
                 End If
-                strDays = strDays
                 selectedDays = strDays
 
             End If
