@@ -469,7 +469,7 @@ ExitOnError:
         tempselectedMonths = "Jan, Feb, Mar, Apr, May, Jun, Jul, Aug, Sep, Oct, Nov, Dec"
         AllMonths = New String() {"January", "February", "March", "April", "May", "June", "July", "August", "September", "October", "November", "December"}
         ' Lists the seven months that have 31 days.
-        EvenMonths = New String() {"JANUARY", "MARCH", "MAY", "JULY", "AUGUST", "OCTOBER", "DECEMBER"}
+        ThirtyOneDayMonths = New String() {"JANUARY", "MARCH", "MAY", "JULY", "AUGUST", "OCTOBER", "DECEMBER"}
         AdvancedScheduleDetails = New AdvancedScheduleInfo()
         IsEditMode = False
         blnActivated = False

@@ -525,7 +525,7 @@ Partial Public Class frmPowerExport
                 Dim i As String
                 For Each i In selectedMonthList
                     Dim j As String
-                    For Each j In EvenMonths
+                    For Each j In ThirtyOneDayMonths
                         If Trim(i) = Trim(j) Then
                             IsvalidMonth = True
                             Exit For
@@ -533,8 +533,8 @@ Partial Public Class frmPowerExport
                     Next
                 Next
                 ' A day up to 31 is allowed when at least one selected month appears in
-                ' EvenMonths. Otherwise the limit is 30. For example, day 31 fails unless such a
-                ' month is selected.
+                ' ThirtyOneDayMonths. Otherwise the limit is 30. For example, day 31 fails unless
+                ' such a month is selected.
                 If IsvalidMonth = True Then
                     If Val(numMonths.Text) > 31 Then
                         CheckForValidSelectedMonths = False

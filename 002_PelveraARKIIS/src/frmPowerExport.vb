@@ -99,7 +99,7 @@ Partial Public Class frmPowerExport
     ''' assigned throws NullReferenceException.
     ''' </summary>
     Private AllMonths As String()
-    Private EvenMonths As String()
+    Private ThirtyOneDayMonths As String()
     Private selectMonthsForm As frmSelectmonths
     Public AdvancedScheduleDetails As AdvancedScheduleInfo
     Public ChooosedMonths As String
