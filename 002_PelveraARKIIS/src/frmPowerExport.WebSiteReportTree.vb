@@ -19,7 +19,7 @@ Partial Public Class frmPowerExport
     Private Sub ShowWebSitePowerExportTreeview()
 
         Dim LoopChoice, ColumnData, BottomTab, ColumnNames As Object
-        Dim VariableReportCategory As String, Field As String, TableName As String
+        Dim VariableReportCategory As String, databasePath As String, databaseName As String
         Dim connection As OleDbConnection = Nothing
         Dim CmdAddOnSettings As OleDbCommand
         Dim Adp As OleDbDataAdapter
@@ -31,11 +31,11 @@ Partial Public Class frmPowerExport
 
         Try
             Cursor.Current = Cursors.WaitCursor
-            TableName = "IISGlobalDatabase.mdb"
+            databaseName = "IISGlobalDatabase.mdb"
             ' Trimming first leaves exactly one separator. For example, "C:\App\" becomes
             ' "C:\App\IISGlobalDatabase.mdb".
-            Field = Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & TableName
-            dbconnect.OpenConnection(connection, Field)
+            databasePath = Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & databaseName
+            dbconnect.OpenConnection(connection, databasePath)
             tvwReports.Nodes.Clear()
             tvwReports.ImageList = imgWebSiteReports
 
