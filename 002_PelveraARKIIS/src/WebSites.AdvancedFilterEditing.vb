@@ -173,20 +173,20 @@ Partial Public Class WebSites
         Dim newTest As Object
         Dim ISAdvancedFilterApplied As Boolean
         Dim IsQuickFilterApplied As Boolean
+        Dim advancedFilterName As String
         Dim OneFieldName As String
-        Dim OneTableName As String
         Dim OneOpertor As String
         Dim OneValue As String
-        Dim strAdvancedFilterName As String
-        Dim IsAdvancedFilterDeleted As Boolean
+        Dim quickFilterCondition As String
+        Dim hasSavedFilters As Boolean
         Dim objDataBase As Pelvera.ARKIIS.Common.DataBase
         Try
             objDataBase = New Pelvera.ARKIIS.Common.DataBase
             IsQuickFilterApplied = False
             ISAdvancedFilterApplied = False
-            strAdvancedFilterName = String.Empty
+            quickFilterCondition = String.Empty
+            advancedFilterName = String.Empty
             OneFieldName = String.Empty
-            OneTableName = String.Empty
             OneOpertor = String.Empty
             OneValue = String.Empty
             newTest = MainForm.ActiveMdiChild
@@ -216,8 +216,8 @@ Partial Public Class WebSites
             End If
 
             ' Edit and Delete are enabled only when this call returns True.
-            IsAdvancedFilterDeleted = objDataBase.GetAdvancedFilterName(newTest, cboAdvancedFilters)
-            If IsAdvancedFilterDeleted = False Then
+            hasSavedFilters = objDataBase.GetAdvancedFilterName(newTest, cboAdvancedFilters)
+            If hasSavedFilters = False Then
                 cmdEditFilter.Enabled = False
                 cmdDeleteFilter.Enabled = False
             Else
@@ -244,26 +244,26 @@ Partial Public Class WebSites
                 ' A quick filter takes precedence over an advanced one. Its stored condition
                 ' string is split into field, operator and value to refill the quick filter
                 ' controls.
-                Call objDataBase.IsQuickFilterApplied(newTest.ReportID, "0", IsQuickFilterApplied, strAdvancedFilterName)
+                Call objDataBase.IsQuickFilterApplied(newTest.ReportID, "0", IsQuickFilterApplied, quickFilterCondition)
                 If IsQuickFilterApplied = True Then 'Case 1 - A Quick Filter has been applied
-                    If objDataBase.SeperatedFilterCondtions(strAdvancedFilterName, OneTableName, OneOpertor, OneValue) = True Then
-                        cmbSelectedField.Text = Trim(OneTableName)
+                    If objDataBase.SeperatedFilterCondtions(quickFilterCondition, OneFieldName, OneOpertor, OneValue) = True Then
+                        cmbSelectedField.Text = Trim(OneFieldName)
                         cmbSelectedOperators.Text = Trim(OneOpertor)
                         txtEnteredValue.Text = OneValue
                         cboAdvancedFilters.Text = "---No Filter---"
-                        mnuFilterStatus.Text = "Filter: " & OneTableName & " " & OneOpertor & " '" & OneValue & "'" & " (Quick Filter)"
+                        mnuFilterStatus.Text = "Filter: " & OneFieldName & " " & OneOpertor & " '" & OneValue & "'" & " (Quick Filter)"
                     End If
                 Else
                     ' The quick filter controls are reset to their placeholders so they do not
                     ' suggest a quick filter is active.
-                    Call objDataBase.IsAdvancedFilterApplied(newTest.ReportID, "0", ISAdvancedFilterApplied, OneFieldName)
+                    Call objDataBase.IsAdvancedFilterApplied(newTest.ReportID, "0", ISAdvancedFilterApplied, advancedFilterName)
                     If ISAdvancedFilterApplied = True Then
-                        cboAdvancedFilters.Text = OneFieldName
+                        cboAdvancedFilters.Text = advancedFilterName
                         If cboAdvancedFilters.Text = "---No Filter---" Then
-                            cboAdvancedFilters.Text = OneFieldName
+                            cboAdvancedFilters.Text = advancedFilterName
                         End If
                     End If
-                    mnuFilterStatus.Text = "Filter: " & OneFieldName & " (Advanced Filter)"
+                    mnuFilterStatus.Text = "Filter: " & advancedFilterName & " (Advanced Filter)"
                     cmbSelectedField.Text = "---Select Field---"
                     cmbSelectedOperators.Text = "---Select Operator---"
                     txtEnteredValue.Text = String.Empty
