@@ -256,7 +256,7 @@ Partial Public Class WebSites
     ''' Getting the Filter conditions for AdvancedFilter
     ''' </summary>
     Private Function DisplayAdvancedFilterCondition(ByVal reportID As String, ByVal reportType As String, ByVal advancedFilterName As String, ByVal currentQuery As String) As String
-        Dim ConStr As OleDbConnection = Nothing
+        Dim connection As OleDbConnection = Nothing
         Dim DsFilter As DataSet = Nothing
         Dim Str As String = String.Empty
         Dim Query As String
@@ -312,8 +312,8 @@ Partial Public Class WebSites
                     dbPath = Product.GetApplicationStartupPath.TrimEnd("\") & "\SavedFilters.src"
                     Query = "Select [Condition] from tblSavedFilterConditions where [Filter Name]= " & objDb.Quotes(advancedFilterName) & " AND [Report ID]= " & objDb.Quotes(reportID) & _
                             " AND [Report Type] = " & reportType & " ORDER BY [Sno]"
-                    If objDb.OpenConnection(ConStr, dbPath) Then
-                        DaFilter = New OleDbDataAdapter(Query, ConStr)
+                    If objDb.OpenConnection(connection, dbPath) Then
+                        DaFilter = New OleDbDataAdapter(Query, connection)
                         DsFilter = New DataSet
                         DaFilter.Fill(DsFilter, "AdvancedFilter")
                         For Each Row In DsFilter.Tables(0).Rows
@@ -357,7 +357,7 @@ Partial Public Class WebSites
             Return String.Empty
         Finally
             If DaFilter IsNot Nothing Then DaFilter.Dispose()
-            If ConStr IsNot Nothing Then objDb.CloseConnection(ConStr)
+            If connection IsNot Nothing Then objDb.CloseConnection(connection)
             objDb = Nothing
         End Try
     End Function
