@@ -142,16 +142,16 @@ Public Class frmSchedule
             If File.Exists(installState) Then
                 Dim input As Stream = Nothing
                 Dim bFound As Boolean = False
-                Dim objStaticMethodUsageWarning1 As System.Runtime.Serialization.Formatters.Soap.SoapFormatter = Nothing
-                Dim objStaticMethodUsageWarning As Hashtable = Nothing
+                Dim soapFormatter As System.Runtime.Serialization.Formatters.Soap.SoapFormatter = Nothing
+                Dim installStateTable As Hashtable = Nothing
                 Try
                     ' FileShare.Read lets other readers open this file while it is being read. A
                     ' failure to open here falls back to the default folder.
                     input = New FileStream(installState, FileMode.Open, FileAccess.Read, FileShare.Read)
-                    objStaticMethodUsageWarning1 = New System.Runtime.Serialization.Formatters.Soap.SoapFormatter
-                    objStaticMethodUsageWarning = DirectCast(objStaticMethodUsageWarning1.Deserialize(input), Hashtable)
-                    If Not (objStaticMethodUsageWarning Is Nothing) And objStaticMethodUsageWarning.ContainsKey("_reserved_nestedSavedStates") Then
-                        Dim nestedSavedStates As IDictionary() = DirectCast(objStaticMethodUsageWarning("_reserved_nestedSavedStates"), IDictionary())
+                    soapFormatter = New System.Runtime.Serialization.Formatters.Soap.SoapFormatter
+                    installStateTable = DirectCast(soapFormatter.Deserialize(input), Hashtable)
+                    If Not (installStateTable Is Nothing) And installStateTable.ContainsKey("_reserved_nestedSavedStates") Then
+                        Dim nestedSavedStates As IDictionary() = DirectCast(installStateTable("_reserved_nestedSavedStates"), IDictionary())
                         If Not (nestedSavedStates Is Nothing) Then
                             For Each savedState As IDictionary In nestedSavedStates
                                 If savedState.Contains(propertyName) Then
@@ -176,8 +176,8 @@ Public Class frmSchedule
                         input.Close()
                         input = Nothing
                     End If
-                    objStaticMethodUsageWarning1 = Nothing
-                    objStaticMethodUsageWarning = Nothing
+                    soapFormatter = Nothing
+                    installStateTable = Nothing
                 End Try
             Else
                 str = String.Format("The INSTALLSTATE file '{0}' is not found in the installation folder.", installState)
