@@ -310,7 +310,7 @@ Partial Public Class frmComparisonReports
                 If Not (txtBaseline.Text = String.Empty Or txtCompare.Text = String.Empty) Then
                     ' The names are trimmed before comparing, so " web01" and "web01" count as the
                     ' same server.
-                    If (CInt(compareInfo.Compare(Trim(txtBaseline.Text), Trim(txtCompare.Text))) = 0) Then
+                    If (compareInfo.Compare(Trim(txtBaseline.Text), Trim(txtCompare.Text)) = 0) Then
                         MessageBox.Show("Select a different server to compare.", "ARKIIS", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         ' Only the box just chosen is cleared, so the other server choice is kept.
                         txtBaseline.Text = String.Empty
@@ -404,7 +404,7 @@ Partial Public Class frmComparisonReports
                 If Not (txtBaseline.Text = String.Empty Or txtCompare.Text = String.Empty) Then
                     ' As with the baseline pick, a duplicate clears only the compare box, and the
                     ' baseline choice stays.
-                    If (CInt(compareInfo.Compare(Trim(txtBaseline.Text), Trim(txtCompare.Text))) = 0) Then
+                    If (compareInfo.Compare(Trim(txtBaseline.Text), Trim(txtCompare.Text)) = 0) Then
                         MessageBox.Show("Select a different server to compare.", "ARKIIS", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         txtCompare.Text = String.Empty
                         txtCompare.Focus()
