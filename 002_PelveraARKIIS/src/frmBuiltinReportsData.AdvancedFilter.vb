@@ -118,8 +118,7 @@ Partial Public Class frmBuiltinReportsData
                 advancedFilter.ReportTableName = TableNameforSelectedField
 
                 ' The filter receives the same array instance as AllFieldName, not a copy.
-                Dim tempStoredFieldNameForEdit As Object = AllFieldName
-                advancedFilter.FieldsList = tempStoredFieldNameForEdit
+                advancedFilter.FieldsList = AllFieldName
 
                 advancedFilter.Mode = SavedFilter.SavedFilterModeEnum.SavedFilterModeNew
                 advancedFilter.FilterType = SavedFilter.FilterTypeEnum.FilterTypeUserDefinedObjectReportFilter

@@ -21,8 +21,7 @@ Partial Public Class frmComparisonReports
             ' Every expand or collapse moves the mouse pointer 10 pixels right and 10 down from
             ' its current screen position. The Unknown test below comes after all the work, so the
             ' flag is set whatever the action.
-            Dim CurrentCursorPoint As Point = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
-            Cursor.Position = CurrentCursorPoint
+            Cursor.Position = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
             IsblnExpandActivatedforReports = True
             If (e.Action = TreeViewAction.Unknown) Then
                 Exit Sub
@@ -34,8 +33,7 @@ Partial Public Class frmComparisonReports
 
     Private Sub tvwReportSelection_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwReportSelection.AfterExpand
         Try
-            Dim CurrentCursorPoint As Point = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
-            Cursor.Position = CurrentCursorPoint
+            Cursor.Position = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
             IsblnExpandActivatedforReports = True
             If (e.Action = TreeViewAction.Unknown) Then
                 Exit Sub
@@ -99,8 +97,7 @@ Partial Public Class frmComparisonReports
 
     Private Sub tvwVirtualReports_AfterCollapse(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwVirtualReports.AfterCollapse
         Try
-            Dim CurrentCursorPoint As Point = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
-            Cursor.Position = CurrentCursorPoint
+            Cursor.Position = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
             If (e.Action = TreeViewAction.Unknown) Then
                 Exit Sub
             End If
@@ -114,8 +111,7 @@ Partial Public Class frmComparisonReports
 
     Private Sub tvwVirtualReports_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwVirtualReports.AfterExpand
         Try
-            Dim CurrentCursorPoint As Point = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
-            Cursor.Position = CurrentCursorPoint
+            Cursor.Position = New Point(Cursor.Position.X + 10, Cursor.Position.Y + 10)
             If (e.Action = TreeViewAction.Unknown) Then
                 Exit Sub
             End If

@@ -124,8 +124,7 @@ Public Class frmSchedule
     End Function
     Public Shared Function GetApplicationProgramFilePath() As String
 
-        Dim filePath As String = Application.StartupPath
-        Return filePath
+        Return Application.StartupPath
     End Function
     ''' <summary>
     ''' Reads the installer's SOAP-serialized InstallState Hashtable next to the executable and
