@@ -157,7 +157,7 @@ Partial Public Class frmBuiltinReportsData
                             UpdateFilter()
                             ' Report type "5" matches the type GetAdvancedFilterName queries when
                             ' the child is frmBuiltinReportsData.
-                            obj.InsertFilterCondition(actChild.ReportID, "5", False, True, String.Empty, cboAdvancedFilters.Text)
+                            obj.InsertFilterCondition(actChild.ReportID, BuiltinReportType, False, True, String.Empty, cboAdvancedFilters.Text)
                         End If
                     End If
                     ' The flag is set back to cancelled after a confirmed dialog, so the next
@@ -249,9 +249,9 @@ Partial Public Class frmBuiltinReportsData
             Dim reportType As String
             ' Filters for this form are saved with report type "5". All other child forms use "0".
             If actChild.Name = "frmBuiltinReportsData" Then
-                reportType = "5"
+                reportType = BuiltinReportType
             Else
-                reportType = "0"
+                reportType = StandardReportType
             End If
             ' The count runs first, and the name query runs only when at least one filter exists.
             filterEnumerationQuery = "Select count([Filter Name]) from tblSavedFilters where [Report ID] = " & obj.Quotes(actChild.ReportID) & " AND [Report Type] = " & reportType
