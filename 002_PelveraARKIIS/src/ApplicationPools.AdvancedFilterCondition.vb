@@ -121,7 +121,7 @@ Partial Public Class ApplicationPools
                                     whereCondition1 = " AND ( " & whereCondition1
                                 End If
                             End If
-                            If reportType = "5" Then
+                            If reportType = BuiltinReportType Then
                                 selectedWebTabName = db.GetSelectedTabName(reportID)
                                 whereCondition1 = Trim(whereCondition1)
                                 Dim k As Integer

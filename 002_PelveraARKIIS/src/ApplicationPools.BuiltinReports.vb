@@ -200,7 +200,7 @@ Partial Public Class ApplicationPools
                 tempWhereClause = ""
                 ' The filtered query comes back through tempWhereClause. When this returns False,
                 ' the grid is not filled and ResultQuery keeps its earlier value.
-                If (GetFilterConditionforQuickFilterORAdvancedfilter(ReportIndex, "5", _currentQuery, tempWhereClause) = True) Then
+                If (GetFilterConditionforQuickFilterORAdvancedfilter(ReportIndex, BuiltinReportType, _currentQuery, tempWhereClause) = True) Then
                     objBuiltinReportsdata.ResultQuery = tempWhereClause
                     db.ReadRecord(tempWhereClause, objBuiltinReportsdata.BuiltinReportsDataGrid, _appPoolMDBName)
                 End If
@@ -251,7 +251,7 @@ Partial Public Class ApplicationPools
             ' Filter controls are restored only when a saved entry exists for this report. A quick
             ' filter takes precedence over an advanced one.
             If (db.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & db.Quotes(ReportIndex) & " AND [Report Type] = " & db.Quotes("5"), "IISGlobalDatabase.mdb") <> 0) Then
-                db.IsQuickFilterApplied(ReportIndex, "5", isQuickFilterApplied, quickFilterName)
+                db.IsQuickFilterApplied(ReportIndex, BuiltinReportType, isQuickFilterApplied, quickFilterName)
 
                 If (isQuickFilterApplied = True) Then
 
@@ -283,7 +283,7 @@ Partial Public Class ApplicationPools
                     End If
 
                 Else
-                    db.IsAdvancedFilterApplied(ReportIndex, "5", isAdvancedFilterApplied, advancedFilterString)
+                    db.IsAdvancedFilterApplied(ReportIndex, BuiltinReportType, isAdvancedFilterApplied, advancedFilterString)
 
                     If (isAdvancedFilterApplied = True) Then
                         objBuiltinReportsdata.cboAdvancedFilters.Text = advancedFilterString

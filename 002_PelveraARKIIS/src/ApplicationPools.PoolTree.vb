@@ -283,7 +283,7 @@ Partial Public Class ApplicationPools
         ' A quick filter takes precedence. The saved advanced filter is consulted only when no
         ' quick filter is found for this report.
         If DB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DB.Quotes(ActiveChild.ReportID) & " AND [Report Type] = " & DB.Quotes("0"), "IISGlobalDatabase.mdb") <> 0 Then
-            DB.IsQuickFilterApplied(ActiveChild.ReportID, "0", IsQuickFilterFound, NormalFilterText)
+            DB.IsQuickFilterApplied(ActiveChild.ReportID, StandardReportType, IsQuickFilterFound, NormalFilterText)
             If IsQuickFilterFound = True Then
                 If DB.SeperatedFilterCondtions(NormalFilterText, FilteredFieldName, FilteredCondition, FilteredValue) Then
                     cmbSelectedField.Text = Trim(FilteredFieldName)
@@ -295,7 +295,7 @@ Partial Public Class ApplicationPools
                     cboAdvancedFilters.Text = NoFilter
                 End If
             Else
-                DB.IsAdvancedFilterApplied(ActiveChild.ReportID, "0", IsAdvancedFilterFound, FilterSelectedStatus)
+                DB.IsAdvancedFilterApplied(ActiveChild.ReportID, StandardReportType, IsAdvancedFilterFound, FilterSelectedStatus)
                 If IsAdvancedFilterFound = True Then
                     cboAdvancedFilters.Text = FilterSelectedStatus
                     If cboAdvancedFilters.Text = NoFilter Then

@@ -104,7 +104,7 @@ Partial Public Class ApplicationPools
                 ' The filter is stored under report type "0", the same key that
                 ' ApplicationPools_Shown and UpdateFilter use. It is stored only when a condition
                 ' was built.
-                DBase.InsertFilterCondition(objTabPageMDIChildArr.ReportID, "0", True, False, ConvertedFilterCondition, String.Empty)
+                DBase.InsertFilterCondition(objTabPageMDIChildArr.ReportID, StandardReportType, True, False, ConvertedFilterCondition, String.Empty)
             End If
 
         Catch ex As Exception
@@ -218,7 +218,7 @@ Partial Public Class ApplicationPools
             ' precedence, and the advanced filter is checked only when no quick filter is applied.
             If Not (DBase.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " + DBase.Quotes(objTabPageMDIChildArr.ReportID) _
                    + " AND [Report Type] = " + DBase.Quotes("0"), "IISGlobalDatabase.mdb") = 0) Then
-                DBase.IsQuickFilterApplied(objTabPageMDIChildArr.ReportID, "0", IsQuickFilterApplied, QuickFilterCondition)
+                DBase.IsQuickFilterApplied(objTabPageMDIChildArr.ReportID, StandardReportType, IsQuickFilterApplied, QuickFilterCondition)
                 If (IsQuickFilterApplied) Then
                     If (DBase.SeperatedFilterCondtions(QuickFilterCondition, field, [Operator], FilterValue)) Then
                         cmbSelectedField.Text = Trim(field)
@@ -229,7 +229,7 @@ Partial Public Class ApplicationPools
                         Me.cboAdvancedFilters.Text = NoFilter
                     End If
                 Else
-                    DBase.IsAdvancedFilterApplied(objTabPageMDIChildArr.ReportID, "0", IsAdvancedFilterApplied, AdvancedFilterName)
+                    DBase.IsAdvancedFilterApplied(objTabPageMDIChildArr.ReportID, StandardReportType, IsAdvancedFilterApplied, AdvancedFilterName)
                     If (IsAdvancedFilterApplied) Then
                         Me.cboAdvancedFilters.Text = AdvancedFilterName
                         If Me.cboAdvancedFilters.Text = NoFilter Then
@@ -425,7 +425,7 @@ Partial Public Class ApplicationPools
                     ' Only report type "5" gets its first bracketed column renamed through
                     ' ChangeFilterFieldName for the selected tab, and only this branch adds a
                     ' trailing space.
-                    If (reportType = "5") Then
+                    If (reportType = BuiltinReportType) Then
                         Dim tabName As String
                         tabName = ObjCommon.GetSelectedTabName(reportID)
                         Operators = Trim(Operators)

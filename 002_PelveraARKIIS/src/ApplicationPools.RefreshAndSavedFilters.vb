@@ -187,7 +187,7 @@ Partial Public Class ApplicationPools
             End If
             db.ReadRecord(query, AppPoolDataGrid, CurrentDBName, False, False)
             UpdateFilter()
-            db.InsertFilterCondition(ReportID, "0", False, True, String.Empty, cboAdvancedFilters.Text)
+            db.InsertFilterCondition(ReportID, StandardReportType, False, True, String.Empty, cboAdvancedFilters.Text)
             ResultQuery = query
             isAppliedFilter = True
             cmbSelectedField.Text = SELECT_ITEM
