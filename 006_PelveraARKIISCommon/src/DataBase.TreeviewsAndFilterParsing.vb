@@ -165,7 +165,7 @@ End Function
 
             '----------------< To Get the Servers from the database >--------------------'
 
-            If CType(Me, DataBase).OpenConnection(result, _applicationPath & "\" & mdbName) Then
+            If OpenConnection(result, _applicationPath & "\" & mdbName) Then
 
                 myReportCommand = New OleDbCommand(query, result)
                 drReader = myReportCommand.ExecuteReader()
@@ -190,7 +190,7 @@ End Function
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
             If drReader IsNot Nothing Then drReader.Close()
-            Call CType(Me, DataBase).CloseConnection(result)
+            Call CloseConnection(result)
             result = Nothing
             myReportCommand = Nothing
             drReader = Nothing
@@ -256,7 +256,7 @@ End Function
                 globalDatabase = Product.GetApplicationStartupPath().TrimEnd(New Char() {"\"c}) & "\IISGlobalDatabase.mdb"  'to get the Global database path.
             End If
 
-            If CType(Me, DataBase).OpenConnection(globalConn, globalDatabase) Then                      'Open the Connection.
+            If OpenConnection(globalConn, globalDatabase) Then                      'Open the Connection.
                 commandObject = New OleDbCommand(SqlQuery, globalConn)                                                    'To get the reader object.
                 daReportAdapter = New OleDbDataAdapter(commandObject)
                 daReportAdapter.Fill(objDs)
@@ -308,7 +308,7 @@ End Function
         Try
             globalDBPath = Product.GetApplicationStartupPath().TrimEnd(New Char() {"\"c}) & "\" & _globalDatabase
 
-            If CType(Me, DataBase).OpenConnection(globalConn, globalDBPath) Then
+            If OpenConnection(globalConn, globalDBPath) Then
                 favCmd = New OleDbCommand(query, globalConn)
                 drReader = favCmd.ExecuteReader()
 
@@ -362,7 +362,7 @@ End Function
         Try
 
             'Open the db connection.
-            If CType(Me, DataBase).OpenConnection(result, _applicationPath & "\" & mdbName) Then
+            If OpenConnection(result, _applicationPath & "\" & mdbName) Then
                 myReportCommand.Connection = result
 
                 myReportCommand.CommandText = query
@@ -405,7 +405,7 @@ End Function
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", MethodBase.GetCurrentMethod.Name, ex.Message)
         Finally
-            Call CType(Me, DataBase).CloseConnection(result)
+            Call CloseConnection(result)
             drReader = Nothing
             myReportCommand = Nothing
             result = Nothing
