@@ -49,7 +49,7 @@ Partial Public Class DataBase
                     objCombo.Items.Clear()
 
                     ' Add SELECT_ITEM to list
-                    objCombo.Items.Add(New Microsoft.VisualBasic.Compatibility.VB6.ListBoxItem(SELECT_ITEM, -1))
+                    objCombo.Items.Add(New Microsoft.VisualBasic.Compatibility.VB6.ListBoxItem(SELECT_ITEM, INVALID_DATA_TYPE))
 
                     ' Add all items in field collection to list
                     For iFieldNumber = 0 To mFieldsCollection.Count - 1
@@ -174,7 +174,7 @@ Error_handler:
         Try
             LoadFilterOperatorsToCombo = False
 
-            If iFieldType = -1 Then Exit Function
+            If iFieldType = INVALID_DATA_TYPE Then Exit Function
 
             objCombo.Items.Clear()
 
