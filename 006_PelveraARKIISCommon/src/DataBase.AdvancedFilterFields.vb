@@ -383,11 +383,11 @@ Error_handler:
             Dim strreportType As String
 
             If activeForm.Name = "frmBuiltinReportsData" Then
-                strreportType = CStr(5)
+                strreportType = BuiltinReportType
             ElseIf activeForm.Name = "frmCustomReportsData" Then
-                strreportType = CStr(3)
+                strreportType = CStr(ReportTypeEnum.ReportTypeCustomReport)
             Else
-                strreportType = CStr(0)
+                strreportType = StandardReportType
             End If
 
             strQuery = "Select count([Filter Name]) from tblSavedFilters where [Report ID] = " & Quotes(activeForm.ReportID) & _

@@ -432,7 +432,7 @@ Partial Public Class DataBase
                                                     strInputValue = " AND ( " & strInputValue
                                                 End If
                                             End If
-                                            If reportType = "5" Then 'Object-based builtin reports selected
+                                            If reportType = BuiltinReportType Then 'Object-based builtin reports selected
                                                 nodeName = objDataBase.GetSelectedTabName(reportID)
                                                 strInputValue = Trim(strInputValue)
                                                 ' This takes the first bracketed column. For "[Col]
