@@ -345,23 +345,23 @@ Error_handler:
     Public Function AddFieldNamewithSetBracesforObject(ByRef allField() As Object) As Boolean
         Try
 
-            Dim strBuilder As Integer = 0
+            Dim fieldIndex As Integer = 0
             Dim aFieldList() As String = Nothing
             Dim iFieldName As String = String.Empty
             Dim varCount As Integer = 0
             AddFieldNamewithSetBracesforObject = False
             If IsArray(allField) Then
-                strBuilder = 0
+                fieldIndex = 0
                 varCount = UBound(allField)
                 ReDim aFieldList(varCount)
                 For Each iFieldName In allField
                     If Not (iFieldName.Contains("[") And iFieldName.Contains("]")) Then
-                        aFieldList(strBuilder) = ("[" & iFieldName & "]")
+                        aFieldList(fieldIndex) = ("[" & iFieldName & "]")
                         AddFieldNamewithSetBracesforObject = True
                     Else
-                        aFieldList(strBuilder) = iFieldName
+                        aFieldList(fieldIndex) = iFieldName
                     End If
-                    strBuilder = strBuilder + 1
+                    fieldIndex = fieldIndex + 1
                 Next
             End If
 
