@@ -71,7 +71,7 @@ Partial Public Class DataBase
         System.Windows.Forms.Application.DoEvents()
         Dim oConn As OleDbConnection = Nothing
         Dim ResultAdapter As OleDbDataAdapter = Nothing
-        Dim PopulateSQL As String = String.Empty
+        Dim databasePath As String = String.Empty
         Dim ResultDs As DataSet = Nothing
         Dim strEnumval As String
         Dim itmNode As TreeNode
@@ -84,9 +84,9 @@ Partial Public Class DataBase
         Dim IsGroupUsed As Boolean = False
         ' The database path is the startup folder plus _globalDatabase. TrimEnd stops a doubled
         ' backslash when the startup path already ends in one.
-        PopulateSQL = Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & _globalDatabase
+        databasePath = Product.GetApplicationStartupPath().TrimEnd("\"c) & "\" & _globalDatabase
         Try
-            If OpenConnection(oConn, PopulateSQL) Then
+            If OpenConnection(oConn, databasePath) Then
                 ResultAdapter = New OleDbDataAdapter(query, oConn)
                 ResultDs = New DataSet
                 ResultAdapter.Fill(ResultDs, "ResultTable")
