@@ -453,13 +453,13 @@ Partial Public Class DataBase
                 Else
                     Dim drInsert As OleDbDataReader
                     drInsert = Nothing
-                    Dim customFieldsCollection As Object
-                    customFieldsCollection = Nothing
+                    Dim cnDataCollection As Object
+                    cnDataCollection = Nothing
                     Dim cmdinsert As OleDbCommand
                     cmdinsert = Nothing
                     Try
-                    If OpenConnection(customFieldsCollection, dataCollectionPath) = True Then
-                        cmdinsert = New OleDbCommand(dataQuery, customFieldsCollection)
+                    If OpenConnection(cnDataCollection, dataCollectionPath) = True Then
+                        cmdinsert = New OleDbCommand(dataQuery, cnDataCollection)
                         drInsert = cmdinsert.ExecuteReader()
                         If drInsert.HasRows Then
                             While drInsert.Read()
@@ -503,7 +503,7 @@ Partial Public Class DataBase
                         cmdinsert = Nothing
                     End If
                     Finally
-                        CloseConnection(customFieldsCollection)
+                        CloseConnection(cnDataCollection)
                     End Try
                 End If
             End If
