@@ -258,7 +258,7 @@ Partial Public Class DataBase
     Public Function GetFilterConditionforQuickFilterORAdvancedfilter(ByVal reportID As String, ByVal reportType As String, ByVal currentQuery As String, ByRef finalQuery As String, ByVal isGroupLevel As Boolean, Optional ByVal istempCustomReportTable As Boolean = False, Optional ByVal tempTableName As String = "") As Boolean
         ' A quick filter takes precedence, and the advanced filter is looked up only when no quick
         ' filter is applied. finalQuery is left untouched when neither applies.
-        Dim isQuickFiltRDapplied As Boolean = False
+        Dim quickFilterApplied As Boolean = False
         Dim advancedFilterName As String = String.Empty
         Dim quickFilterCondition As String = String.Empty
         Dim tableName As String = String.Empty
@@ -270,8 +270,8 @@ Partial Public Class DataBase
         Try
             ' The record count is used as a Boolean, so any nonzero count counts as True.
             If NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & Quotes(reportID) & " AND [Report Type] = " & Quotes(reportType), _globalDatabase) Then
-                Call Me.IsQuickFilterApplied(reportID, reportType, isQuickFiltRDapplied, quickFilterCondition) 'check whether quick filter is applied
-                If isQuickFiltRDapplied = True Then
+                Call Me.IsQuickFilterApplied(reportID, reportType, quickFilterApplied, quickFilterCondition) 'check whether quick filter is applied
+                If quickFilterApplied = True Then
                     strresultQuery = DisplayQuickFilterCondition(quickFilterCondition)
                     ' A group-level query has no WHERE yet. Otherwise currentQuery already has
                     ' one, so "select * from T where A=1" becomes "select * from T where A=1 AND
