@@ -309,14 +309,14 @@ Partial Public Class DataBase
         Dim strQuickFilterQuery As String = String.Empty
         Dim strFilterItem As String = String.Empty
         Dim strFilterValue As String = String.Empty
-        Dim isnumericvalue As String
+        Dim unbracketedName As String
 
         Try
             If SeperatedFilterCondtions(filtercondition, strFilterItem, strFilterValue, strOption) Then
-                isnumericvalue = Replace(strFilterItem, "[", "")
-                isnumericvalue = Replace(isnumericvalue, "]", "")
+                unbracketedName = Replace(strFilterItem, "[", "")
+                unbracketedName = Replace(unbracketedName, "]", "")
 
-                If IsNumeric(isnumericvalue) Then
+                If IsNumeric(unbracketedName) Then
                     strQuickFilterQuery = PrepareFilterConditionforNumeric(Trim(strFilterItem), Trim(strFilterValue), strOption)
                 Else
                     strQuickFilterQuery = PrepareFilterCondition(Trim(strFilterItem), Trim(strFilterValue), strOption)
