@@ -34,18 +34,18 @@ Partial Public Class DataBase
 
     Public Function AddFieldNamewithSetBraces(ByRef allField() As String) As Boolean
         Dim bFlag As Boolean = Nothing
-        Dim intStringLength As Integer
+        Dim lastIndex As Integer
         Dim newFields() As String
         Dim count As Integer = 0
         newFields = Nothing
         Dim strField As String = String.Empty
-        intStringLength = 0
+        lastIndex = 0
         Try
             bFlag = False
             If IsArray(allField) Then
                 count = 0
-                intStringLength = UBound(allField)
-                ReDim newFields(intStringLength)
+                lastIndex = UBound(allField)
+                ReDim newFields(lastIndex)
                 For Each strField In allField
                     If Not (strField.Contains("[") And strField.Contains("]")) Then
                         newFields(count) = "[" & strField & "]"
