@@ -20,7 +20,7 @@ Partial Public Class dataCollector
             _minutes = value.Minutes
             ' Seconds and milliseconds are dropped: 1 day 2 h 30 min 45 s gives 1440 + 120 + 30 =
             ' 1590. An overflow is logged and gives 0.
-            _minuteValue = (CInt(_days * 24 * 60)) + (CInt(_hours * 60)) + _minutes
+            _minuteValue = (_days * 24 * 60) + (_hours * 60) + _minutes
             Return _minuteValue
 
         Catch ex As Exception
@@ -42,7 +42,7 @@ Partial Public Class dataCollector
             _seconds = value.Seconds
             ' Milliseconds are dropped: 1 h 2 min 3 s gives 3723. Spans over about 24,855 days
             ' overflow Integer, and the method then returns 0.
-            _secondValue = (CInt(_days * 24 * 60 * 60)) + (CInt(_hours * 60 * 60)) + (CInt(_minutes * 60)) + _seconds
+            _secondValue = (_days * 24 * 60 * 60) + (_hours * 60 * 60) + (_minutes * 60) + _seconds
             Return _secondValue
 
         Catch ex As Exception
