@@ -40,12 +40,12 @@ Namespace UI
         ''' lays the lines held back out on Resume.
         ''' </summary>
         Private Shared Sub HoldTextLayout(ByVal box As Control, ByVal ParamArray steps As String())
-            Dim document As Reflection.FieldInfo = GetType(TextBoxBase).GetField("document", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            If document Is Nothing OrElse Not TypeOf box Is TextBoxBase Then Return
-            Dim text As Object = document.GetValue(box)
+            Dim documentField As Reflection.FieldInfo = GetType(TextBoxBase).GetField("document", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            If documentField Is Nothing OrElse Not TypeOf box Is TextBoxBase Then Return
+            Dim document As Object = documentField.GetValue(box)
             For Each [step] As String In steps
-                Dim method As Reflection.MethodInfo = text.GetType().GetMethod([step], Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                method.Invoke(text, If(method.GetParameters().Length = 0, Nothing, New Object() {True}))
+                Dim method As Reflection.MethodInfo = document.GetType().GetMethod([step], Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                method.Invoke(document, If(method.GetParameters().Length = 0, Nothing, New Object() {True}))
             Next
         End Sub
 
