@@ -83,9 +83,8 @@ Public Class Main
                                ByVal option1 As Boolean, ByVal isPrinterValid As Boolean, ByVal pageWidth As Decimal, ByVal pageHeight As Decimal,
                                ByVal paperName As String, ByVal leftMargin As Decimal, ByVal rightMargin As Decimal,
                                ByVal topMargin As Decimal, ByVal bottomMargin As Decimal)
-        Dim layout As New ReportLayout(_headers, _evalMessage, _report, _fontSize, pageWidth * 72, pageHeight * 72,
-                                       leftMargin * 72, rightMargin * 72, topMargin * 72, bottomMargin * 72)
-        PrintPages(layout, printerName, fileName)
+        PrintPages(New ReportLayout(_headers, _evalMessage, _report, _fontSize, pageWidth * 72, pageHeight * 72,
+                                    leftMargin * 72, rightMargin * 72, topMargin * 72, bottomMargin * 72), printerName, fileName)
     End Sub
 
     Friend Sub PrintPages(ByVal layout As ReportLayout, ByVal printerName As String, ByVal documentName As String)
