@@ -349,17 +349,15 @@ Partial Public Class dataCollector
            OleDbType.VarChar, 1024, "Site Index").Value = _webSiteId
             End If
 
-            ' Going by the attribute names rather than the variable names, createCGIWithNewConsole
-            ' fills the console column and createProcessAsUser fills the impersonation column.
-            Dim createProcessAsUserVal As String = CStr(_section.GetAttributeValue("createCGIWithNewConsole"))
+            Dim newConsoleValue As String = CStr(_section.GetAttributeValue("createCGIWithNewConsole"))
             objCmd.InsertCommand.Parameters.Add( _
                 "@Use New Console For Each Invocation", _
-                OleDbType.VarChar, 1024, "Use New Console For Each Invocation").Value = createProcessAsUserVal
+                OleDbType.VarChar, 1024, "Use New Console For Each Invocation").Value = newConsoleValue
 
-            Dim newConsole As String = CStr(_section.GetAttributeValue("createProcessAsUser"))
+            Dim processAsUserValue As String = CStr(_section.GetAttributeValue("createProcessAsUser"))
             objCmd.InsertCommand.Parameters.Add( _
             "@Impersonate User", _
-            OleDbType.VarChar, 1024, "Impersonate User").Value = newConsole
+            OleDbType.VarChar, 1024, "Impersonate User").Value = processAsUserValue
 
             ' Unlike the CStr reads above, calling ToString on a missing value throws. In that
             ' case no CGI row is written and False is returned.
