@@ -17,7 +17,6 @@ Partial Public Class Common
     Implements ICustomReports
     Implements IDisposable
 
-    '7579: 01/4/2010 issues on Compilation changes
     Private Sub CollectVirDirCompilationData(ByVal selectedWebsiteID As String, ByVal dirName As String)
 
         ' Writes the system.web/compilation settings of the one application or virtual directory
@@ -420,7 +419,6 @@ Partial Public Class Common
         End Try
     End Sub
 
-    '11104 : 01/11/2010
     'Profile data moved to here from ProcessWebSite Method on 28th Dec 2009.
     Private Sub CollectVirDirProfileData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         ' Same walk as the compilation and globalization collectors, reading system.web/profile

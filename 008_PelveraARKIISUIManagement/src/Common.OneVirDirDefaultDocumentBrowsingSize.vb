@@ -43,7 +43,7 @@ Partial Public Class Common
         sm = ServerManager.OpenRemote(_serverName)
         ObjDb = New DataBase
         Try
-            'VVTCVS 24684 export can be done for application also.
+            'Export can be done for application also.
             vdSiteType = 1
             Dim totCount As Integer = (sm.Sites.Count)
             For i = 0 To totCount - 1
@@ -131,7 +131,6 @@ Partial Public Class Common
                                         If dirName = vdpath Then
                                             config = sm.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                             documentsSection = config.GetSection("system.webServer/defaultDocument")
-                                            'VVTCVS 21770 Size difference
                                             dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, True, vdname, vdpath, False, False, False, False)
                                             dc.getDefaultDocument(oConnection)
                                         End If
@@ -204,8 +203,6 @@ Partial Public Class Common
         End Try
     End Sub
 
-    'VVTCVS 21770 Size difference -Changed the signature and called datacollector(Default true)
-
     Private Sub CollectVirDirBrowsingData(ByVal selectedWebsiteID As String, ByVal dirName As String)
         Dim site As Site
         Dim app As Microsoft.Web.Administration.Application
@@ -251,7 +248,6 @@ Partial Public Class Common
                                     If dirName = vdpath Then
                                         config = sm.GetWebConfiguration(vdname)
                                         documentsSection = config.GetSection("system.webServer/directoryBrowse")
-                                        'VVTCVS 21770 Size difference
 
                                         dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, False, vdname, vdpath, False, False, True, False)
                                         dc.getDirectoryBrowsing(oConnection)
@@ -296,7 +292,6 @@ Partial Public Class Common
                                         If dirName = vdpath Then
                                             config = sm.GetWebConfiguration(site.Name & app.Path.TrimEnd("/"c) & virdir.Path)
                                             documentsSection = config.GetSection("system.webServer/directoryBrowse")
-                                            'VVTCVS 21770 Size difference
 
                                             dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, True, vdname, vdpath, False, False, False, False)
                                             dc.getDirectoryBrowsing(oConnection)
