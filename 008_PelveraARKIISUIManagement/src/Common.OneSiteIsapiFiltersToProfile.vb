@@ -52,7 +52,7 @@ Partial Public Class Common
                     ' A lookup that throws is logged and returns at once, with no progress
                     ' update. The Return still passes through the outer Finally, which
                     ' disposes the manager and closes the connection.
-                    inputSite = CType(oServerManager.Sites(selectedWebSite), Site)
+                    inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectISAPIFiltersData - " + selectedWebSite, ex.Message)
                     Return
@@ -153,7 +153,7 @@ Partial Public Class Common
         Try
             If oConfiguration.OpenConnection(oConnection, _mdbPath) Then
                 Try
-                    inputSite = CType(oServerManager.Sites(selectedWebSite), Site)
+                    inputSite = oServerManager.Sites(selectedWebSite)
                 Catch ex As Exception
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectMIMETypeData - " + selectedWebSite, ex.Message)
                     Return

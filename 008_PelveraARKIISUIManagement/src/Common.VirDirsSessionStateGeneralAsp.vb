@@ -64,7 +64,7 @@ Partial Public Class Common
                                 ' The root "/" has no last segment to name. For "/shop/cart",
                                 ' InStrRev returns 6 and Mid from 7 gives "cart", while the
                                 ' configuration path becomes "MySite/shop/cart".
-                                If CStr(virDpath) <> "/" Then
+                                If virDpath <> "/" Then
                                     virDpath = Mid(virDpath, InStrRev(virDpath, "/") + 1)
                                     Dim path As String = currentSite.Name & app.Path
                                     ' This call sits outside the inner Try, so a failure here
@@ -113,7 +113,7 @@ Partial Public Class Common
                                 For Each virdir In app.VirtualDirectories
                                     Dim virDpath As String = virdir.Path
                                     Dim path As String
-                                    If CStr(virDpath) <> "/" Then
+                                    If virDpath <> "/" Then
                                         virDpath = Mid(virDpath, InStrRev(virDpath, "/") + 1)
                                         path = currentSite.Name & virdir.Path
                                         config = sm.GetWebConfiguration(currentSite.Name & app.Path.TrimEnd("/"c) & virdir.Path)
@@ -211,7 +211,7 @@ Partial Public Class Common
                                 appnum = currentSite.Applications.Count - 1
                                 Dim virdpath As String = app.Path
 
-                                If CStr(virdpath) <> "/" Then
+                                If virdpath <> "/" Then
                                     virdpath = Mid(virdpath, InStrRev(virdpath, "/") + 1)
                                     Dim path As String = currentSite.Name & app.Path
                                     ' Application-level rows pass the Application object; the
@@ -238,7 +238,7 @@ Partial Public Class Common
                                 virdirCount = 1
                                 For Each virdir In app.VirtualDirectories
                                     Dim virdpath As String = virdir.Path
-                                    If CStr(virdpath) <> "/" Then
+                                    If virdpath <> "/" Then
                                         virdpath = Mid(virdpath, InStrRev(virdpath, "/") + 1)
                                         Dim path As String = currentSite.Name & virdir.Path
                                         ' Fifth argument True and tenth False mark this as a
@@ -323,7 +323,7 @@ Partial Public Class Common
                                 Dim currentAppCount As Integer = currentSite.Applications.Count - 1
                                 'note:I'm not taking all directory at application level,Just first level virtual dir alone
                                 Dim virDpath As String = app.Path
-                                If CStr(virDpath) <> "/" Then
+                                If virDpath <> "/" Then
                                     virDpath = Mid(virDpath, InStrRev(virDpath, "/") + 1)
                                     Dim path As String = currentSite.Name & app.Path
                                     ' Outside the inner Try: a failure to open this path's
@@ -361,7 +361,7 @@ Partial Public Class Common
                                 For Each virdir In app.VirtualDirectories
                                     Dim virDpath As String = virdir.Path
                                     Dim path As String
-                                    If CStr(virDpath) <> "/" Then
+                                    If virDpath <> "/" Then
                                         virDpath = Mid(virDpath, InStrRev(virDpath, "/") + 1)
                                         path = currentSite.Name & virdir.Path
                                         ' Outside the inner Try, as in the application branch,
