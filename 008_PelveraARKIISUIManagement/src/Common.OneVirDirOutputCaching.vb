@@ -43,7 +43,7 @@ Partial Public Class Common
         Dim obj As Object
         Dim cache As ConfigurationSection = Nothing
         Dim dataCollObject As Object = Nothing
-        Dim WebSiteID As String = CStr(String.Empty = String.Empty)
+        Dim WebSiteID As String = String.Empty
         Dim WebsiteName As String = String.Empty
         obj = Nothing
         Dim objDatabase As Pelvera.ARKIIS.Common.DataBase = Nothing
