@@ -277,7 +277,6 @@ Partial Public Class Common
 
     ''' <summary>
     ''' Follows the same steps as CollectTrustData, but for the system.web/machineKey section.
-    ''' Here the section is held in mackch and the collector in x2.
     ''' </summary>
     Private Sub CollectMachineKeyData(ByVal selectedWebSite As String)
         Dim DB As DataBase
@@ -301,18 +300,18 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectMachineKeyData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim mackch As ConfigurationSection = Nothing
-                Dim x2 As System.Object = Nothing
+                Dim machineKeySection As ConfigurationSection = Nothing
+                Dim machineKeyCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
                     siteId = siteObj.Id
                     Sman = ServerManager.OpenRemote(_serverName)
-                    mackch = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/machineKey")
-                    x2 = New dataCollector(mackch, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    machineKeySection = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/machineKey")
+                    machineKeyCollector = New dataCollector(machineKeySection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
                     ' Cancellation is polled only after the machine key values have been
                     ' handed to the collector.
-                    x2.getMachineKeyProperties(cnDB)
+                    machineKeyCollector.getMachineKeyProperties(cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -330,8 +329,8 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectMachineKeyData - " + siteName, ex.Message)
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Machine Key data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
-                    x2 = Nothing
-                    mackch = Nothing
+                    machineKeyCollector = Nothing
+                    machineKeySection = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
