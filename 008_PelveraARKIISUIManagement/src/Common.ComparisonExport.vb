@@ -455,24 +455,24 @@ Partial Public Class Common
     ''' </summary>
     Public Function GetTabNametoExport(ByVal topTabName As String, ByVal isWebSiteReports As Boolean, ByVal isVirDirReports As Boolean, ByVal iswebSiteSetting As Boolean, ByVal isDotNetSetting As Boolean) As String()
         Dim instDatabase As New DataBase
-        Dim appPoolNames As String() = Nothing
+        Dim bottomTabNames As String() = Nothing
         Dim res As String()
 
         Try
             res = Nothing
             If iswebSiteSetting Then
-                appPoolNames = instDatabase.GetBottomNames(topTabName, True, False)
+                bottomTabNames = instDatabase.GetBottomNames(topTabName, True, False)
             ElseIf isDotNetSetting Then
-                appPoolNames = instDatabase.GetBottomNames(topTabName, False, True)
+                bottomTabNames = instDatabase.GetBottomNames(topTabName, False, True)
             End If
-            res = appPoolNames
+            res = bottomTabNames
             Return res
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
             Return Nothing
         Finally
             instDatabase = Nothing
-            appPoolNames = Nothing
+            bottomTabNames = Nothing
         End Try
     End Function
 
