@@ -97,7 +97,7 @@ Public Class AnalyzerTests
         Assert.Contains("Port||8082", vertical)
     End Sub
 
-    ''' <summary>Each modified record is set beside its own earlier state, also when its key is not the first field (issue 29).</summary>
+    ''' <summary>Each modified record is set beside its own earlier state, also when its key is not the first field.</summary>
     <Fact>
     Public Sub ModifiedRecordsArePairedByTheirKey()
         Dim folder As String = Prepare("CUSTOM")
@@ -135,7 +135,7 @@ Public Class AnalyzerTests
 
     ''' <summary>
     ''' Export of a custom comparison writes its HTML file under the name given in the export
-    ''' dialog (issue 23).
+    ''' dialog.
     ''' </summary>
     <Fact>
     Public Sub CustomComparisonIsExportedUnderTheNameGivenInTheDialog()

@@ -158,7 +158,7 @@ Public Class BuiltinExportTests
 
     ''' <summary>
     ''' M4: each of the three Built-in Reports commands opens its report window and leaves no hidden
-    ''' Built-in Reports window behind in the main window (issue 23).
+    ''' Built-in Reports window behind in the main window.
     ''' </summary>
     <Fact>
     Public Sub BuiltinReportsCommandsLeaveNoHiddenWindowBehind()

@@ -262,7 +262,7 @@ Public Class PowerExportTests
 
     ''' <summary>
     ''' M13: Scheduled Tasks opens on a task saved as the wizard saves it when a later task of the
-    ''' task runner has no row in tblSchedule; that task is removed from the scheduler (issue 23).
+    ''' task runner has no row in tblSchedule; that task is removed from the scheduler.
     ''' </summary>
     <Fact>
     Public Sub ScheduledTasksOpenWhenALaterTaskHasNoRow()

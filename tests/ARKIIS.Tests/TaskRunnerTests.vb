@@ -43,8 +43,7 @@ Public Class TaskRunnerTests
         End Try
     End Sub
 
-    ' Started without a task name (the runner started by hand), the runner logs so and closes
-    ' (issue 25).
+    ' Started without a task name (the runner started by hand), the runner logs so and closes.
     <Fact>
     Public Sub TheRunnerWithoutATaskNameLogsItAndCloses()
         Dim dataFolder As String = NewDataFolder("runner")
