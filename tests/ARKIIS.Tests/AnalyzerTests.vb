@@ -246,7 +246,7 @@ Public Class AnalyzerTests
     End Sub
 
     ''' <summary>
-    ''' A2: History on a host's strip, before any comparison of a new start, lists the run of an
+    ''' History on a host's strip, before any comparison of a new start, lists the run of an
     ''' earlier start, and its Show Output reopens that run in the analyzer window. The history's
     ''' empty first row is told by its date as an en-US Windows writes it ("12:00:00 AM").
     ''' </summary>

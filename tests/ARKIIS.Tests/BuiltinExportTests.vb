@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
 ''' <summary>
-''' Built-in reports (M4), export and print of a report (M8) and Customize (M9), run in the
+''' Built-in reports, export and print of a report and Customize, run in the
 ''' program's own main window (the default instance its report windows use) from the step after
 ''' its licence check, with the stand-in's servers WEB01 and WEB02 in the server list. The modal
 ''' dialogs are answered, in turn, by the steps queued with Answer.
@@ -119,7 +119,7 @@ Public Class BuiltinExportTests
     End Function
 
     ''' <summary>
-    ''' M4: the toolbar, Report and New open Built-in Reports; a report of each category shows the
+    ''' The toolbar, Report and New open Built-in Reports; a report of each category shows the
     ''' rows its query selects on the server picked; the server's "..." runs it again on another.
     ''' OK without a report picked is refused with the code's message.
     ''' </summary>
@@ -157,7 +157,7 @@ Public Class BuiltinExportTests
     End Sub
 
     ''' <summary>
-    ''' M4: each of the three Built-in Reports commands opens its report window and leaves no hidden
+    ''' Each of the three Built-in Reports commands opens its report window and leaves no hidden
     ''' Built-in Reports window behind in the main window.
     ''' </summary>
     <Fact>
@@ -171,7 +171,7 @@ Public Class BuiltinExportTests
     End Sub
 
     ''' <summary>
-    ''' M8: Export on a Web Sites, an Application Pools and a built-in report window writes the rows
+    ''' Export on a Web Sites, an Application Pools and a built-in report window writes the rows
     ''' through the report viewer, in the format picked, into the export folder or its
     ''' time-stamped sub-folder; Cancel writes nothing. Print Preview shows the viewer, whose Print
     ''' sends the pages to the printer picked (none here: the printer stand-in's default).
@@ -223,7 +223,7 @@ Public Class BuiltinExportTests
         viewer.Close()
     End Sub
 
-    ''' <summary>M8: the export dialog's OK is off while its folder or its file name is empty.</summary>
+    ''' <summary>The export dialog's OK is off while its folder or its file name is empty.</summary>
     <Fact>
     Public Sub ExportDialogRefusesAnEmptyFolderOrFileName()
         Dim okStates As New List(Of Boolean)
@@ -244,7 +244,7 @@ Public Class BuiltinExportTests
     End Sub
 
     ''' <summary>
-    ''' M9: Customize (toolbar, and Tools > Customize) asks for the active report's export folder,
+    ''' Customize (toolbar, and Tools > Customize) asks for the active report's export folder,
     ''' file name and time-stamped sub-folder, and OK writes the report there as HTML. An empty file
     ''' name leaves OK disabled.
     ''' </summary>

@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
 ''' <summary>
-''' Custom reports (M14, M15), started from the main window's commands after its licence check:
+''' Custom reports, started from the main window's commands after its licence check:
 ''' the window the program's forms name (My.Forms.MainForm), shown as MainProgramTests shows it,
 ''' its Shown licence check left out. While a command runs its
 ''' dialogs modally, a timer works them: one step a tick, once the step's form is open; clicks are
@@ -164,7 +164,7 @@ Public Class CustomReportTests
     End Function
 
     ''' <summary>
-    ''' M14: toolbar Custom Reports; New (no custom field chosen first; the fields Owner and
+    ''' Toolbar Custom Reports; New (no custom field chosen first; the fields Owner and
     ''' Environment made in the CustomFields dialog), New again (a name that exists first), Edit
     ''' (Environment taken out), Delete of the second report.
     ''' </summary>
@@ -207,7 +207,7 @@ Public Class CustomReportTests
     End Sub
 
     ''' <summary>
-    ''' M15: Report > Custom Reports, Next with the saved server WEB01 (an unknown server added
+    ''' Report > Custom Reports, Next with the saved server WEB01 (an unknown server added
     ''' first), a value chosen, Finish; again with WEB02 added, whose sites join the saved rows;
     ''' the report window exported; its Delete refused while it is open (New > Custom Reports).
     ''' </summary>

@@ -128,7 +128,7 @@ Public Class MainProgramTests
     End Function
 
     ''' <summary>
-    ''' M0: the start makes the log, every database with its tables in the data folder and the
+    ''' The start makes the log, every database with its tables in the data folder and the
     ''' user's comparison folders, and seeds the report catalogue; the main window's Reports pane
     ''' shows it; the end runs the analyzer's Removetable.
     ''' </summary>
@@ -179,7 +179,7 @@ Public Class MainProgramTests
     End Sub
 
     ''' <summary>
-    ''' M1: Connect Server (Tools) adds the stand-in's servers WEB01 and WEB02, refuses an unknown
+    ''' Connect Server (Tools) adds the stand-in's servers WEB01 and WEB02, refuses an unknown
     ''' one with the code's message, removes one, and OK keeps the list in tblServerList.
     ''' </summary>
     <Fact>
@@ -209,7 +209,7 @@ Public Class MainProgramTests
     End Sub
 
     ''' <summary>
-    ''' M19: Help opens arkiis7.chm in the help viewer (Mono's MONO_HELP_VIEWER), Readme shows
+    ''' Help opens arkiis7.chm in the help viewer (Mono's MONO_HELP_VIEWER), Readme shows
     ''' readme.txt, About shows the licence state, License Agreement shows License.txt, and
     ''' Activate is refused.
     ''' </summary>
@@ -270,7 +270,7 @@ Public Class MainProgramTests
     End Sub
 
     ''' <summary>
-    ''' M20: with report windows open, Tile Vertically / Horizontally and Cascade arrange them,
+    ''' With report windows open, Tile Vertically / Horizontally and Cascade arrange them,
     ''' Show Toolbar and Show Reports Pane toggle, the pane hides to its side strip and comes back,
     ''' Show Tree hides and restores the active report's tree, and Exit closes the window.
     ''' </summary>

@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
 ''' <summary>
-''' Power Export (M12) and Scheduled Tasks (M13) of the main program, from the step after its
+''' Power Export and Scheduled Tasks of the main program, from the step after its
 ''' licence check. The main window is the program's own (My.Forms.MainForm, whose report kind the
 ''' wizard reads); its menu items open the modal windows, which a timer answers as a user would.
 ''' The scheduler keeps this test's tasks in a file of its own (ARKIIS_SCHEDULER_TASKS).
@@ -101,7 +101,7 @@ Public Class PowerExportTests
     End Function
 
     ''' <summary>
-    ''' M12: Power Export > Web Sites Reports. Next without a report is refused; two reports, two
+    ''' Power Export > Web Sites Reports. Next without a report is refused; two reports, two
     ''' sites of WEB01, a new saved filter for one report (Web Site Name = Intranet), CSV, the task
     ''' name and its password; Finish saves the task in the scheduler (the task runner with the task
     ''' as its parameter) and in tblSchedule with its sites, and the task runner then exports the
@@ -188,7 +188,7 @@ Public Class PowerExportTests
     End Sub
 
     ''' <summary>
-    ''' M13: Power Export > Scheduled Tasks lists a task saved as the wizard saves it. Its export
+    ''' Power Export > Scheduled Tasks lists a task saved as the wizard saves it. Its export
     ''' folder link is refused before the task has run; Run starts the task's program through the
     ''' scheduler; then the link opens the folder (xdg-open, as Mono has no shell for a folder); Edit
     ''' reopens the wizard with the task's report; Delete removes it from the scheduler and the tables.
@@ -261,7 +261,7 @@ Public Class PowerExportTests
     End Sub
 
     ''' <summary>
-    ''' M13: Scheduled Tasks opens on a task saved as the wizard saves it when a later task of the
+    ''' Scheduled Tasks opens on a task saved as the wizard saves it when a later task of the
     ''' task runner has no row in tblSchedule; that task is removed from the scheduler.
     ''' </summary>
     <Fact>
