@@ -45,12 +45,12 @@ Public Class ComparisonTests
             Assert.True(db.CheckandCreateDB(Path.Combine(dataFolder, "Comparison", Environment.UserName, folder), True))
         Next
         db.AddServerToDB(New List(Of String) From {"WEB01", "WEB02"})
-        Dim sample As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ComparisonTests).Assembly.CodeBase).LocalPath))
-        Do Until Directory.Exists(Path.Combine(sample.FullName, "stubs", "iis"))
-            sample = sample.Parent
+        Dim checkout As New DirectoryInfo(Path.GetDirectoryName(New Uri(GetType(ComparisonTests).Assembly.CodeBase).LocalPath))
+        Do Until Directory.Exists(Path.Combine(checkout.FullName, "stubs", "iis"))
+            checkout = checkout.Parent
         Loop
-        For Each source As String In Directory.GetFiles(Path.Combine(sample.FullName, "stubs", "iis"), "*", SearchOption.AllDirectories)
-            Dim target As String = Path.Combine(iisRoot, source.Substring(Path.Combine(sample.FullName, "stubs", "iis").Length + 1))
+        For Each source As String In Directory.GetFiles(Path.Combine(checkout.FullName, "stubs", "iis"), "*", SearchOption.AllDirectories)
+            Dim target As String = Path.Combine(iisRoot, source.Substring(Path.Combine(checkout.FullName, "stubs", "iis").Length + 1))
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             File.Copy(source, target)
         Next

@@ -21,12 +21,12 @@ Public Class ReportWindowTests
     Private ReadOnly startFolder As String = Environment.CurrentDirectory
 
     Public Sub New()
-        Dim stubs As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(stubs, "stubs", "iis"))
-            stubs = Path.GetDirectoryName(stubs.TrimEnd(Path.DirectorySeparatorChar))
+        Dim checkout As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(checkout, "stubs", "iis"))
+            checkout = Path.GetDirectoryName(checkout.TrimEnd(Path.DirectorySeparatorChar))
         Loop
-        For Each file As String In Directory.GetFiles(Path.Combine(stubs, "stubs", "iis"), "*", SearchOption.AllDirectories)
-            Dim copy As String = iisRoot & file.Substring(Path.Combine(stubs, "stubs", "iis").Length)
+        For Each file As String In Directory.GetFiles(Path.Combine(checkout, "stubs", "iis"), "*", SearchOption.AllDirectories)
+            Dim copy As String = iisRoot & file.Substring(Path.Combine(checkout, "stubs", "iis").Length)
             Directory.CreateDirectory(Path.GetDirectoryName(copy))
             System.IO.File.Copy(file, copy)
         Next
