@@ -87,19 +87,19 @@ Public NotInheritable Class Site
 
     Public ReadOnly Property Name As String
         Get
-            Return ApplicationCollection.Text(_element, "name", "")
+            Return SiteCollection.Text(_element, "name", "")
         End Get
     End Property
 
     Public ReadOnly Property Id As Long
         Get
-            Return CLng(ApplicationCollection.Text(_element, "id", "0"))
+            Return CLng(SiteCollection.Text(_element, "id", "0"))
         End Get
     End Property
 
     Public ReadOnly Property ServerAutoStart As Boolean
         Get
-            Return CBool(ApplicationCollection.Text(_element, "serverAutoStart", "true"))
+            Return CBool(SiteCollection.Text(_element, "serverAutoStart", "true"))
         End Get
     End Property
 
@@ -143,19 +143,19 @@ Public NotInheritable Class SiteLimits
 
     Public ReadOnly Property ConnectionTimeout As TimeSpan
         Get
-            Return TimeSpan.Parse(BindingCollection.Text(_element, "connectionTimeout", "00:02:00"), CultureInfo.InvariantCulture)
+            Return TimeSpan.Parse(SiteCollection.Text(_element, "connectionTimeout", "00:02:00"), CultureInfo.InvariantCulture)
         End Get
     End Property
 
     Public ReadOnly Property MaxBandwidth As Long
         Get
-            Return CLng(BindingCollection.Text(_element, "maxBandwidth", "4294967295"))
+            Return CLng(SiteCollection.Text(_element, "maxBandwidth", "4294967295"))
         End Get
     End Property
 
     Public ReadOnly Property MaxConnections As Long
         Get
-            Return CLng(BindingCollection.Text(_element, "maxConnections", "4294967295"))
+            Return CLng(SiteCollection.Text(_element, "maxConnections", "4294967295"))
         End Get
     End Property
 
