@@ -5,7 +5,7 @@ Imports Pelvera.ARKIIS.Common
 
 ''' <summary>
 ''' The report catalogue of ARKIIS. The standard reports are the tabs of the report windows
-''' (WebSites, ApplicationPools) at each level, with the table that 006 maps each tab to; the
+''' (WebSites, ApplicationPools) at each level, with the table that Pelvera.ARKIIS.Common maps each tab to; the
 ''' built-in reports are fixed selections of fields over those tables. The arrays below are the
 ''' rows that frmPowerExport and frmComparisonReports write into tblPowerReports and
 ''' tblPowerReportSettings; InsertValuesforBuiltinReports writes tblReports and tblReportSettings;
@@ -16,7 +16,7 @@ Public Class DBSupport
 #Region "Catalogue"
 
     ' Report tabs in the order the report windows add them: a top tab, then its bottom tabs after "|".
-    ' The Report ID of a standard report is its place in this order, as 008 Common numbers the views.
+    ' The Report ID of a standard report is its place in this order, as Pelvera.ARKIIS.UIManagement Common numbers the views.
     Private Shared ReadOnly WebSiteTabs As String() = {"General", "ASP|Behavior|Debugging|Session|Limits|Cache|Com Plus", _
         "Authentication|Anonymous Authentication|Basic Authentication|Windows Authentication|Digest Authentication|Client Certificate Map Authentication|Forms Authentication", _
         "CGI", "Compression", "Default Documents", "Directory Browsing", "Error Page|General|Error Page", "Failed Request Tracing", _
@@ -121,7 +121,7 @@ Public Class DBSupport
 
     ''' <summary>
     ''' Adds one row per report tab (top tab, or each of its bottom tabs) of a category, with the table
-    ''' 006 maps the tab to at that level. Virtual directories and applications have no ISAPI Filters.
+    ''' Pelvera.ARKIIS.Common maps the tab to at that level. Virtual directories and applications have no ISAPI Filters.
     ''' </summary>
     Private Shared Sub AddStandardReports(ByVal category As String, ByVal subCategory As String, ByVal tabs As String(), ByVal firstID As Integer, ByVal mdbName As String, _
             ByVal types As List(Of String), ByVal ids As List(Of String), ByVal categories As List(Of String), ByVal subCategories As List(Of String), ByVal tops As List(Of String), ByVal bottoms As List(Of String), ByVal descriptions As List(Of String), ByVal tables As List(Of String), ByVal mdbs As List(Of String))

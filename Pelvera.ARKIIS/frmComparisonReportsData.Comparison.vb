@@ -6,7 +6,7 @@ Imports Pelvera.ARKIIS.Common
 ''' <summary>
 ''' The comparison of the selected report: the CSV files of the baseline and of each compared web
 ''' site or virtual directory (written under Comparison Data\&lt;time stamp&gt; by the data
-''' collection) are handed to 001's ARKAnalyzer, and its Added (Included), Deleted (Excluded),
+''' collection) are handed to UI_Management's ARKAnalyzer, and its Added (Included), Deleted (Excluded),
 ''' Modified and ModifiedVertical tables are shown, the differences in red. Also the lists of
 ''' compared items and the grid's events.
 ''' </summary>

@@ -8,7 +8,7 @@
 '   <Compile Include="..\..\stubs\Jet\OleDb.vb" Link="OleDb.vb" />
 '   <ProjectReference Include="..\..\stubs\Jet\Jet.vbproj" />
 ' Each project thus has its own OleDb types of the same names. A method that takes another
-' project's connection ByRef takes it as a type parameter, e.g. 006 DataBase.OpenConnection(Of T As
+' project's connection ByRef takes it as a type parameter, e.g. Pelvera.ARKIIS.Common DataBase.OpenConnection(Of T As
 ' {Jet.JetConnection, New})(ByRef dbConnection As T, ...), so the caller's own type is kept.
 Namespace Global.System.Data.OleDb
 

@@ -1,6 +1,6 @@
 ' Stand-in for Windows Installer (MsiExec.exe) and for the Programs and Features applet that
 ' "control.exe appwiz.cpl" opens: host programs that these machines lack. The cleanup wizard
-' (005, TaskCleaner.exe) starts MsiExec to remove ARKIIS, and the applet when that fails. The two
+' (TaskCleaner.exe) starts MsiExec to remove ARKIIS, and the applet when that fails. The two
 ' launcher scripts MsiExec.exe and control.exe, copied into bin/ beside this program, are found
 ' through PATH (README puts bin/ on it) and hand the call on to this program, which removes
 ' nothing: it tells what it was asked and keeps the request in WindowsInstaller.log beside itself.

@@ -7,7 +7,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
 ''' <summary>
-''' The main program ARKIIS (002). Each test has a data folder of its own, named in the
+''' The main program ARKIIS (Pelvera.ARKIIS). Each test has a data folder of its own, named in the
 ''' installer's saved state beside the program (here the test host), and starts as ARKIIS.exe's
 ''' Startup event does: the log, the licence check, the databases, the comparison folders and the
 ''' report catalogue. The stand-in licence always refuses, so the main window's licence check ends

@@ -5,7 +5,7 @@ Imports Pelvera.Office.Application.Logging
 Imports Pelvera.Office.Application.Schedule
 Imports Xunit
 
-' The task runner (003) behind its licence check (TaskRun below).
+' The task runner (ARKIISTaskRunner) behind its licence check (TaskRun below).
 Public Class TaskRunnerTests
 
     <Fact>
@@ -93,7 +93,7 @@ Public Class TaskRunnerTests
 End Class
 
 ''' <summary>
-''' A task run of the task runner (003) in an application domain of its own, as in a runner process
+''' A task run of the task runner (ARKIISTaskRunner) in an application domain of its own, as in a runner process
 ''' before its licence check: the check that other tests of this process made is not seen there.
 ''' Load's steps after the check (run folder and its scratch databases), then frmSchedule's Shown,
 ''' which runs every tblSchedule row of the task.
