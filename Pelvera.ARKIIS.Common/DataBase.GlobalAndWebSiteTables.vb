@@ -44,7 +44,6 @@ Partial Public Class DataBase
             ' False.
             If OpenConnection(myConnection, mdbPath) Then
                 myCommand.Connection = myConnection
-                '+++341. New Changes - begin - 16 July 2010 
                 If Not DoesTableExist("tblWebSiteFilter", myConnection) Then
                     ' The three filter tables share one layout. Condition Order is text, so
                     ' conditions sort lexically: "10" comes before "9" unless the values are
@@ -52,23 +51,17 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tblWebSiteFilter([Server Name] Text (255),[Top Tab] Text(100),[Bottom Tab] Text(100), [Condition Order] Text(10),[Filter Condition] memo)"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++341. New Changes - End - 16 July 2010
 
-                '+++341. New Changes - begin - 16 July 2010
                 If Not DoesTableExist("tblDotNetFilter", myConnection) Then
                     myCommand.CommandText = "CREATE TABLE tblDotNetFilter([Server Name] Text (255),[Top Tab] Text(100),[Bottom Tab] Text(100), [Condition Order] Text(10),[Filter Condition] memo)"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++341. New Changes - End - 16 July 2010
 
-                '+++341. New Changes - begin - 16 July 2010
                 If Not DoesTableExist("tblAppPoolFilter", myConnection) Then
                     myCommand.CommandText = "CREATE TABLE tblAppPoolFilter([Server Name] Text (255),[Top Tab] Text(100),[Bottom Tab] Text(100), [Condition Order] Text(10),[Filter Condition] memo)"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++341. New Changes - End - 16 July 2010
 
-                '+++341. New Changes - Need to reset Menu Label - begin - 28 May 2010
                 If Not DoesTableExist("tblCustomViewList", myConnection) Then
                     ' Report Name allows only 50 characters, while other tables allow 255 for
                     ' report names. FullPath and Fields are memo columns because their length
@@ -76,7 +69,6 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tblCustomViewList([FullPath] memo,[Report Level] Text (100),[Report Name] Text(50),[Top Tab] Text(100),[Bottom Tab] Text(100),[Fields] memo)"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++341. New Changes - Need to reset Menu Label - End - 28 May 2010
 
                 If Not DoesTableExist("tblServerList", myConnection) Then
                     myCommand.CommandText = "CREATE TABLE tblServerList([Server Name] Text (255))"
@@ -101,7 +93,7 @@ Partial Public Class DataBase
                     myCommand.ExecuteNonQuery()
                 End If
 
-                '+++542. New Table for scheduling SITES Powerreports - begin 
+                'New Table for scheduling SITES Powerreports
                 If Not DoesTableExist("tblSchedule", myConnection) Then
                     ' Created Date and Last Modified Date are stored as text, so ordering or
                     ' comparing them works on the strings, not on dates. Filter, Export, Print
@@ -115,7 +107,6 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tbltempSchedule ([Task Name] text(255),[Server Name] text(255),[Report Type] text(255),[Report Name] memo,[Export Format] text(255),[Export Directory] memo,[Printer] text(255),[Filter] YesNo,[Filter Name] text(255),[Export] YesNo,[Print] YesNo,[Time-stamp] YesNo,[Created Date] text(255),[Last Modified Date] text(255))"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++542. New Table for scheduling SITES Powerreports -End 
 
 
                 'PowerReports Tables
@@ -253,7 +244,7 @@ Partial Public Class DataBase
                     myCommand.ExecuteNonQuery()
                 End If
 
-                '+++1226 Begin table for favorite WebSite Group
+                'Table for favorite WebSite Group
                 If Not DoesTableExist("tblFavoriteWebSites", myConnection) Then
                     ' A group is stored as one row per site, with the group name and
                     ' description repeated on each row. Use this Group is held per row, so
@@ -261,9 +252,8 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tblFavoriteWebSites([Group Name] text (255),[Group Description] memo,[Server Name] text(255),[Web Site Name] text(255),[Site Index] text(255),[Use this Group] YesNo)"
                     myCommand.ExecuteNonQuery()
                 End If
-                '+++1226 Ending table for favorite WebSite Group
 
-                'Bug 1854(Part 2): Setting the customfields table creation in the existing database
+                'Setting the customfields table creation in the existing database
                 If Not DoesTableExist("tblCustomFields", myConnection) Then
                     ' All three custom field columns are Text(255), including Custom Field
                     ' Value, whatever the field type is.
@@ -271,9 +261,9 @@ Partial Public Class DataBase
                     myCommand.ExecuteNonQuery()
                 End If
 
-                'Bug 1854(Part 8):Setting the customreports table creation in the existing database
+                'Setting the customreports table creation in the existing database
                 If Not DoesTableExist("tblCustomReports", myConnection) Then
-                    '+++974 Containing the Serial number also.
+                    'Containing the Serial number also.
                     myCommand.CommandText = "CREATE TABLE tblCustomReports ([Custom Report Name] text(255), [Custom Report Description] memo, [Report Type] text(255), [Report Name] text(255), [Default Fields] memo, [Custom Fields] text(255), [Sno] text(255))"
                     myCommand.ExecuteNonQuery()
                 End If
@@ -332,15 +322,12 @@ Partial Public Class DataBase
             If CreateMDB(mdbPath) Then
                 If OpenConnection(myConnection, mdbPath) Then
                     myCommand.Connection = myConnection
-                    'To address bug 1932
                     myCommand.CommandText = "CREATE TABLE [tblSavedFilters]([Filter Name] Text(150), [Report ID] Text(100), [Report Type] Integer, [Table Name] Memo, [Filter Type] Integer, [Version] Text(10), [Obsolete] YesNo)"
                     myCommand.ExecuteNonQuery()
 
-                    'To address bug 1932
                     myCommand.CommandText = "CREATE TABLE [tblSavedFilterColumnsList]([Filter Name] Text(150), [Report ID] Text(100), [Report Type] Integer, [Table Name] Memo, [Field] Memo)"
                     myCommand.ExecuteNonQuery()
 
-                    'To address bug 1932
                     myCommand.CommandText = "CREATE TABLE [tblSavedFilterConditions] ([Filter Name] Text(150), [Report ID] Text(100), [Report Type] Integer, [Table Name] Memo, [Sno] Integer, [Condition] Memo)"
                     ' Sno is an Integer here, so conditions sort numerically (2 before 10). In
                     ' tblCustomReports the Sno column is text.
@@ -382,11 +369,11 @@ Partial Public Class DataBase
                 If OpenConnection(myconnection, mdbPath) Then
                     myCommand.Connection = myconnection
                     'Web Site Creation Begin
-                    'General --> changed text(60) to text(100) for the bug 1966
-                    'Modified for Bug 1429,IP CHANGE
+                    'General --> changed text(60) to text(100)
+                    'Modified for IP CHANGE
                     myCommand.CommandText = "CREATE TABLE tblGeneral([Server name] Text(100),[Web Site Name] Text(100), [Site Index] Text(25),[Type] Text(100),[IP Address] Text(20), [TCP Port] Text(10), [Host Header Name] Text(255),[Binding Information] Text(255), [Physical Path] Text(255), [Physical Path Credentials] Text(255), [Physical Path Credentials Logon Type] Text(50), [Start Automatically] Text(6),[Application Pool] Text(100),[Connection Timeout (seconds)] number,[Maximum Bandwidth (Bytes/second)] Text(25),[Maximum Concurrent Connections] number,[State] Text(20))"
                     myCommand.ExecuteNonQuery()
-                    'ASP--> BUG 2013,MODIFIED WITH appropriate size of DATA TYPE
+                    'ASP--> MODIFIED WITH appropriate size of DATA TYPE
                     myCommand.CommandText = "CREATE TABLE tblASPBehaviorSettings([Server name] Text(100),[Web Site Name] Text(100), [Site Index] Text(25),[Code Page] Text(100), [Enable Buffering] Text(6), [Enable Chunked Encoding] Text(6), [Enable HTML Fallback] Text(6), [Enable Parent Paths] Text(6), [Locale ID] Text(50), [Restart On Config Change] Text(6),[Script Language] Text(100))"
                     myCommand.ExecuteNonQuery()
                     'ASP Debugging Settings --> added Data type for site index
@@ -395,12 +382,12 @@ Partial Public Class DataBase
                     'ASP Session Settings --> added Data type for site index
                     myCommand.CommandText = "CREATE TABLE tblASPSessionSettings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25), [New ID On Secure Connection] Text(6), [Enable Session State] Text(6),[Maximum Sessions] number,[Time-out] Text(50))"
                     myCommand.ExecuteNonQuery()
-                    '=== Modification for Bug 1934-Scrambled the Values for ASP Limits tab level t(0,1,2,3,4,5) for better understanding
+                    '=== Scrambled the Values for ASP Limits tab level t(0,1,2,3,4,5) for better understanding
                     'ASP Limits Settings --> added Data type for site index
                     myCommand.CommandText = "CREATE TABLE tblASPLimitsSettings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25), [Client Connection Test Interval] Text(50), [Maximum Requesting Entity Body Limit] number, [Queue Length] number, [Request Queue Time-out] Text(50), [Response Buffering Limit] Text(50), [Script Time-out] Text(50), [Threads Per Processor Limit] Text(50))"
                     myCommand.ExecuteNonQuery()
                     'ASP CACHE TABLE
-                    'Bug 2014 The column titles are full changed with clear text
+                    'The column titles are full changed with clear text
                     myCommand.CommandText = "CREATE TABLE tblASPCacheSettings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25), [Cache Directory Path] Text(255), [Enable Type Library Caching] Text(6), [Maximum Disk Cached Files] number, [Maximum Memory Cached Files] number, [Maximum Script Engines Cached] number)"
                     myCommand.ExecuteNonQuery()
 
@@ -420,7 +407,7 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tblCGIProperties([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Use New Console For Each Invocation] Text(6) ,[Impersonate User] text(6),[Time-out (hh:mm:ss)] Text(50))"
                     myCommand.ExecuteNonQuery()
 
-                    'Document -->changed text(60) to text(100) for bug 1967
+                    'Document -->changed text(60) to text(100)
                     myCommand.CommandText = "CREATE TABLE tblDefaultDocuments([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Enabled] Text(6) ,[File Name] text(255))"
                     myCommand.ExecuteNonQuery()
 
@@ -429,7 +416,7 @@ Partial Public Class DataBase
                     myCommand.ExecuteNonQuery()
 
                     'HTTP Compression -->changed text(60) to text(100) for DataBase
-                    'Compression Settings --> Bug 2018 added size for Strings
+                    'Compression Settings --> added size for Strings
                     myCommand.CommandText = "CREATE TABLE tblCompressionSettings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Enable dynamic content compression] Text(6),[Enable static content compression] text(6),[Dynamic compression before cache] text(6))"
                     myCommand.ExecuteNonQuery()
 
@@ -440,8 +427,8 @@ Partial Public Class DataBase
                     'Authorational Rules -->changed text(60) to text(100) for DataBase
                     myCommand.CommandText = "CREATE TABLE tblAnonymousAuthentication([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Enabled] Text(6), [Anonymous user identity] Text(25),[User name] text(255),[Logon Method] text(25))"
                     myCommand.ExecuteNonQuery()
-                    'Modification For BUG 1950-Basic Authentication properties contains text length changed to 255
-                    'Bug 2013 Realm is a memo field,since it will occupy many characters,change (255)->(memo)
+                    'Basic Authentication properties contains text length changed to 255
+                    'Realm is a memo field,since it will occupy many characters,change (255)->(memo)
                     myCommand.CommandText = "CREATE TABLE tblBasicAuthentication([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Enabled] Text(6), [Realm] memo,[Default Logon Domain] text(255),[Logon Method] text(25))"
                     myCommand.ExecuteNonQuery()
 
@@ -465,7 +452,6 @@ Partial Public Class DataBase
                     myCommand.CommandText = "CREATE TABLE tblISAPIFilters([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Filter Name] Text(255), [Path] Text(255),[Enabled] Text(6),[Enable Cache] Text(6),[Pre Condition] memo)"
                     myCommand.ExecuteNonQuery()
 
-                    '===================NOT TESTED FOR BUG 1950 BEGIN==========
                     'Handler Mappings Permission->changed text(10) to text(100)
                     myCommand.CommandText = "CREATE TABLE tblHandlerMapPermissions([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Read] Text(6),[Execute] Text(6),[Script] Text(6))"
                     myCommand.ExecuteNonQuery()
@@ -473,20 +459,19 @@ Partial Public Class DataBase
                     'Handler Mappings Attributes---> changed from text(50) to 255
                     myCommand.CommandText = "CREATE TABLE tblHandlerMappings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Name] memo, [Path] Text(255),[Type] Text(255),[Modules] Text(255),[Executable] Text(255),[Mapping] Text(50),[Verbs] Text(255),[Require Access] Text(20),[Allow Path Info] Text(6),[Pre Condition] Text(255),[Response Buffer Limit] number)"
                     myCommand.ExecuteNonQuery()
-                    '=========================== -------end-----------------
 
-                    '=================MODIFIED BUG 1952 TO THE 255 TO INCLUDE THEDATA,ALSO TO SEARCH THROUGH LIKE
+                    '=================MODIFIED TO THE 255 TO INCLUDE THEDATA,ALSO TO SEARCH THROUGH LIKE
                     'MIME Map Properties -->Changed text(20) to text(100)
                     myCommand.CommandText = "CREATE TABLE tblMIMETypePropeties([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[File Extension] Text(15), [MIME Type] Text(255))"
                     myCommand.ExecuteNonQuery()
 
 
-                    '1758-Modified the memo field to text field
+                    'Modified the memo field to text field
                     'Error Page Feature Settings-->Modified to the text
                     myCommand.CommandText = "CREATE TABLE tblErrorPageFeatureSettings([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Error Responses] Text(100),[Existing Response] Text(25),[Default Page Path] Text(255),[Default Page Path Type] Text(25), [Detailed More Information Link] Text(150))"
                     myCommand.ExecuteNonQuery()
 
-                    '1758-Modified the TEXT datatype for URL,FILE PATH,RELATIVE PATH
+                    'Modified the TEXT datatype for URL,FILE PATH,RELATIVE PATH
                     'Error Pages-->Modified to the text
                     myCommand.CommandText = "CREATE TABLE tblErrorPages([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Status Code] Text(20),[Sub Status Code] Text(20),[Type] Text(100),[Try to return the error file in the client language] Text(6),[Root directory path] Text(255),[Relative file path] Text(255),[File Path] Text(255),[URL] Text(255))"
                     myCommand.ExecuteNonQuery()
@@ -501,7 +486,7 @@ Partial Public Class DataBase
                     myCommand.ExecuteNonQuery()
 
                     'Common HTTP Headers Settings-->Modified data type for site index
-                    'Bug 1969 Here HTTP and Expire values are reduced to 6 char from 20
+                    'Here HTTP and Expire values are reduced to 6 char from 20
                     myCommand.CommandText = "CREATE TABLE tblCommonHTTPResponseHeaders([Server name] Text(100),[Web Site Name] Text(100),[Site Index] Text(25),[Enable HTTP keep-alive] Text(6),[Enable Expire Web content] Text(6),[Expire Web content] Text(255))"
                     myCommand.ExecuteNonQuery()
 
