@@ -43,7 +43,7 @@ Partial Public Class dataCollector
         Dim collSubdir As Object = Nothing
         Dim compAdapter As New System.Data.OleDb.OleDbDataAdapter
         ' Stays False unless the end of the Try block is reached.
-        Dim returnStatus As Boolean = False     'Project_Code Merging 1  (Changed the return status to false instead of true) - March 10th 2006
+        Dim returnStatus As Boolean = False     'Changed the return status to false instead of true - March 10th 2006
         Try
             ' The virtual-directory flag is tested first, so if both flags are set the
             ' virtual-directory tables are used. When neither is set, the row is keyed by web
@@ -252,7 +252,7 @@ Partial Public Class dataCollector
         Dim responseHeadEncoding As String = String.Empty
         Dim responseEncoding As String = String.Empty
         ' Stays False unless the insert completes.
-        Dim returnStatus As Boolean = False     'Project_Code Merging 1  (Changed the return status to false instead of true) - March 10th 2006
+        Dim returnStatus As Boolean = False     'Changed the return status to false instead of true - March 10th 2006
 
         Try
             If _isVirDirCollection = True Then
