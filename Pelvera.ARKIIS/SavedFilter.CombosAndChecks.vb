@@ -111,7 +111,7 @@ Partial Public Class SavedFilter
 
             objRS = objConn.Execute(strQuery)
 
-            'WebServer.log(1122)-Catch connection string exception and log to user defined path
+            'Catch connection string exception and log to user defined path
             If Err.Number = 0 Then
 
                 If objRS Is Nothing Then

@@ -341,7 +341,6 @@ Partial Public Class WebSites
             objBuiltinReportsData.advancedFilterWhereClause = OpenReportID
             objBuiltinReportsData.txtEnteredValue.Text = ""
             bFound = objDatabase.GetAdvancedFilterName(objBuiltinReportsData, objBuiltinReportsData.cboAdvancedFilters)
-            'Workitem: 260114
             'if the advanced filter exists then the edit and delete button will be enabled else disabled
             If bFound = True Then
                 objBuiltinReportsData.cmdEditFilter.Enabled = True

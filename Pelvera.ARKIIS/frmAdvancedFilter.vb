@@ -430,7 +430,6 @@ Public Class frmAdvancedFilter
       blnFilterModified = False
       lblBanner.Text = DESCRIPTION
       mblnFormActivated = False
-      'Fix Bug VCSD00008331
       If gAdvFilterInfo.Mode = SavedFilter.SavedFilterModeEnum.SavedFilterModeEdit Then
         txtFilterName.Text = gAdvFilterInfo.FilterName
         cboValue.Text = String.Empty

@@ -228,8 +228,6 @@ Partial Public Class frmComparisonReportsData
                 _selectedBaseLineSubTab = _objMainForm.gComparisonInfo.ReportSubCategoryName
             End If
 
-            'fix for bug 3473. 
-
             If (_selectedTab = String.Empty) Or (_selectedBaseLineSubTab = String.Empty) Then
             Else
                 ' Joins the two names only when both are present, e.g. "Web Sites Reports-ASP.NET
