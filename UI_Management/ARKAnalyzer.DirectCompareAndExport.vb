@@ -101,7 +101,7 @@ Partial Public Class ARKAnalyzer
         Dim recordsType As String = _EXPORTALL_TYPE
 
         Try
-            ' MC1479 to comparef the localfolders
+            ' To comparef the localfolders
 
             'Insert each report in to the storeReport
 
@@ -123,7 +123,6 @@ Partial Public Class ARKAnalyzer
             objreportStorageInfo.Productname = ModFunction.GetProduct
             objreportSelectionInfo.CompareResource = ToComparedResource
             objreportStorageInfo.ComparedResource = ToComparedResource
-            'MC1479
             If Not objreportStorageInfo.ReferenceFolder.Contains(Tocomparereferencefolder) Then
                 objreportStorageInfo.ReferenceFolder.Add(Tocomparereferencefolder)
             End If

@@ -71,7 +71,7 @@ Partial Public Class AnalyzerWindowfrm
                 tabFilterCount = 0
 
 
-                'Task 6009: Intializing the comparedDataset each time when "Refresh" method is performed
+                'Intializing the comparedDataset each time when "Refresh" method is performed
                 If objReportSelectionInfo IsNot Nothing Then
                     ' Empties the result dataset so a refresh never adds to the rows of an earlier
                     ' run. The three named tables are then recreated empty.
@@ -108,10 +108,9 @@ Partial Public Class AnalyzerWindowfrm
                 End If
 
 
-                'Task 6772 05-21-2012
                 If _targetFile = "Compare All" Then
 
-                    'Task 6691: Progressbar has to be disabled for "Compare All" 02-29-2012
+                    'Progressbar has to be disabled for "Compare All" 02-29-2012
                     _targetFolders = objReportSelectionInfo.GetTargetFolder()
                     objReportSelectionInfo.IsCompareAll = True
 
@@ -122,9 +121,6 @@ Partial Public Class AnalyzerWindowfrm
                         ' Cancel is checked once per folder. After it is requested, no further
                         ' folder is compared.
                         If processStatusUpdater.IsCancelRequested = False Then
-
-                            'Date: 05/21/2012
-                            'Task:6772
 
                             If objReportSelectionInfo.Productname = "ARKSP" Then
                                 Dim files() As String = Directory.GetFiles(_targetFolders(_numberOfTargetFileCount))
@@ -159,7 +155,6 @@ Partial Public Class AnalyzerWindowfrm
 
 
                             reportSelInfo.GetOutputfile = Nothing
-                            '' Development 447 (11-19-2012)
                             If _targetFile IsNot Nothing Then
                                 reportSelInfo.GetOutputfile = CompareFiles(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
                             End If
@@ -222,12 +217,11 @@ Partial Public Class AnalyzerWindowfrm
                         End If
                     Next
 
-                    '' development 447 (11-19-2012)
                     reportSelInfo.GetOutputfile = CompareFiles(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, reportSelInfo.Productname)
                     If reportSelInfo.GetOutputfile IsNot Nothing Then
                         If reportSelInfo.Iscanceled = False Then
                             ShowComparedOutput(reportSelInfo.AbsoluteReferenceFile, _targetFile, reportSelInfo.GetOutputfile)
-                            'Task 6691: Progressbar has to be disabled for "Compare All" 02-29-2012
+                            'Progressbar has to be disabled for "Compare All" 02-29-2012
                             processStatusUpdater.MarqueeStyle = False
                             tabFilterCount = 0
 
@@ -286,7 +280,6 @@ Partial Public Class AnalyzerWindowfrm
                     Next
                 End If
 
-                '' Development 447 12-05-2012
                 objReportSelectionInfo.TotalTargetRecordProcessed = _totalTargetFilesRecordProcessed
 
             End If
@@ -343,7 +336,7 @@ Partial Public Class AnalyzerWindowfrm
                 tabFilterCount = 0
 
 
-                'Task 6009: Intializing the comparedDataset each time when "Refresh" method is performed
+                'Intializing the comparedDataset each time when "Refresh" method is performed
                 If objReportSelectionInfo IsNot Nothing Then
                     objReportSelectionInfo.ComparedDataset.Tables.Clear()
                 End If
@@ -372,10 +365,9 @@ Partial Public Class AnalyzerWindowfrm
                     _targetFile = reportSelInfo.AbsoluteTargetFile
                 End If
 
-                'Task 6772 05-21-2012
                 If _targetFile = "Compare All" Then
 
-                    'Task 6691: Progressbar has to be disabled for "Compare All" 02-29-2012
+                    'Progressbar has to be disabled for "Compare All" 02-29-2012
                     _targetFolders = objReportSelectionInfo.GetTargetFolder()
                     objReportSelectionInfo.IsCompareAll = True
                     processStatusUpdater.MarqueeStyle = False
@@ -383,9 +375,6 @@ Partial Public Class AnalyzerWindowfrm
                     Dim count As Integer
                     For _numberOfTargetFileCount = 0 To _targetFolders.Count - 1
                         If processStatusUpdater.IsCancelRequested = False Then
-
-                            'Date: 05/21/2012
-                            'Task:6772
 
                             If objReportSelectionInfo.Productname = "ARKSP" Then
                                 Dim files() As String = Directory.GetFiles(_targetFolders(_numberOfTargetFileCount))
@@ -414,7 +403,6 @@ Partial Public Class AnalyzerWindowfrm
                             End If
 
 
-                            '' development 447 11-19-2012
                             reportSelInfo.GetOutputfile = Nothing
                             If _targetFile IsNot Nothing Then
                                 reportSelInfo.GetOutputfile = CompareFiles_CustomCompare(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, objReportSelectionInfo.Productname)
@@ -464,13 +452,12 @@ Partial Public Class AnalyzerWindowfrm
                         End If
                     Next
 
-                    '' development 447 11-19-2012
                     reportSelInfo.GetOutputfile = CompareFiles_CustomCompare(reportSelInfo.AbsoluteReferenceFile, _targetFile, Nothing, reportSelInfo.Productname)
 
                     If reportSelInfo.GetOutputfile IsNot Nothing Then
                         If reportSelInfo.Iscanceled = False Then
                             ShowComparedOutput(reportSelInfo.AbsoluteReferenceFile, _targetFile, reportSelInfo.GetOutputfile)
-                            'Task 6691: Progressbar has to be disabled for "Compare All" 02-29-2012
+                            'Progressbar has to be disabled for "Compare All" 02-29-2012
                             processStatusUpdater.MarqueeStyle = False
                             tabFilterCount = 0
 
@@ -523,7 +510,6 @@ Partial Public Class AnalyzerWindowfrm
                 End If
 
 
-                ' Development 447 12-05-2012
                 objReportSelectionInfo.TotalTargetRecordProcessed = _totalTargetFilesRecordProcessed
             End If
 
