@@ -53,8 +53,8 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectTrustData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim x2 As ConfigurationSection = Nothing
-                Dim ds As System.Object = Nothing
+                Dim trustSection As ConfigurationSection = Nothing
+                Dim trustCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
@@ -64,9 +64,9 @@ Partial Public Class Common
                     Sman = ServerManager.OpenRemote(_serverName)
                     ' GetWebConfiguration returns the site root configuration. GetSection
                     ' returns the section with values inherited from parent levels merged in.
-                    x2 = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/trust")
-                    ds = New dataCollector(x2, _serverName, siteName, siteId, False, "", "", True, False, False, False)
-                    ds.getTrustProperties(cnDB)
+                    trustSection = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/trust")
+                    trustCollector = New dataCollector(trustSection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    trustCollector.getTrustProperties(cnDB)
                     ' Cancellation is polled only after getTrustProperties has returned, so a
                     ' request takes effect between sections rather than during one.
                     If processStatusUpdater.IsCancelRequested Then
@@ -97,8 +97,8 @@ Partial Public Class Common
                     ' 66.67, shown as 67, and 1 of 8 gives 12.5, shown as 12. Neither count is
                     ' changed anywhere in this file.
                     processStatusUpdater.OnProcessStatusUpdate("Processing Trust data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
-                    ds = Nothing
-                    x2 = Nothing
+                    trustCollector = Nothing
+                    trustSection = Nothing
                     siteObj = Nothing
                     ' This is disposed in Finally, so the second remote connection is released
                     ' whether or not the section was read.
@@ -150,16 +150,16 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectApplicationSettingData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim X2 As ConfigurationSection = Nothing
-                Dim Ds As System.Object = Nothing
+                Dim appSettingsSection As ConfigurationSection = Nothing
+                Dim appSettingsCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
                     siteId = siteObj.Id
                     Sman = ServerManager.OpenRemote(_serverName)
-                    X2 = Sman.Sites(siteName).GetWebConfiguration.GetSection("appSettings")
-                    Ds = New dataCollector(X2, _serverName, siteName, siteId, False, "", "", True, False, False, False)
-                    Ds.getApplicationSettingProperties(cnDB)
+                    appSettingsSection = Sman.Sites(siteName).GetWebConfiguration.GetSection("appSettings")
+                    appSettingsCollector = New dataCollector(appSettingsSection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    appSettingsCollector.getApplicationSettingProperties(cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -177,11 +177,11 @@ Partial Public Class Common
                     ' A failure is logged with the site name and not rethrown. Progress is
                     ' still reported in Finally.
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectApplicationSettingData - " + siteName, ex.Message)
-                    X2 = Nothing
+                    appSettingsSection = Nothing
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Application Settings data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
-                    Ds = Nothing
-                    X2 = Nothing
+                    appSettingsCollector = Nothing
+                    appSettingsSection = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
@@ -227,16 +227,16 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectConnectionStringsData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim x2 As ConfigurationSection = Nothing
-                Dim ds As System.Object = Nothing
+                Dim connectionStringsSection As ConfigurationSection = Nothing
+                Dim connectionStringsCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
                     siteId = siteObj.Id
                     Sman = ServerManager.OpenRemote(_serverName)
-                    x2 = Sman.Sites(siteName).GetWebConfiguration.GetSection("connectionStrings")
-                    ds = New dataCollector(x2, _serverName, siteName, siteId, False, "", "", True, False, False, False)
-                    ds.getConnectionStringsProperties(cnDB)
+                    connectionStringsSection = Sman.Sites(siteName).GetWebConfiguration.GetSection("connectionStrings")
+                    connectionStringsCollector = New dataCollector(connectionStringsSection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    connectionStringsCollector.getConnectionStringsProperties(cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -254,8 +254,8 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectConnectionStringsData - " + siteName, ex.Message)
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Connection Strings data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
-                    ds = Nothing
-                    x2 = Nothing
+                    connectionStringsCollector = Nothing
+                    connectionStringsSection = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
@@ -377,16 +377,16 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectPagesData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim x2 As ConfigurationSection = Nothing
-                Dim ds As System.Object = Nothing
+                Dim pagesSection As ConfigurationSection = Nothing
+                Dim pagesCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
                     siteId = siteObj.Id
                     Sman = ServerManager.OpenRemote(_serverName)
-                    x2 = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/pages")
-                    ds = New dataCollector(x2, _serverName, siteName, siteId, False, "", "", True, False, False, False)
-                    ds.getPagesProperties(cnDB)
+                    pagesSection = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/pages")
+                    pagesCollector = New dataCollector(pagesSection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    pagesCollector.getPagesProperties(cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -405,8 +405,8 @@ Partial Public Class Common
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Error Pages data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
 
-                    ds = Nothing
-                    x2 = Nothing
+                    pagesCollector = Nothing
+                    pagesSection = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
@@ -453,8 +453,8 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectProviderData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim x2 As Microsoft.Web.Administration.Configuration = Nothing
-                Dim ds As System.Object = Nothing
+                Dim siteConfiguration As Microsoft.Web.Administration.Configuration = Nothing
+                Dim providerCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
@@ -462,13 +462,13 @@ Partial Public Class Common
                     Sman = ServerManager.OpenRemote(_serverName)
                     ' The whole site Configuration is kept here, because getProviderProperties
                     ' receives it and reads the sections itself.
-                    x2 = Sman.Sites(siteName).GetWebConfiguration()
+                    siteConfiguration = Sman.Sites(siteName).GetWebConfiguration()
                     ' This overload takes no section and one fewer trailing flag than the one
                     ' used by the other collection methods.
-                    ds = New dataCollector(_serverName, siteName, siteId, False, "", "", True, False, False)
+                    providerCollector = New dataCollector(_serverName, siteName, siteId, False, "", "", True, False, False)
                     ' The configuration is passed in alongside the database connection, not
                     ' given to the constructor.
-                    ds.getProviderProperties(x2, cnDB)
+                    providerCollector.getProviderProperties(siteConfiguration, cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -487,8 +487,8 @@ Partial Public Class Common
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Providers data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
 
-                    ds = Nothing
-                    x2 = Nothing
+                    providerCollector = Nothing
+                    siteConfiguration = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
@@ -534,18 +534,18 @@ Partial Public Class Common
                     ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectSessionStateData - " + selectedWebSite, ex.Message)
                     Return
                 End Try
-                Dim x2 As ConfigurationSection = Nothing
-                Dim ds As System.Object = Nothing
+                Dim sessionStateSection As ConfigurationSection = Nothing
+                Dim sessionStateCollector As System.Object = Nothing
                 Dim Sman As ServerManager = Nothing
                 Try
                     siteName = siteObj.Name
                     siteId = siteObj.Id
                     Sman = ServerManager.OpenRemote(_serverName)
-                    x2 = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/sessionState")
-                    ds = New dataCollector(x2, _serverName, siteName, siteId, False, "", "", True, False, False, False)
+                    sessionStateSection = Sman.Sites(siteName).GetWebConfiguration.GetSection("system.web/sessionState")
+                    sessionStateCollector = New dataCollector(sessionStateSection, _serverName, siteName, siteId, False, "", "", True, False, False, False)
                     ' Cancellation is polled after the session state values are stored, as in
                     ' the other methods.
-                    ds.getSessionStateProperties(cnDB)
+                    sessionStateCollector.getSessionStateProperties(cnDB)
                     If processStatusUpdater.IsCancelRequested Then
                         processStatusUpdater.CancelProcess()
                         If (isCanceled = True) Then
@@ -564,8 +564,8 @@ Partial Public Class Common
                 Finally
                     processStatusUpdater.OnProcessStatusUpdate("Processing Session data for '" + siteName + "'", CType((CountSelectedSite / SiteCountForSelectedSite) * 100, Int32))
 
-                    ds = Nothing
-                    x2 = Nothing
+                    sessionStateCollector = Nothing
+                    sessionStateSection = Nothing
                     siteObj = Nothing
                     If Sman IsNot Nothing Then Sman.Dispose()
                     Sman = Nothing
