@@ -367,8 +367,6 @@ Error_handler:
 
             If AddFieldNamewithSetBracesforObject = True Then
                 allField = aFieldList
-            Else
-                allField = allField
             End If
 
         Catch exp As Exception

@@ -58,8 +58,6 @@ Partial Public Class DataBase
             End If
             If bFlag = True Then
                 allField = newFields
-            Else
-                allField = allField
             End If
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("DataBase", "AddFieldNamewithSetBraces", ex.Message)

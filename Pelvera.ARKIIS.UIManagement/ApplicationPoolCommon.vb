@@ -107,7 +107,6 @@ Public Class ApplicationPoolCommon
             ' previous call left it.
             Select Case Me._topSelectedTabName
                 Case "General"
-                    tableName = tableName
                     reportID = "129"
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                     '-----Apply Advanced filter----
@@ -138,7 +137,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "CPU"
-                    tableName = tableName
                     reportID = "130"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
@@ -160,7 +158,6 @@ Public Class ApplicationPoolCommon
                     End If
                 Case "Process Model"
                     appPoolTabVisible = False
-                    tableName = tableName
                     reportID = "131"
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                     '-----Apply Advanced filter----
@@ -181,7 +178,6 @@ Public Class ApplicationPoolCommon
                     End If
                 Case "Process Orphaning"
                     appPoolTabVisible = False
-                    tableName = tableName
                     reportID = "132"
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                     '-----Apply Advanced filter----
@@ -201,7 +197,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "Rapid Fail Protection"
-                    tableName = tableName
                     reportID = "133"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
@@ -227,7 +222,6 @@ Public Class ApplicationPoolCommon
                     Me._bottomSelectedTabName = bottomSelectedTabName
                     Select Case Me._bottomSelectedTabName
                         Case "General"
-                            tableName = tableName
                             reportID = "134"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                             '-----Apply Advanced filter----
@@ -250,7 +244,6 @@ Public Class ApplicationPoolCommon
                                 End If
                             End If
                         Case "Periodic Restart"
-                            tableName = tableName
                             reportID = "135"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                             '-----Apply Advanced filter----
@@ -270,7 +263,6 @@ Public Class ApplicationPoolCommon
                                 End If
                             End If
                         Case "Recycling EventLog"
-                            tableName = tableName
                             reportID = "136"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName)
                             '-----Apply Advanced filter----
@@ -300,11 +292,8 @@ Public Class ApplicationPoolCommon
             ' because its start must be at least 1; the Catch logs it.
             advNewQuery = Mid(advNewQuery, InStr(advNewQuery, "where"))
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             tableNameforSelectedField = tableName
-            reportID = reportID
             refreshServerName = _serverName
             advancedFilterWhereClause = advNewQuery
         Catch ex As Exception
@@ -351,7 +340,6 @@ Public Class ApplicationPoolCommon
 
             Select Case Me._topSelectedTabName
                 Case "General"
-                    tableName = tableName
                     selectedReportID = "137"
                     appPoolTabVisible = False
                     ' The pool condition is part of _currentQuery here, so unlike the server-level
@@ -372,7 +360,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "CPU"
-                    tableName = tableName
                     selectedReportID = "138"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
@@ -391,7 +378,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "Process Model"
-                    tableName = tableName
                     selectedReportID = "139"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
@@ -410,7 +396,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "Process Orphaning"
-                    tableName = tableName
                     selectedReportID = "140"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
@@ -429,7 +414,6 @@ Public Class ApplicationPoolCommon
                         End If
                     End If
                 Case "Rapid Fail Protection"
-                    tableName = tableName
                     selectedReportID = "141"
                     appPoolTabVisible = False
                     Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
@@ -451,7 +435,6 @@ Public Class ApplicationPoolCommon
                     Me._bottomSelectedTabName = bottomSelectedTabName
                     Select Case Me._bottomSelectedTabName
                         Case "General"
-                            tableName = tableName
                             selectedReportID = "142"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
                                                   " AND [Application Pool Name]= " & objDB.Quotes(selectedAppPool)
@@ -469,7 +452,6 @@ Public Class ApplicationPoolCommon
                                 End If
                             End If
                         Case "Periodic Restart"
-                            tableName = tableName
                             selectedReportID = "143"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
                                                                 " AND [Application Pool Name]= " & objDB.Quotes(selectedAppPool)
@@ -487,7 +469,6 @@ Public Class ApplicationPoolCommon
                                 End If
                             End If
                         Case "Recycling EventLog"
-                            tableName = tableName
                             selectedReportID = "144"
                             Me._currentQuery = "Select " & fields & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & _
                                                 " AND [Application Pool Name]= " & objDB.Quotes(selectedAppPool)
@@ -511,9 +492,7 @@ Public Class ApplicationPoolCommon
             ' The resulting where clause also carries the [Application Pool Name] condition.
             advNewQuery = Mid(advNewQuery, InStr(advNewQuery, "where"))
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             tableNameforSelectedField = tableName
             ' selectedReportID starts empty, so an unmatched tab returns an empty reportID instead
             ' of the caller's value.

@@ -289,8 +289,6 @@ Partial Public Class Common
             End Select
 
             IsBuiltinReportsSelected = True
-            _serverName = _serverName
-            BuiltinReportsTabName = BuiltinReportsTabName
 
             ' For the joined tabs, only one table (asp) is counted as the sign that data exists
             ' for this server.

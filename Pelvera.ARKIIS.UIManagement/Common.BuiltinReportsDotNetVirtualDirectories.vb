@@ -203,8 +203,6 @@ Partial Public Class Common
                     fieldNames = Strings.Split(mainTable, ",")
             End Select
             IsBuiltinReportsSelected = True
-            _serverName = _serverName
-            BuiltinReportsTabName = BuiltinReportsTabName
             ' The status window is started only when the server has no rows in ServerTable yet.
             query = "select count(*) from " & ServerTable & " where [Server name] = " & database.Quotes(_serverName)
             If database.NumberOfRecords(query, _DotNetMDBName) = 0 Then

@@ -246,9 +246,6 @@ Partial Public Class Common
             sqlCount = "select count(*) from " & parentTableName & " where [Server name] = " & db.Quotes(_serverName)
             IsBuiltinReportsSelected = True
 
-            ' These self-assignments have no effect.
-            _serverName = _serverName
-            BuiltinReportsTabName = BuiltinReportsTabName
             If db.NumberOfRecords(sqlCount, _webSiteMDBName) = 0 Then
                 ' A new progress indicator is created for each load, and isCanceled is reset
                 ' before it starts so a cancel from an earlier run does not carry over.

@@ -83,7 +83,6 @@ Partial Public Class Common
                     ' untouched and returns an empty reportID. In that case _currentQuery
                     ' keeps its previous value, and that value is passed back as currentQuery.
                     If _bottomSelectedTabName = "General" Then
-                        tableName = tableName
                         ' Report IDs 173 to 186 each key the saved filters of one tab or
                         ' sub-tab. Giving two branches the same ID would make them share
                         ' filters.
@@ -111,7 +110,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Batch" Then
-                        tableName = tableName
                         tmpReportID = "174"
                         _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                         If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -125,7 +123,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Behavior" Then
-                        tableName = tableName
                         tmpReportID = "175"
                         _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                         If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -153,7 +150,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "176"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -178,7 +174,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "177"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -203,7 +198,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "178"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -228,7 +222,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "179"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -255,7 +248,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "180"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -280,7 +272,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "181"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -305,7 +296,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "182"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -336,7 +326,6 @@ Partial Public Class Common
                     ' As with Compilation, a sub-tab other than these three loads nothing and
                     ' returns an empty reportID.
                     If _bottomSelectedTabName = "DotNet Profile" Then
-                        tableName = tableName
                         tmpReportID = "183"
                         _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                         If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -350,7 +339,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "DotNet Roles" Then
-                        tableName = tableName
                         tmpReportID = "184"
                         _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                         If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -364,7 +352,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "DotNet Users" Then
-                        tableName = tableName
                         tmpReportID = "185"
                         _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                         If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -390,7 +377,6 @@ Partial Public Class Common
                         End If
                     End If
 
-                    tableName = tableName
                     tmpReportID = "186"
                     _currentQuery = "Select distinct " & tmpColumn & " from " & (tableName) & " where [Server name] = " & tmpMDB.Quotes(_serverName) & " AND [Site Index] = " & tmpMDB.Quotes(serverNameTmpWebsiteID)
                     If tmpMDB.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & tmpMDB.Quotes(tmpReportID) & " AND [Report Type] = " & tmpMDB.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -420,9 +406,7 @@ Partial Public Class Common
             ' These ByRef outputs are assigned only when no exception occurs. resultQuery may
             ' already have been set inside the branches above.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             tableNameforSelectedField = tableName
             reportID = tmpReportID
             refreshServerName = _serverName

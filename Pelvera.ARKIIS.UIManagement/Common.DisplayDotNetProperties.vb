@@ -100,7 +100,6 @@ Partial Public  Class Common
                     ' and reportID empty, even though collection above may already have run.
                     Select Case _bottomSelectedTabName
                         Case "General"
-                            tableName = tableName
                             ' The report number keys this tab's saved filter in
                             ' tblQuickAndAdvancedFilter, together with Report Type "0". Numbers 30
                             ' to 43 are each used by one tab only; reusing a number would make two
@@ -138,7 +137,6 @@ Partial Public  Class Common
                                 End If
                             End If
                         Case "Batch"
-                            tableName = tableName
                             reportNo = "31"
                             If _isGroupLevel Then
                                 _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -160,7 +158,6 @@ Partial Public  Class Common
                                 End If
                             End If
                         Case "Behavior"
-                            tableName = tableName
                             reportNo = "32"
                             If _isGroupLevel Then
                                 _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -200,7 +197,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "33"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -236,7 +232,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "34"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -272,7 +267,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "35"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -308,7 +302,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "36"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -344,7 +337,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "37"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -380,7 +372,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "38"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -416,7 +407,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "39"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -457,7 +447,6 @@ Partial Public  Class Common
 
                     Select Case _bottomSelectedTabName
                         Case "DotNet Profile"
-                            tableName = tableName
                             reportNo = "40"
                             If _isGroupLevel Then
                                 _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -479,7 +468,6 @@ Partial Public  Class Common
                                 End If
                             End If
                         Case "DotNet Roles"
-                            tableName = tableName
                             reportNo = "41"
                             If _isGroupLevel Then
                                 _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -501,7 +489,6 @@ Partial Public  Class Common
                                 End If
                             End If
                         Case "DotNet Users"
-                            tableName = tableName
                             reportNo = "42"
                             If _isGroupLevel Then
                                 _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -538,7 +525,6 @@ Partial Public  Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNo = "43"
                     If _isGroupLevel Then
                         _currentQuery = "Select " & SelectedFields & " from " & tableName
@@ -577,7 +563,6 @@ Partial Public  Class Common
                 wherequery = ""
             End If
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
             serverName = _serverName
             tableNameforSelectedField = tableName

@@ -94,7 +94,6 @@ Partial Public Class Common
                     ' _currentQuery then keeps whatever an earlier call left in it.
                     Select Case _bottomSelectedTabName
                         Case "General"
-                            tableName = tableName
                             reportNumber = "72"
                             ' Both the directory name and the tree image key must equal "Virtual
                             ' Directories" to treat the node as the root. That case lists every
@@ -145,7 +144,6 @@ Partial Public Class Common
                             End If
                         ' Batch repeats the General steps with report number "73".
                         Case "Batch"
-                            tableName = tableName
                             reportNumber = "73"
                             If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                                 _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -178,7 +176,6 @@ Partial Public Class Common
                             End If
                         ' Behavior repeats the General steps with report number "74".
                         Case "Behavior"
-                            tableName = tableName
                             reportNumber = "74"
                             If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                                 _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -215,7 +212,6 @@ Partial Public Class Common
                 ' number is set before the load check here; that order has no effect on the load.
                 Case "Globalization"
 
-                    tableName = tableName
                     reportNumber = "75"
                     bottomtabVisible = False
                     ' Same load check as Compilation: it runs only when the site has no rows in
@@ -275,7 +271,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "76"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -322,7 +317,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "77"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -368,7 +362,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "78"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -416,7 +409,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "79"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -463,7 +455,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "80"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -510,7 +501,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     reportNumber = "81"
                     If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                         _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -562,7 +552,6 @@ Partial Public Class Common
                         ' DotNet Profile is report "82", with the root and directory split as in
                         ' Compilation.
                         Case "DotNet Profile"
-                            tableName = tableName
                             reportNumber = "82"
                             If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                                 _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -595,7 +584,6 @@ Partial Public Class Common
                             End If
                         ' DotNet Roles is report "83", with the same steps as DotNet Profile.
                         Case "DotNet Roles"
-                            tableName = tableName
                             reportNumber = "83"
                             If dirname1 = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                                 _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
@@ -666,7 +654,6 @@ Partial Public Class Common
                 ' load check, which does not use it.
                 Case "Session State"
 
-                    tableName = tableName
                     reportNumber = "85"
                     bottomtabVisible = False
                     If db.NumberOfRecords("select count(*) from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex) & "", MDBName) = 0 Then
@@ -727,10 +714,8 @@ Partial Public Class Common
             ' The caller gets the unfiltered base query even when a saved filter produced the
             ' grid's rows. resultQuery carries the filtered one.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
-            ' The table name is passed through unchanged; each case assigns it to itself.
+            ' The table name is passed through unchanged.
             tableNameforSelectedField = tableName
             ' This is empty when the bottom tab matched DotNet Users or Case Else under Providers,
             ' or when no case matched.

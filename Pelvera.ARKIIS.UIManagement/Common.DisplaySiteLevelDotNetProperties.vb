@@ -69,7 +69,6 @@ Partial Public Class Common
                         End If
                     End If
                     If _bottomSelectedTabName = "General" Then
-                        tableName = tableName
                         ' Report IDs 115 to 128 are fixed per tab and sub-tab. Together with
                         ' Report Type "0", they are the key for saved filters in
                         ' tblQuickAndAdvancedFilter.
@@ -87,7 +86,6 @@ Partial Public Class Common
                             objOutlookCommon.ReadRecord(resultQuery, datagrid, MDBName)
                         End If
                     ElseIf _bottomSelectedTabName = "Batch" Then
-                        tableName = tableName
                         dbReportID = "116"
                         _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                         If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -98,7 +96,6 @@ Partial Public Class Common
                             objOutlookCommon.ReadRecord(resultQuery, datagrid, MDBName)
                         End If
                     ElseIf _bottomSelectedTabName = "Behavior" Then
-                        tableName = tableName
                         dbReportID = "117"
                         _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                         If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -122,7 +119,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "118"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -147,7 +143,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "119"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -169,7 +164,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "120"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -191,7 +185,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "121"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -214,7 +207,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "122"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -237,7 +229,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "123"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -259,7 +250,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "124"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -285,7 +275,6 @@ Partial Public Class Common
                     ' Reports 125 to 127 pick the profile, roles or users provider view. Any other
                     ' sub-tab name loads nothing.
                     If _bottomSelectedTabName = "DotNet Profile" Then
-                        tableName = tableName
                         dbReportID = "125"
                         _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                         If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -296,7 +285,6 @@ Partial Public Class Common
                             objOutlookCommon.ReadRecord(resultQuery, datagrid, MDBName)
                         End If
                     ElseIf _bottomSelectedTabName = "DotNet Roles" Then
-                        tableName = tableName
                         dbReportID = "126"
                         _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                         If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -307,7 +295,6 @@ Partial Public Class Common
                             objOutlookCommon.ReadRecord(resultQuery, datagrid, MDBName)
                         End If
                     ElseIf _bottomSelectedTabName = "DotNet Users" Then
-                        tableName = tableName
                         dbReportID = "127"
                         _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                         If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -330,7 +317,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     dbReportID = "128"
                     _currentQuery = "Select distinct " & fieldNames & " from " & tableName & " where [Server name] = " & objOutlookCommon.Quotes(_serverName) & " AND [Site Index] = '" & siteIndex & "'"
                     If objOutlookCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & objOutlookCommon.Quotes(dbReportID) & " AND [Report Type] = " & objOutlookCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -355,9 +341,7 @@ Partial Public Class Common
             ' This returns the unfiltered query even when a saved filter was applied. resultQuery
             ' carries the query actually shown.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             ' The caller receives the table name it passed in, because no branch changes it.
             tableNameforSelectedField = tableName
             ' This is empty when no sub-tab branch matched under Compilation or Providers.

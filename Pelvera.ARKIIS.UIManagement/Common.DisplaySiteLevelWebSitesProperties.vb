@@ -64,7 +64,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "86"
                     columns = "*"
                     ' Base query for this report. It is built before the filter check because the
@@ -109,7 +108,6 @@ Partial Public Class Common
                     ' The data collection above still runs for the top tab.
                     Select Case _bottomSelectedTabName
                         Case "Behavior"
-                            tableName = tableName
                             selectedReportID = "87"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -127,7 +125,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Debugging"
-                            tableName = tableName
                             selectedReportID = "88"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -141,7 +138,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Session"
-                            tableName = tableName
                             selectedReportID = "89"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -155,7 +151,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Limits"
-                            tableName = tableName
                             selectedReportID = "90"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -169,7 +164,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Cache"
-                            tableName = tableName
                             selectedReportID = "91"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -183,7 +177,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Com Plus"
-                            tableName = tableName
                             selectedReportID = "92"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -213,7 +206,6 @@ Partial Public Class Common
                     ' outer Select.
                     Select Case _bottomSelectedTabName
                         Case "Anonymous Authentication"
-                            tableName = tableName
                             selectedReportID = "93"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -227,7 +219,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Basic Authentication"
-                            tableName = tableName
                             selectedReportID = "94"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -241,7 +232,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Windows Authentication"
-                            tableName = tableName
                             selectedReportID = "95"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -255,7 +245,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Digest Authentication"
-                            tableName = tableName
                             selectedReportID = "96"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -269,7 +258,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Client Certificate Map Authentication"
-                            tableName = tableName
                             selectedReportID = "97"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -283,7 +271,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Forms Authentication"
-                            tableName = tableName
                             selectedReportID = "98"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -308,7 +295,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "99"
                     bottomtabVisible = False
                     ' bottomtabVisible is already set above, before the query runs, so it stays
@@ -333,7 +319,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "100"
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                     If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -359,7 +344,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "101"
                     bottomtabVisible = False
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
@@ -382,7 +366,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "102"
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                     If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -412,7 +395,6 @@ Partial Public Class Common
                         ' Same label as the top-level General tab, but a different report ID: 103
                         ' here against 86. Saved filters for the two stay separate.
                         Case "General"
-                            tableName = tableName
                             selectedReportID = "103"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -426,7 +408,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Error Page"
-                            tableName = tableName
                             selectedReportID = "104"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -449,7 +430,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "105"
                     bottomtabVisible = False
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
@@ -477,7 +457,6 @@ Partial Public Class Common
                     End If
                     Select Case _bottomSelectedTabName
                         Case "Permission"
-                            tableName = tableName
                             selectedReportID = "106"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -493,7 +472,6 @@ Partial Public Class Common
                         ' Matches the bottom tab name only; a top tab of "Handler Mappings" alone
                         ' does not pick this sub-tab.
                         Case "Handler Mappings"
-                            tableName = tableName
                             selectedReportID = "107"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -521,7 +499,6 @@ Partial Public Class Common
                     ' is the other choice, with report ID 108.
                     Select Case _bottomSelectedTabName
                         Case "Common Headers"
-                            tableName = tableName
                             selectedReportID = "108"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -535,7 +512,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "HTTP Response Headers"
-                            tableName = tableName
                             selectedReportID = "109"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -558,7 +534,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "110"
                     bottomtabVisible = False
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
@@ -581,7 +556,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "111"
                     bottomtabVisible = False
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
@@ -604,7 +578,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     selectedReportID = "112"
                     bottomtabVisible = False
                     _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
@@ -632,7 +605,6 @@ Partial Public Class Common
                     ' bottom tab name leaves the grid unchanged.
                     Select Case _bottomSelectedTabName
                         Case "Caching General"
-                            tableName = tableName
                             selectedReportID = "113"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -646,7 +618,6 @@ Partial Public Class Common
                                 End If
                             End If
                         Case "Caching Profile"
-                            tableName = tableName
                             selectedReportID = "114"
                             _currentQuery = "Select " & columns & " from " & tableName & " where [Server name] = " & database.Quotes(_serverName) & " AND [Site Index] = '" & escapedSiteIndex & "'"
                             If database.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & database.Quotes(selectedReportID) & " AND [Report Type] = " & database.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then

@@ -99,7 +99,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     ' The report ID keys the saved filter lookup and is returned as reportID. Each
                     ' tab and sub-tab has its own, from 145 to 172, so two reports given one ID
                     ' would share a saved filter.
@@ -153,7 +152,6 @@ Partial Public Class Common : Implements ISchedule
                     ' leaves repID empty. bottomtabVisible is never set for the sub-tab groups, so
                     ' it keeps the caller's value.
                     If _bottomSelectedTabName = "Behavior" Then
-                        tableName = tableName
                         repID = "146"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -169,7 +167,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Debugging" Then
-                        tableName = tableName
                         ' Debugging reads tblApplicationASPDebuggingSettings under report 147.
                         repID = "147"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -186,7 +183,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Session" Then
-                        tableName = tableName
                         ' Session reads tblApplicationASPSessionSettings under report 148.
                         repID = "148"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -203,7 +199,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Limits" Then
-                        tableName = tableName
                         ' Limits reads tblApplicationASPLimitsSettings under report 149.
                         repID = "149"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -220,7 +215,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Cache" Then
-                        tableName = tableName
                         ' Cache reads tblApplicationASPCacheSettings under report 150.
                         repID = "150"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -237,7 +231,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Com Plus" Then
-                        tableName = tableName
                         ' The caption must match "Com Plus" exactly, including the space.
                         repID = "151"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -270,7 +263,6 @@ Partial Public Class Common : Implements ISchedule
                         End If
                     End If
                     If _bottomSelectedTabName = "Anonymous Authentication" Then
-                        tableName = tableName
                         repID = "152"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -286,7 +278,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Basic Authentication" Then
-                        tableName = tableName
                         ' Basic Authentication, report 153, follows the same saved-filter rule as
                         ' the other sub-tabs.
                         repID = "153"
@@ -304,7 +295,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Windows Authentication" Then
-                        tableName = tableName
                         ' Windows Authentication uses report 154.
                         repID = "154"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -321,7 +311,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Digest Authentication" Then
-                        tableName = tableName
                         ' Digest Authentication uses report 155.
                         repID = "155"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -338,7 +327,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Client Certificate Map Authentication" Then
-                        tableName = tableName
                         ' The unfiltered read uses the short table name
                         ' tblApplicationClntCertMapAuthentication.
                         repID = "156"
@@ -356,7 +344,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Forms Authentication" Then
-                        tableName = tableName
                         ' Forms Authentication uses report 157, the last of the authentication
                         ' group.
                         repID = "157"
@@ -386,7 +373,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "158"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -416,7 +402,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "159"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -444,7 +429,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "160"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -472,7 +456,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "161"
                     ' The same query as the other tabs, split across lines; the where text must
                     ' stay in lower case because it is searched for after the Select.
@@ -511,7 +494,6 @@ Partial Public Class Common : Implements ISchedule
                     ' told apart only by being inside this case, and it has its own report 162 and
                     ' table.
                     If _bottomSelectedTabName = "General" Then
-                        tableName = tableName
                         repID = "162"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -527,7 +509,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Error Page" Then
-                        tableName = tableName
                         ' The "Error Page" sub-tab reads tblApplicationErrorPages under report
                         ' 163, separate from the feature settings sub-tab.
                         repID = "163"
@@ -557,7 +538,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "164"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -590,7 +570,6 @@ Partial Public Class Common : Implements ISchedule
                         End If
                     End If
                     If _bottomSelectedTabName = "Permission" Then
-                        tableName = tableName
                         repID = "165"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -606,7 +585,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Handler Mappings" Then
-                        tableName = tableName
                         ' The "Handler Mappings" sub-tab reads tblApplicationHandlerMappings under
                         ' report 166.
                         repID = "166"
@@ -641,7 +619,6 @@ Partial Public Class Common : Implements ISchedule
                         End If
                     End If
                     If _bottomSelectedTabName = "Common Headers" Then
-                        tableName = tableName
                         repID = "167"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -657,7 +634,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "HTTP Response Headers" Then
-                        tableName = tableName
                         ' The "HTTP Response Headers" sub-tab reads
                         ' tblApplicationHTTPResponseHeaders under report 168.
                         repID = "168"
@@ -688,7 +664,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "169"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -716,7 +691,6 @@ Partial Public Class Common : Implements ISchedule
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     repID = "170"
                     _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                     If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -748,7 +722,6 @@ Partial Public Class Common : Implements ISchedule
                         End If
                     End If
                     If _bottomSelectedTabName = "Caching General" Then
-                        tableName = tableName
                         repID = "171"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
                         If DBCommon.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & DBCommon.Quotes(repID) & " AND [Report Type] = " & DBCommon.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -764,7 +737,6 @@ Partial Public Class Common : Implements ISchedule
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Caching Profile" Then
-                        tableName = tableName
                         ' Caching Profile reads tblApplicationCachingProfile under report 172.
                         repID = "172"
                         _currentQuery = "Select distinct " & selectedfield & " from " & tableName & " where [Server name] = " & DBCommon.Quotes(_serverName) & " AND [Site Index] = " & DBCommon.Quotes(selectedSiteIDs)
@@ -794,9 +766,7 @@ Partial Public Class Common : Implements ISchedule
             ' The base query is returned without the saved filter; resultQuery carries the
             ' filtered form when a filter was applied.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             ' Returns the caller's tableName, the same table _currentQuery was built on.
             tableNameforSelectedField = tableName
             ' Empty when an unknown sub-tab was selected.

@@ -88,8 +88,6 @@ Partial Public Class Common
                                 processStatusUpdater = Nothing
                             End If
                         End If
-                        'Set the view as default
-                        tableName = tableName
                         ' Report ID for the General view.
                         reportType = "1"
                         strwhere = "*"
@@ -167,8 +165,6 @@ Partial Public Class Common
                     ' had from the previous call.
                     Select Case _bottomSelectedTabName
                         Case "Behavior"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Behavior, the key for this view's saved filters.
                             reportType = "2"
                             strwhere = "*"
@@ -202,8 +198,6 @@ Partial Public Class Common
                             End If
 
                         Case "Debugging"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Debugging.
                             reportType = "3"
                             strwhere = "*"
@@ -235,8 +229,6 @@ Partial Public Class Common
                             End If
 
                         Case "Session"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Session.
                             reportType = "4"
                             strwhere = "*"
@@ -268,8 +260,6 @@ Partial Public Class Common
                             End If
 
                         Case "Limits"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Limits.
                             reportType = "5"
                             strwhere = "*"
@@ -301,8 +291,6 @@ Partial Public Class Common
                             End If
 
                         Case "Cache"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Cache.
                             reportType = "6"
                             strwhere = "*"
@@ -334,8 +322,6 @@ Partial Public Class Common
                             End If
 
                         Case "Com Plus"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for ASP Com Plus.
                             reportType = "7"
                             strwhere = "*"
@@ -394,8 +380,6 @@ Partial Public Class Common
                     ' empty.
                     Select Case _bottomSelectedTabName
                         Case "Anonymous Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Anonymous Authentication.
                             reportType = "8"
                             strwhere = "*"
@@ -427,8 +411,6 @@ Partial Public Class Common
                             End If
 
                         Case "Basic Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Basic Authentication.
                             reportType = "9"
                             strwhere = "*"
@@ -460,8 +442,6 @@ Partial Public Class Common
                             End If
 
                         Case "Windows Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Windows Authentication.
                             reportType = "10"
                             strwhere = "*"
@@ -493,8 +473,6 @@ Partial Public Class Common
                             End If
 
                         Case "Digest Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Digest Authentication.
                             reportType = "11"
                             strwhere = "*"
@@ -526,8 +504,6 @@ Partial Public Class Common
                             End If
 
                         Case "Client Certificate Map Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Client Certificate Map Authentication.
                             reportType = "12"
                             strwhere = "*"
@@ -558,8 +534,6 @@ Partial Public Class Common
                             End If
 
                         Case "Forms Authentication"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Forms Authentication.
                             reportType = "13"
                             strwhere = "*"
@@ -609,8 +583,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for CGI.
                     reportType = "14"
                     strwhere = "*"
@@ -659,8 +631,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for Compression.
                     reportType = "15"
                     strwhere = "*"
@@ -712,8 +682,6 @@ Partial Public Class Common
                                 processStatusUpdater = Nothing
                             End If
                         End If
-                        'Set the view as default
-                        tableName = tableName
                         ' Report ID for Default Documents.
                         reportType = "16"
                         strwhere = "*"
@@ -764,8 +732,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for Directory Browsing.
                     reportType = "17"
                     strwhere = "*"
@@ -819,8 +785,6 @@ Partial Public Class Common
                     ' Each case below then writes the field again with the name it matched.
                     Select Case bottomSelectedTabName
                         Case "General"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for the Error Page General sub-tab.
                             reportType = "18"
                             _bottomSelectedTabName = "General"
@@ -853,8 +817,6 @@ Partial Public Class Common
                             End If
 
                         Case "Error Page"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for the Error Page sub-tab, which has the same name as its
                             ' top tab.
                             reportType = "19"
@@ -904,8 +866,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for Failed Request Tracing.
                     reportType = "20"
                     strwhere = "*"
@@ -957,8 +917,6 @@ Partial Public Class Common
                     ' Reads the argument, not the field, as in the Error Page case.
                     Select Case bottomSelectedTabName
                         Case "Permission"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for the Handler Mappings Permission sub-tab.
                             reportType = "21"
                             _bottomSelectedTabName = "Permission"
@@ -992,8 +950,6 @@ Partial Public Class Common
                             End If
 
                         Case "Handler Mappings"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for the Handler Mappings sub-tab, which has the same name
                             ' as its top tab.
                             reportType = "22"
@@ -1049,8 +1005,6 @@ Partial Public Class Common
                     ' Reads the argument, not the field.
                     Select Case bottomSelectedTabName
                         Case "Common Headers"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Common Headers.
                             reportType = "23"
                             _bottomSelectedTabName = "Common Headers"
@@ -1084,8 +1038,6 @@ Partial Public Class Common
                             End If
 
                         Case "HTTP Response Headers"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for the HTTP Response Headers sub-tab, which has the same
                             ' name as its top tab.
                             reportType = "24"
@@ -1136,8 +1088,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for ISAPI Filters.
                     reportType = "25"
                     strwhere = "*"
@@ -1185,8 +1135,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for MIME Types.
                     reportType = "26"
                     strwhere = "*"
@@ -1233,8 +1181,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    'Set the view as default
-                    tableName = tableName
                     ' Report ID for Modules.
                     reportType = "27"
                     strwhere = "*"
@@ -1286,8 +1232,6 @@ Partial Public Class Common
                     ' Reads the argument, not the field. An unmatched name runs no query.
                     Select Case bottomSelectedTabName
                         Case "Caching General"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Caching General.
                             reportType = "28"
                             _bottomSelectedTabName = "Caching General"
@@ -1320,8 +1264,6 @@ Partial Public Class Common
                             End If
 
                         Case "Caching Profile"
-                            'Set the view as default
-                            tableName = tableName
                             ' Report ID for Caching Profile.
                             reportType = "29"
                             _bottomSelectedTabName = "Caching Profile"
@@ -1370,7 +1312,6 @@ Partial Public Class Common
 
             ' The outputs from here on are written only after a run with no exceptions.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
             serverName = _serverName
             ' tableName is not changed anywhere in this method, so this returns the caller's table

@@ -94,10 +94,8 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    ' tableName is ByVal, so assigning it here has no effect outside this method.
                     ' Every tab reads the table the caller passed; this method only chooses the
                     ' report ID and the filter scope.
-                    tableName = tableName
                     ' Report ID 44 keys the saved filters for the top-level General tab and is
                     ' returned through reportID. The site-wide and directory views share it, so
                     ' one saved filter serves both scopes.
@@ -194,7 +192,6 @@ Partial Public Class Common
 
                         ' All ASP sub-tabs read the same table with the same base query. Only the
                         ' report ID, and so the saved filter, differs between them.
-                        tableName = tableName
                         ' Report ID 45 is used by both the site-wide and directory views of
                         ' Behavior.
                         rptID = "45"
@@ -233,7 +230,6 @@ Partial Public Class Common
 
                     ElseIf _bottomSelectedTabName = "Debugging" Then
 
-                        tableName = tableName
                         ' Report ID 46 is used by both views of Debugging. Its table and base
                         ' query are the same as Behavior's.
                         rptID = "46"
@@ -271,7 +267,6 @@ Partial Public Class Common
 
                     ElseIf _bottomSelectedTabName = "Session" Then
 
-                        tableName = tableName
                         ' Report ID 47 is used by both views of Session.
                         rptID = "47"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -308,7 +303,6 @@ Partial Public Class Common
                         End If
                     ElseIf _bottomSelectedTabName = "Limits" Then
 
-                        tableName = tableName
                         ' Report ID 48 is used by both views of Limits.
                         rptID = "48"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -344,7 +338,6 @@ Partial Public Class Common
 
                         End If
                     ElseIf _bottomSelectedTabName = "Cache" Then
-                        tableName = tableName
                         ' Report ID 49 is used by both views of Cache.
                         rptID = "49"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -380,7 +373,6 @@ Partial Public Class Common
                         End If
                     ElseIf _bottomSelectedTabName = "Com Plus" Then
 
-                        tableName = tableName
                         ' Report ID 50 is used by both views of Com Plus, the last ASP sub-tab.
                         ' Any other ASP bottom tab name falls through with nothing loaded.
                         rptID = "50"
@@ -435,7 +427,6 @@ Partial Public Class Common
                     ' The names must match in full, including the word "Authentication". All six
                     ' sub-tabs read the same table.
                     If _bottomSelectedTabName = "Anonymous Authentication" Then
-                        tableName = tableName
                         ' Report ID 51 is used by both views of Anonymous Authentication.
                         rptID = "51"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -469,7 +460,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Basic Authentication" Then
-                        tableName = tableName
                         ' Report ID 52 is used by both views of Basic Authentication.
                         rptID = "52"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -502,7 +492,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Windows Authentication" Then
-                        tableName = tableName
                         ' Report ID 53 is used by both views of Windows Authentication.
                         rptID = "53"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -537,7 +526,6 @@ Partial Public Class Common
 
                         End If
                     ElseIf _bottomSelectedTabName = "Digest Authentication" Then
-                        tableName = tableName
                         ' Report ID 54 is used by both views of Digest Authentication.
                         rptID = "54"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -570,7 +558,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Client Certificate Map Authentication" Then
-                        tableName = tableName
                         ' Report ID 55 is used by both views of Client Certificate Map
                         ' Authentication.
                         rptID = "55"
@@ -605,7 +592,6 @@ Partial Public Class Common
 
                         End If
                     ElseIf _bottomSelectedTabName = "Forms Authentication" Then
-                        tableName = tableName
                         ' Report ID 56 is used by both views of Forms Authentication. An unmatched
                         ' Authentication sub-tab loads nothing.
                         rptID = "56"
@@ -651,7 +637,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     ' Report ID 57 keys the saved filters for CGI in both views.
                     rptID = "57"
                     ' Hides the bottom tab strip for a tab with no sub-tabs. From here on it is
@@ -698,7 +683,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "58"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -741,7 +725,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "59"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -783,7 +766,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "60"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -832,7 +814,6 @@ Partial Public Class Common
                     ' Report ID 61 belongs to the Error Page sub-tab named "General", not to the
                     ' top-level General tab.
                     If _bottomSelectedTabName = "General" Then
-                        tableName = tableName
                         rptID = "61"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
                             _currentQuery = "Select distinct " & felds & " from " & tableName & " where [Server name] = " & objDB.Quotes(_serverName) & " AND [Site Index] = " & objDB.Quotes(WebSitesID)
@@ -865,7 +846,6 @@ Partial Public Class Common
 
                         End If
                     ElseIf _bottomSelectedTabName = "Error Page" Then
-                        tableName = tableName
                         ' Report ID 62 belongs to the "Error Page" sub-tab under the Error Page
                         ' top tab.
                         rptID = "62"
@@ -910,7 +890,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "63"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -957,7 +936,6 @@ Partial Public Class Common
                         End If
                     End If
                     If _bottomSelectedTabName = "Permission" Then
-                        tableName = tableName
                         ' Report ID 64 is used by both views of the Permission sub-tab.
                         rptID = "64"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -992,7 +970,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Handler Mappings" Then
-                        tableName = tableName
                         ' Report ID 65 is used by both views of the Handler Mappings sub-tab.
                         rptID = "65"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1041,7 +1018,6 @@ Partial Public Class Common
                         End If
                     End If
                     If _bottomSelectedTabName = "Common Headers" Then
-                        tableName = tableName
                         ' Report ID 66 is used by both views of Common Headers.
                         rptID = "66"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1075,7 +1051,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "HTTP Response Headers" Then
-                        tableName = tableName
                         ' Report ID 67 is used by both views of the HTTP Response Headers sub-tab.
                         rptID = "67"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1118,7 +1093,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "68"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1160,7 +1134,6 @@ Partial Public Class Common
                             processStatusUpdater = Nothing
                         End If
                     End If
-                    tableName = tableName
                     rptID = "69"
                     bottomtabVisible = False
                     If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1208,7 +1181,6 @@ Partial Public Class Common
                         End If
                     End If
                     If _bottomSelectedTabName = "Caching General" Then
-                        tableName = tableName
                         ' Report ID 70 is used by both views of Caching General.
                         rptID = "70"
                         If DirectoriesName = "Virtual Directories" And TreeviewImageKey = "Virtual Directories" Then
@@ -1241,7 +1213,6 @@ Partial Public Class Common
                             End If
                         End If
                     ElseIf _bottomSelectedTabName = "Caching Profile" Then
-                        tableName = tableName
                         ' Report ID 71 is used by both views of Caching Profile. An unmatched
                         ' Output Caching sub-tab loads nothing.
                         rptID = "71"
@@ -1294,9 +1265,7 @@ Partial Public Class Common
             ' From here on the ByRef outputs are set, all after the load. An exception anywhere
             ' above skips every one of them.
             currentQuery = _currentQuery
-            resultQuery = resultQuery
             currentDBName = _currentDBName
-            _serverName = _serverName
             ' The caller gets the table that was actually queried. It is the same table that was
             ' passed in, since no case changes it.
             tableNameforSelectedField = tableName

@@ -49,10 +49,6 @@ Partial Public Class Common
                     'Collect General Data
                     setMDBPath(_MDBName, False, False)
 
-                    If _topSelectedTabName = Nothing Then
-                        _topSelectedTabName = _topSelectedTabName
-                    End If
-
                     ' Power export is tested before comparison and favourites. When several modes
                     ' are set together, only the export runs. Every case below makes the same
                     ' call, so the Select only acts as a list of accepted tab names. A tab not
@@ -442,7 +438,6 @@ Partial Public Class Common
                     ' Applications write to a store of their own rather than _MDBName. The .NET
                     ' application pass below uses _applicationDotNetMDBName in the same way.
                     setMDBPath(_applicationWebSiteMDBName, False, False)
-                    _topSelectedTabName = _topSelectedTabName
                     _IsApplicationLevel = True
 
                     If ISPowerExport Then
@@ -530,7 +525,6 @@ Partial Public Class Common
                     processStatusUpdater.CanCancel = True
                     'Collect data for Virtualdirectory
                     setMDBPath(_MDBName, False, False)
-                    _topSelectedTabName = _topSelectedTabName
 
                     ' Power export takes priority over comparison in this branch too, and each
                     ' listed tab makes the same export call.
@@ -770,7 +764,6 @@ Partial Public Class Common
                     ' .NET website data goes to _MDBName, the same store used by the web server
                     ' website pass. If both passes run, this call selects that store again.
                     setMDBPath(_MDBName, False, False)
-                    _topSelectedTabName = _topSelectedTabName
 
                     If ISPowerExport Then
                         Select Case _topSelectedTabName
@@ -1021,8 +1014,6 @@ Partial Public Class Common
                     ' the website store and the web server application store.
                     setMDBPath(_applicationDotNetMDBName, False, False)
 
-                    _topSelectedTabName = _topSelectedTabName
-
                     ' Set before collection so the shared virtual directory collectors run with
                     ' the application flag already in place. Like the web server application
                     ' branch, this one has no comparison or favourites case.
@@ -1086,7 +1077,6 @@ Partial Public Class Common
                     ' The .NET virtual directory pass uses _MDBName, just like the web server
                     ' virtual directory pass.
                     setMDBPath(_MDBName, False, False)
-                    _topSelectedTabName = _topSelectedTabName
 
                     If ISPowerExport Then
                         Select Case _topSelectedTabName

@@ -224,8 +224,6 @@ Partial Public Class Common
                 builtinFieldArray = Split(fieldNameForBuiltinReports, ",")
             End If
             IsBuiltinReportsSelected = True
-            _serverName = _serverName
-            BuiltinReportsTabName = BuiltinReportsTabName
             ' For multi-table reports tablePrefix is the first table only, so only its rows decide
             ' whether the status updater runs. An unmatched selectedReport leaves tablePrefix
             ' empty.
