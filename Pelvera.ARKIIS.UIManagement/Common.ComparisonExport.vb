@@ -199,20 +199,20 @@ Partial Public Class Common
                 ElseIf isCompareWebSiteorVirDir Then
                     _compareWebSiteorVirDir = webSiteorVirDir
 
-                    For Each appPool As String In bottomTabNames
+                    For Each bottomTabName As String In bottomTabNames
 
 
                         If isWebSiteSetting Then
                             If isWebSiteReports Then
-                                instDatabase.GetTableNameforWebSiteSettings(_topSelectedTabName, strTableName, appPool.Trim)
+                                instDatabase.GetTableNameforWebSiteSettings(_topSelectedTabName, strTableName, bottomTabName.Trim)
                             ElseIf isVirDirReports Then
-                                instDatabase.GetTableNameforVirWebSiteSettings(_topSelectedTabName, strTableName, appPool.Trim)
+                                instDatabase.GetTableNameforVirWebSiteSettings(_topSelectedTabName, strTableName, bottomTabName.Trim)
                             End If
                         ElseIf isDotNetSetting Then
                             If isWebSiteReports Then
-                                instDatabase.GetTableNameforDotNetSettings(_topSelectedTabName, strTableName, appPool.Trim)
+                                instDatabase.GetTableNameforDotNetSettings(_topSelectedTabName, strTableName, bottomTabName.Trim)
                             ElseIf isVirDirReports Then
-                                instDatabase.GetTableNameforVirDotNetSettings(_topSelectedTabName, strTableName, appPool.Trim)
+                                instDatabase.GetTableNameforVirDotNetSettings(_topSelectedTabName, strTableName, bottomTabName.Trim)
                             End If
                         End If
 
@@ -227,10 +227,10 @@ Partial Public Class Common
                             folderName = "Web Site Settings"
                             ' In the per-tab case the key is looked up by "top-tab" name. The
                             ' single-table case uses the top tab alone.
-                            PrimaryKeyName = instDatabase.GetPrimaryKeyforReports(folderName, _topSelectedTabName & "-" & appPool.Trim, dumpCase, False, "", "")
+                            PrimaryKeyName = instDatabase.GetPrimaryKeyforReports(folderName, _topSelectedTabName & "-" & bottomTabName.Trim, dumpCase, False, "", "")
                         ElseIf isDotNetSetting Then
                             folderName = "ASP.NET Settings"
-                            PrimaryKeyName = instDatabase.GetPrimaryKeyforReports(folderName, _topSelectedTabName & "-" & appPool.Trim, dumpCase, False, "", "")
+                            PrimaryKeyName = instDatabase.GetPrimaryKeyforReports(folderName, _topSelectedTabName & "-" & bottomTabName.Trim, dumpCase, False, "", "")
                         End If
 
                         If dumpCase Then
@@ -292,13 +292,13 @@ Partial Public Class Common
                     instDatabase.ComparisonReportsPath = _referenceapplicationPathforComparisonReports
                 Me.ComparisonReportsPath = _referenceapplicationPathforComparisonReports
 
-                DumpKey(strReferenceQuery, count, _MDBName, folderName, _serverNameFolder, _topTabName, appPool, isWebSiteReports, isVirDirReports, isWebSiteSetting, isDotNetSetting, dumpCase)
+                DumpKey(strReferenceQuery, count, _MDBName, folderName, _serverNameFolder, _topTabName, bottomTabName, isWebSiteReports, isVirDirReports, isWebSiteSetting, isDotNetSetting, dumpCase)
 
 
                     instDatabase.ComparisonReportsPath = _compareapplicationPathforComparisonReports
                 Me.ComparisonReportsPath = _compareapplicationPathforComparisonReports
 
-                    DumpKey(strCompareQuery, count, _MDBName, subfolderName, _serverNameFolder, _topTabName, appPool, isWebSiteReports, isVirDirReports, isWebSiteSetting, isDotNetSetting, dumpCase)
+                    DumpKey(strCompareQuery, count, _MDBName, subfolderName, _serverNameFolder, _topTabName, bottomTabName, isWebSiteReports, isVirDirReports, isWebSiteSetting, isDotNetSetting, dumpCase)
                 Next
                 End If
             End If

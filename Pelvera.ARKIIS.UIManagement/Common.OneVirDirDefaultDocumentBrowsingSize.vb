@@ -31,7 +31,7 @@ Partial Public Class Common
         Dim documentsSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
         Dim i As Integer
         Dim j As Integer
-        Dim vdSiteType As Integer
+        Dim directoryNumber As Integer
         Dim appIndex As Integer
         Dim dc As Object = Nothing
         Dim siteID As String = String.Empty
@@ -44,7 +44,7 @@ Partial Public Class Common
         ObjDb = New DataBase
         Try
             'Export can be done for application also.
-            vdSiteType = 1
+            directoryNumber = 1
             Dim totCount As Integer = (sm.Sites.Count)
             For i = 0 To totCount - 1
                 site = sm.Sites(i)
@@ -116,10 +116,10 @@ Partial Public Class Common
                         Else
                             For Each app In site.Applications
                                 ' j is one less than this application's directory count. For
-                                ' example, three directories give j = 2, so a vdSiteType of 1
+                                ' example, three directories give j = 2, so a directoryNumber of 1
                                 ' reports 50.
                                 j = app.VirtualDirectories.Count - 1
-                                vdSiteType = 1
+                                directoryNumber = 1
                                 ' Unlike the application branch, this walks every virtual
                                 ' directory of every application, so several entries can share
                                 ' one application.
@@ -134,8 +134,8 @@ Partial Public Class Common
                                             dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, True, vdname, vdpath, False, False, False, False)
                                             dc.getDefaultDocument(oConnection)
                                         End If
-                                        processStatusUpdater.OnProcessStatusUpdate("Processing Default Document data for '" & vdpath & "'", CInt(vdSiteType / j * 100))
-                                        vdSiteType = vdSiteType + 1
+                                        processStatusUpdater.OnProcessStatusUpdate("Processing Default Document data for '" & vdpath & "'", CInt(directoryNumber / j * 100))
+                                        directoryNumber = directoryNumber + 1
                                         dc = Nothing
                                     End If
                                     If processStatusUpdater.IsCancelRequested Then
@@ -214,7 +214,7 @@ Partial Public Class Common
         Dim documentsSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
         Dim i As Integer
         Dim j As Integer
-        Dim vdSiteType As Integer
+        Dim directoryNumber As Integer
         Dim appIndex As Integer
         Dim dc As Object = Nothing
         Dim siteID As String = String.Empty
@@ -223,7 +223,7 @@ Partial Public Class Common
         sm = ServerManager.OpenRemote(_serverName)
         ObjDb = New DataBase
         Try
-            vdSiteType = 1
+            directoryNumber = 1
             Dim totCount As Integer = (sm.Sites.Count)
             For i = 0 To totCount - 1
                 site = sm.Sites(i)
@@ -280,10 +280,10 @@ Partial Public Class Common
                             Next
                         Else
                             For Each app In site.Applications
-                                ' j is the directory count minus one. vdSiteType starts at 1
+                                ' j is the directory count minus one. directoryNumber starts at 1
                                 ' again for each application.
                                 j = app.VirtualDirectories.Count - 1
-                                vdSiteType = 1
+                                directoryNumber = 1
                                 For Each virdir In app.VirtualDirectories
                                     vdpath = virdir.Path
                                     If vdpath <> "/" Then
@@ -296,8 +296,8 @@ Partial Public Class Common
                                             dc = New Pelvera.ARKIIS.Reporting.dataCollector(documentsSection, _serverName, siteName, siteID, True, vdname, vdpath, False, False, False, False)
                                             dc.getDirectoryBrowsing(oConnection)
                                         End If
-                                        processStatusUpdater.OnProcessStatusUpdate("Processing Directory Browsing data for '" & vdpath & "'", CInt(vdSiteType / j * 100))
-                                        vdSiteType = vdSiteType + 1
+                                        processStatusUpdater.OnProcessStatusUpdate("Processing Directory Browsing data for '" & vdpath & "'", CInt(directoryNumber / j * 100))
+                                        directoryNumber = directoryNumber + 1
                                         dc = Nothing
                                     End If
                                     If processStatusUpdater.IsCancelRequested Then
@@ -374,7 +374,7 @@ Partial Public Class Common
         Dim sm As ServerManager = Nothing
         Dim i As Integer
         Dim j As Integer
-        Dim vdSiteType As Integer
+        Dim directoryNumber As Integer
         Dim dc As Object = Nothing
         Dim siteID As String = String.Empty
         Dim siteName As String = String.Empty
@@ -384,7 +384,7 @@ Partial Public Class Common
         sm = ServerManager.OpenRemote(_serverName)
         ObjDb = New DataBase
         Try
-            vdSiteType = 1
+            directoryNumber = 1
             Dim totCount As Integer = (sm.Sites.Count)
             For i = 0 To totCount - 1
                 site = sm.Sites(i)
@@ -397,7 +397,7 @@ Partial Public Class Common
                             ' For example, four directories give j = 3, so the first non-root
                             ' directory reports 33.
                             j = app.VirtualDirectories.Count - 1
-                            vdSiteType = 1
+                            directoryNumber = 1
                             For Each virdir In app.VirtualDirectories
                                 vdpath = virdir.Path
                                 If vdpath <> "/" Then
@@ -411,8 +411,8 @@ Partial Public Class Common
                                     End If
                                     ' Progress moves for every non-root directory, matched or
                                     ' not.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing Virtual Directorie(s) for '" & vdpath & "'", CInt((vdSiteType / j) * 100))
-                                    vdSiteType = vdSiteType + 1
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing Virtual Directorie(s) for '" & vdpath & "'", CInt((directoryNumber / j) * 100))
+                                    directoryNumber = directoryNumber + 1
                                     dc = Nothing
                                 End If
                                 ' Cancel routing is the same as in the other collectors:

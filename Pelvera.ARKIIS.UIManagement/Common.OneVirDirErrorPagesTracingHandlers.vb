@@ -32,14 +32,14 @@ Partial Public Class Common
         Dim websiteObject As Microsoft.Web.Administration.Site
         Dim webconfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim HttpErrorsSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
-        Dim VirtualDirectorydH As Integer
+        Dim siteIndex As Integer
         Dim errorpages As Object = Nothing
         Dim siteid As String = String.Empty
         Dim sitename As String = String.Empty
         Dim path1 As String
         Dim siteName1 As String
         Dim path As String
-        Dim OpenDtafObject As Object = Nothing
+        Dim dbConnection As Object = Nothing
         Dim databaseObject As DataBase = Nothing
         Dim virtualdirectoryObject1 As Microsoft.Web.Administration.VirtualDirectory
 
@@ -54,14 +54,14 @@ Partial Public Class Common
             count = ServerManagerObject.Sites.Count
             ' Sites are compared as strings, so Id 1 matches "1" but not "01". Only the first
             ' matching site is processed.
-            For VirtualDirectorydH = 0 To count - 1
-                websiteObject = ServerManagerObject.Sites(VirtualDirectorydH)
+            For siteIndex = 0 To count - 1
+                websiteObject = ServerManagerObject.Sites(siteIndex)
                 siteid = CStr(websiteObject.Id)
                 sitename = websiteObject.Name
                 If selectedWebsiteID = siteid Then
                     ' If the database does not open, nothing is collected and the method still
                     ' returns at the Exit Sub below without trying other sites.
-                    If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
+                    If databaseObject.OpenConnection(dbConnection, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
                                 ' Counts only the non-root applications, matching countValue. With
@@ -88,7 +88,7 @@ Partial Public Class Common
                                         ' fifth and tenth flags differ from the virtual-directory
                                         ' branch.
                                         errorpages = New Pelvera.ARKIIS.Reporting.dataCollector(HttpErrorsSection, _serverName, sitename, siteid, False, siteName1, path1, False, False, True, False)
-                                        errorpages.getErrorPageProperties(OpenDtafObject)
+                                        errorpages.getErrorPageProperties(dbConnection)
                                     End If
                                     ' Reported with the current entry counted, so the last status
                                     ' shows 100 percent.
@@ -105,7 +105,7 @@ Partial Public Class Common
                                         ' Power export takes precedence over comparison reports.
                                         ' Exiting here skips CloseConnection after the loops, so
                                         ' the connection is closed first.
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -145,7 +145,7 @@ Partial Public Class Common
                                             ' The fifth and tenth flags are set the other way from
                                             ' the application branch.
                                             errorpages = New Pelvera.ARKIIS.Reporting.dataCollector(HttpErrorsSection, _serverName, sitename, siteid, True, siteName1, path, False, False, False, False)
-                                            errorpages.getErrorPageProperties(OpenDtafObject)
+                                            errorpages.getErrorPageProperties(dbConnection)
                                         End If
                                         ' CInt rounds to the nearest integer, so 1/3 gives 33.
                                         processStatusUpdater.OnProcessStatusUpdate("Processing Error Pages data for '" & path & "'", CInt((directoryCounter / virtualdirectoryCount) * 100))
@@ -159,7 +159,7 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
-                                            databaseObject.CloseConnection(OpenDtafObject)
+                                            databaseObject.CloseConnection(dbConnection)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
                                                 Exit Sub
@@ -183,7 +183,7 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -203,19 +203,19 @@ Partial Public Class Common
                             Next
                         End If
                         ' Reached only when every loop finishes without a cancel.
-                        databaseObject.CloseConnection(OpenDtafObject)
+                        databaseObject.CloseConnection(dbConnection)
                     End If
                     ' Leaves after the first site whose Id matches, whether or not the database
                     ' opened.
                     Exit Sub
                 End If
-            Next VirtualDirectorydH
+            Next siteIndex
         Catch ex As System.Exception
             ' Only the message is logged, and the exception is not rethrown, so callers see a
             ' normal return.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirErrorPageData", ex.Message)
             ' Closes the connection on failure too, since the normal close above is skipped.
-            databaseObject.CloseConnection(OpenDtafObject)
+            databaseObject.CloseConnection(dbConnection)
         Finally
             ' Clears references and disposes the remote ServerManager.
             webconfiguration = Nothing
@@ -250,14 +250,14 @@ Partial Public Class Common
         Dim websiteObject As Microsoft.Web.Administration.Site
         Dim webconfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim failedRequestConfigurationSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
-        Dim VirtualDirectorydH As Integer
+        Dim siteIndex As Integer
         Dim tr As Object = Nothing
         Dim siteid As String = String.Empty
         Dim sitename As String = String.Empty
         Dim path As String
         Dim path1 As String
         Dim siteName1 As String
-        Dim OpenDtafObject As Object = Nothing
+        Dim dbConnection As Object = Nothing
         Dim databaseObject As DataBase = Nothing
         Dim virtualdirectoryObject1 As Microsoft.Web.Administration.VirtualDirectory
         Dim directoryCounter As Integer
@@ -267,12 +267,12 @@ Partial Public Class Common
         Try
             directoryCounter = 1
             count = ServerManagerObject.Sites.Count
-            For VirtualDirectorydH = 0 To count - 1
-                websiteObject = ServerManagerObject.Sites(VirtualDirectorydH)
+            For siteIndex = 0 To count - 1
+                websiteObject = ServerManagerObject.Sites(siteIndex)
                 siteid = CStr(websiteObject.Id)
                 sitename = websiteObject.Name
                 If selectedWebsiteID = siteid Then
-                    If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
+                    If databaseObject.OpenConnection(dbConnection, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
                                 ' Leaves out the root application, so progress ends at 100.
@@ -290,7 +290,7 @@ Partial Public Class Common
                                         tr = New Pelvera.ARKIIS.Reporting.dataCollector(failedRequestConfigurationSection, _serverName, sitename, siteid, False, siteName1, path1, False, False, True, False)
                                         ' Late-bound call that writes through the open database
                                         ' connection.
-                                        tr.getFailedRequestTracing(OpenDtafObject)
+                                        tr.getFailedRequestTracing(dbConnection)
                                     End If
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Failed Request Tracing Rules data for '" & path1 & "'", CInt(((countValue + 1) / applicationCount) * 100))
                                     countValue = countValue + 1
@@ -303,7 +303,7 @@ Partial Public Class Common
                                     ' depends on which report mode is active.
                                     If isCanceled = True Then
 
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -339,7 +339,7 @@ Partial Public Class Common
                                             ' Same flag pattern as the error page
                                             ' virtual-directory branch.
                                             tr = New Pelvera.ARKIIS.Reporting.dataCollector(failedRequestConfigurationSection, _serverName, sitename, siteid, True, siteName1, path, False, False, False, False)
-                                            tr.getFailedRequestTracing(OpenDtafObject)
+                                            tr.getFailedRequestTracing(dbConnection)
                                         End If
                                         processStatusUpdater.OnProcessStatusUpdate("Processing Failed Request Tracing Rules data for '" & path & "'", CInt((directoryCounter / virtualdirectoryCount) * 100))
                                         directoryCounter = directoryCounter + 1
@@ -350,7 +350,7 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
-                                            databaseObject.CloseConnection(OpenDtafObject)
+                                            databaseObject.CloseConnection(dbConnection)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
                                                 Exit Sub
@@ -374,7 +374,7 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -395,16 +395,16 @@ Partial Public Class Common
                         End If
                         ' Skipped by any cancel exit; the Finally block does not close the
                         ' connection.
-                        databaseObject.CloseConnection(OpenDtafObject)
+                        databaseObject.CloseConnection(dbConnection)
                     End If
                     ' Returns after the first site with a matching Id.
                     Exit Sub
                 End If
-            Next VirtualDirectorydH
+            Next siteIndex
         Catch ex As System.Exception
             ' Logged under this method's name; the exception is swallowed.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirFailedRequestData", ex.Message)
-            databaseObject.CloseConnection(OpenDtafObject)
+            databaseObject.CloseConnection(dbConnection)
         Finally
             webconfiguration = Nothing
 
@@ -438,14 +438,14 @@ Partial Public Class Common
         Dim websiteObject As Microsoft.Web.Administration.Site
         Dim webconfiguration As Microsoft.Web.Administration.Configuration = Nothing
         Dim handlermappingSection As Microsoft.Web.Administration.ConfigurationSection = Nothing
-        Dim VirtualDirectorydH As Integer
+        Dim siteIndex As Integer
         Dim tr As Object = Nothing
         Dim siteid As String = String.Empty
         Dim sitename As String = String.Empty
         Dim path As String
         Dim path1 As String
         Dim siteName1 As String
-        Dim OpenDtafObject As Object = Nothing
+        Dim dbConnection As Object = Nothing
         Dim databaseObject As DataBase = Nothing
         Dim virtualdirectoryObject1 As Microsoft.Web.Administration.VirtualDirectory
 
@@ -455,12 +455,12 @@ Partial Public Class Common
         Try
             directoryCounter = 1
             count = ServerManagerObject.Sites.Count
-            For VirtualDirectorydH = 0 To count - 1
-                websiteObject = ServerManagerObject.Sites(VirtualDirectorydH)
+            For siteIndex = 0 To count - 1
+                websiteObject = ServerManagerObject.Sites(siteIndex)
                 siteid = CStr(websiteObject.Id)
                 sitename = websiteObject.Name
                 If selectedWebsiteID = siteid Then
-                    If databaseObject.OpenConnection(OpenDtafObject, _mdbPath) Then
+                    If databaseObject.OpenConnection(dbConnection, _mdbPath) Then
                         If _IsApplicationLevel = True Then
                             For Each applicationObject In websiteObject.Applications
                                 ' Leaves out the root application, which is skipped below, so the
@@ -478,7 +478,7 @@ Partial Public Class Common
                                         tr = New Pelvera.ARKIIS.Reporting.dataCollector(handlermappingSection, _serverName, sitename, siteid, False, siteName1, path1, False, False, True, False)
                                         ' Late-bound call that writes through the open database
                                         ' connection.
-                                        tr.getHandlerMappingProperties(OpenDtafObject)
+                                        tr.getHandlerMappingProperties(dbConnection)
                                     End If
                                     processStatusUpdater.OnProcessStatusUpdate("Processing Handler Mappings data for '" & path1 & "'", CInt(((countValue + 1) / applicationCount) * 100))
                                     countValue = countValue + 1
@@ -490,7 +490,7 @@ Partial Public Class Common
                                     ' A cancel request has no effect unless isCanceled is True.
                                     If isCanceled = True Then
 
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -526,7 +526,7 @@ Partial Public Class Common
                                             ' Same flag pattern as the other virtual-directory
                                             ' branches.
                                             tr = New Pelvera.ARKIIS.Reporting.dataCollector(handlermappingSection, _serverName, sitename, siteid, True, siteName1, path, False, False, False, False)
-                                            tr.getHandlerMappingProperties(OpenDtafObject)
+                                            tr.getHandlerMappingProperties(dbConnection)
                                         End If
                                         processStatusUpdater.OnProcessStatusUpdate("Processing Handler Mappings data for '" & path & "'", CInt((directoryCounter / virtualdirectoryCount) * 100))
                                         directoryCounter = directoryCounter + 1
@@ -537,7 +537,7 @@ Partial Public Class Common
 
                                         If isCanceled = True Then
 
-                                            databaseObject.CloseConnection(OpenDtafObject)
+                                            databaseObject.CloseConnection(dbConnection)
                                             If ISPowerExport Then
                                                 IsCancelPowerExportScheduling = True
                                                 Exit Sub
@@ -561,7 +561,7 @@ Partial Public Class Common
 
                                     If isCanceled = True Then
 
-                                        databaseObject.CloseConnection(OpenDtafObject)
+                                        databaseObject.CloseConnection(dbConnection)
                                         If ISPowerExport Then
                                             IsCancelPowerExportScheduling = True
                                             Exit Sub
@@ -581,16 +581,16 @@ Partial Public Class Common
                             Next
                         End If
                         ' Reached only on normal completion; cancel exits skip it.
-                        databaseObject.CloseConnection(OpenDtafObject)
+                        databaseObject.CloseConnection(dbConnection)
                     End If
                     ' Returns after the first site with a matching Id.
                     Exit Sub
                 End If
-            Next VirtualDirectorydH
+            Next siteIndex
         Catch ex As System.Exception
             ' Logged under this method's name; the exception is swallowed.
             ErrorLog.ActiveErrorLogWriter.WriteToLog("WebSites", "CollectVirDirHandlerMappingData", ex.Message)
-            databaseObject.CloseConnection(OpenDtafObject)
+            databaseObject.CloseConnection(dbConnection)
         Finally
             webconfiguration = Nothing
 

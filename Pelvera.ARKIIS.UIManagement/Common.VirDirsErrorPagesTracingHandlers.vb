@@ -23,7 +23,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim count As Integer
         Dim virdircount As Integer
         Dim dirCount As Integer
-        Dim MbTraceEnabledSection As ConfigurationSection = Nothing
+        Dim httpErrorsSection As ConfigurationSection = Nothing
         Dim i As Integer
         Dim dataCollector As Object = Nothing
         Dim webSiteID As String = String.Empty
@@ -72,18 +72,18 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     ' A failure reading or storing one section is logged and
                                     ' skipped. The progress counter is not advanced for it.
                                     Try
-                                        MbTraceEnabledSection = webconfig.GetSection("system.webServer/httpErrors")
+                                        httpErrorsSection = webconfig.GetSection("system.webServer/httpErrors")
                                         ' Application-level call: fifth argument False, tenth
                                         ' True. The virtual directory branch passes True and False
                                         ' instead.
-                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
+                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(httpErrorsSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
                                         dataCollector.getErrorPageProperties(conn)
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((ierrocount / virdircount) * 100))
                                         ierrocount += 1
                                         dataCollector = Nothing
                                     Catch ex As Exception
                                         ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                        MbTraceEnabledSection = Nothing
+                                        httpErrorsSection = Nothing
                                     End Try
                                 End If
                                 ' Checked after every application, including the skipped root, so
@@ -115,15 +115,15 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         format = website.Name + virtualDirectory.Path
                                         webconfig = iisMgr.GetWebConfiguration(website.Name + application.Path.TrimEnd("/"c) + virtualDirectory.Path)
                                         Try
-                                            MbTraceEnabledSection = webconfig.GetSection("system.webServer/httpErrors")
-                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
+                                            httpErrorsSection = webconfig.GetSection("system.webServer/httpErrors")
+                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(httpErrorsSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
                                             dataCollector.getErrorPageProperties(conn)
                                             processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((errocount / dirCount) * 100))
                                             errocount += 1
                                             dataCollector = Nothing
                                         Catch ex As Exception
                                             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                            MbTraceEnabledSection = Nothing
+                                            httpErrorsSection = Nothing
                                         End Try
                                     End If
                                     If processStatusUpdater.IsCancelRequested Then
@@ -165,7 +165,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Finally
             ' Runs on normal completion, on exception and on every cancel Exit Sub.
             webconfig = Nothing
-            MbTraceEnabledSection = Nothing
+            httpErrorsSection = Nothing
             iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
@@ -188,7 +188,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim count As Integer
         Dim virdircount As Integer
         Dim dirCount As Integer
-        Dim MbTraceEnabledSection As ConfigurationSection = Nothing
+        Dim traceFailedRequestsSection As ConfigurationSection = Nothing
         Dim i As Integer
         Dim dataCollector As Object = Nothing
         Dim webSiteID As String = String.Empty
@@ -219,15 +219,15 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     webconfig = iisMgr.GetWebConfiguration(format)
                                     Try
                                         ' Failed request tracing rules for this application path.
-                                        MbTraceEnabledSection = webconfig.GetSection("system.webServer/tracing/traceFailedRequests")
-                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
+                                        traceFailedRequestsSection = webconfig.GetSection("system.webServer/tracing/traceFailedRequests")
+                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(traceFailedRequestsSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
                                         dataCollector.getFailedRequestTracing(conn)
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((ierrocount / virdircount) * 100))
                                         ierrocount += 1
                                         dataCollector = Nothing
                                     Catch ex As Exception
                                         ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                        MbTraceEnabledSection = Nothing
+                                        traceFailedRequestsSection = Nothing
                                     End Try
                                 End If
                                 If processStatusUpdater.IsCancelRequested Then
@@ -253,15 +253,15 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         Try
                                             ' Failed request tracing rules for this virtual
                                             ' directory path.
-                                            MbTraceEnabledSection = webconfig.GetSection("system.webServer/tracing/traceFailedRequests")
-                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
+                                            traceFailedRequestsSection = webconfig.GetSection("system.webServer/tracing/traceFailedRequests")
+                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(traceFailedRequestsSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
                                             dataCollector.getFailedRequestTracing(conn)
                                             processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((errocount / dirCount) * 100))
                                             errocount += 1
                                             dataCollector = Nothing
                                         Catch ex As Exception
                                             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                            MbTraceEnabledSection = Nothing
+                                            traceFailedRequestsSection = Nothing
                                         End Try
                                     End If
                                     If processStatusUpdater.IsCancelRequested Then
@@ -296,7 +296,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
             db.CloseConnection(conn)
         Finally
             webconfig = Nothing
-            MbTraceEnabledSection = Nothing
+            traceFailedRequestsSection = Nothing
             iisMgr.Dispose()
             iisMgr = Nothing
             db = Nothing
@@ -319,7 +319,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
         Dim count As Integer
         Dim virdircount As Integer
         Dim dirCount As Integer
-        Dim MbTraceEnabledSection As ConfigurationSection = Nothing
+        Dim handlersSection As ConfigurationSection = Nothing
         Dim i As Integer
         Dim dataCollector As Object = Nothing
         Dim webSiteID As String = String.Empty
@@ -350,15 +350,15 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                     Try
                                         ' Handler mappings as seen at this application path,
                                         ' including inherited entries the section exposes.
-                                        MbTraceEnabledSection = webconfig.GetSection("system.webServer/handlers")
-                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
+                                        handlersSection = webconfig.GetSection("system.webServer/handlers")
+                                        dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(handlersSection, _serverName, webSITEName, webSiteID, False, format, appPath, False, False, True, False)
                                         dataCollector.getHandlerMappingProperties(conn)
                                         processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((ierrocount / virdircount) * 100))
                                         ierrocount += 1
                                         dataCollector = Nothing
                                     Catch ex As Exception
                                         ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                        MbTraceEnabledSection = Nothing
+                                        handlersSection = Nothing
                                     End Try
                                 End If
                                 If processStatusUpdater.IsCancelRequested Then
@@ -384,15 +384,15 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
                                         Try
                                             ' Handler mappings as seen at this virtual directory
                                             ' path.
-                                            MbTraceEnabledSection = webconfig.GetSection("system.webServer/handlers")
-                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(MbTraceEnabledSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
+                                            handlersSection = webconfig.GetSection("system.webServer/handlers")
+                                            dataCollector = New Pelvera.ARKIIS.Reporting.dataCollector(handlersSection, _serverName, webSITEName, webSiteID, True, format, appPath, False, False, False, False)
                                             dataCollector.getHandlerMappingProperties(conn)
                                             processStatusUpdater.OnProcessStatusUpdate("Processing '" & appPath & "'", CInt((errocount / dirCount) * 100))
                                             errocount += 1
                                             dataCollector = Nothing
                                         Catch ex As Exception
                                             ErrorLog.ActiveErrorLogWriter.WriteToLog("Common", MethodBase.GetCurrentMethod.Name, ex.Message)
-                                            MbTraceEnabledSection = Nothing
+                                            handlersSection = Nothing
                                         End Try
                                     End If
                                     If processStatusUpdater.IsCancelRequested Then
@@ -425,7 +425,7 @@ Partial Public Class Common : Implements ISchedule, ICustomReports, IDisposable
             db.CloseConnection(conn)
         Finally
             webconfig = Nothing
-            MbTraceEnabledSection = Nothing
+            handlersSection = Nothing
             db = Nothing
             ' Disposing closes this method's remote ServerManager before the reference is dropped,
             ' as in the other two methods.
