@@ -365,7 +365,7 @@ Partial Public Class DataBase
     ''' </summary>
     Public Sub LoadValuesForListBox(ByVal query As String, ByVal databaseName As String, ByVal lstBoxControl As ListBox, Optional ByVal lstBoxAvailable As ListBox = Nothing, Optional ByVal isforAvailablelstBox As Boolean = False, Optional ByVal isDefaultFields As Boolean = False)
         Dim drData As OleDbDataReader
-        Dim strQuery As String = String.Empty
+        Dim rowValue As String = String.Empty
         Dim cn As Object = Nothing
         Dim cmdSQL As OleDbCommand
 
@@ -381,21 +381,21 @@ Partial Public Class DataBase
                     lstBoxControl.Items.Clear()
 
                     Do While drData.Read()
-                        strQuery = drData.GetString(0)
-                        If Not strQuery = String.Empty Then
+                        rowValue = drData.GetString(0)
+                        If Not rowValue = String.Empty Then
                             If Not isDefaultFields Then
                                 If isforAvailablelstBox Then
-                                    If Not lstBoxAvailable.Items.Contains(strQuery) Then
-                                        lstBoxControl.Items.Add(strQuery)
+                                    If Not lstBoxAvailable.Items.Contains(rowValue) Then
+                                        lstBoxControl.Items.Add(rowValue)
                                     End If
                                 Else
-                                    lstBoxControl.Items.Add(strQuery)
+                                    lstBoxControl.Items.Add(rowValue)
                                 End If
 
                             Else
                                 ' Only the first non-empty row is used. The whole string is
                                 ' trimmed but the pieces are not, so "A, B" adds "A" and " B".
-                                resultFields = strQuery.Trim.Split(",")
+                                resultFields = rowValue.Trim.Split(",")
                                 For Each field In resultFields
                                     lstBoxControl.Items.Add(field)
                                 Next

@@ -337,7 +337,7 @@ Partial Public Class DataBase
         Dim strStartingConditiontoInputQuery As String = String.Empty
         Dim replaceTxt As String = ""
         Dim objDataBase As New DataBase
-        Dim dbCommand As OleDbDataAdapter = Nothing
+        Dim conditionsAdapter As OleDbDataAdapter = Nothing
         Dim objDataSet As DataSet = Nothing
         Dim strDBpath, strQuery, strFieldName, strTableName, replacedstr, filtercolumn, filterstr, strInputValue As String
         Dim intPos, startpos, replacedstridx As Integer
@@ -414,9 +414,9 @@ Partial Public Class DataBase
                                 'check whether any query available for this Report ID and report type
                                 If objDataBase.OpenConnection(connBase, strDBpath) Then
                                     'make a query to retrieve the existing query in the specified Report ID and Report type
-                                    dbCommand = New OleDbDataAdapter(strQuery, connBase)
+                                    conditionsAdapter = New OleDbDataAdapter(strQuery, connBase)
                                     objDataSet = New DataSet
-                                    dbCommand.Fill(objDataSet, "AdvancedFilter")
+                                    conditionsAdapter.Fill(objDataSet, "AdvancedFilter")
                                     For Each condition As Object In objDataSet.Tables(0).Rows
                                         For Each Insearchcolumn As Object In objDataSet.Tables(0).Columns
                                             filterstr = condition(Insearchcolumn).ToString
@@ -475,8 +475,8 @@ Partial Public Class DataBase
                                     ' Cleanup here covers the success path. On an exception
                                     ' the Catch closes the connection.
                                     Call CloseConnection(connBase)
-                                    dbCommand.Dispose()
-                                    dbCommand = Nothing
+                                    conditionsAdapter.Dispose()
+                                    conditionsAdapter = Nothing
                                     connBase = Nothing
                                     objDataSet = Nothing
                                 End If
@@ -492,8 +492,8 @@ Partial Public Class DataBase
             Return strQuickFilterQuery
         Catch ex As Exception
             ErrorLog.ActiveErrorLogWriter.WriteToLog("Database", System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
-            If dbCommand IsNot Nothing Then
-                dbCommand.Dispose()
+            If conditionsAdapter IsNot Nothing Then
+                conditionsAdapter.Dispose()
             End If
             If connBase IsNot Nothing Then Call CloseConnection(connBase)
             Return String.Empty

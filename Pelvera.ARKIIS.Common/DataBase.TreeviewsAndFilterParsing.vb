@@ -357,7 +357,7 @@ End Function
         Dim drReader As OleDbDataReader
         Dim result As Object = Nothing
         Dim nodeAdded As TreeNode = Nothing
-        Dim newlyA As TreeNode = Nothing
+        Dim newNode As TreeNode = Nothing
 
         Try
 
@@ -376,18 +376,18 @@ End Function
                                 nodeAdded.Nodes.Add("Loading", "Loading", "WebSite", "WebSite")
                             Else
                                 If isImageNeed Then
-                                    newlyA = nodetoAdd.Nodes.Add(drReader.GetString(0).Trim(), _
+                                    newNode = nodetoAdd.Nodes.Add(drReader.GetString(0).Trim(), _
                                                                  drReader.GetString(0).Trim(), imageKey, _
                                                                  imageKey)
                                     If Not drReader.GetString(1).Trim = String.Empty Then
-                                        newlyA.Tag = drReader.GetString(1).Trim
+                                        newNode.Tag = drReader.GetString(1).Trim
                                     End If
                                 Else
 
-                                    newlyA = nodetoAdd.Nodes.Add(drReader.GetString(0).Trim(), _
+                                    newNode = nodetoAdd.Nodes.Add(drReader.GetString(0).Trim(), _
                                                                  drReader.GetString(0).Trim())
                                     If Not drReader.GetString(1).Trim = String.Empty Then
-                                        newlyA.Tag = drReader.GetString(1).Trim
+                                        newNode.Tag = drReader.GetString(1).Trim
                                     End If
                                 End If
                             End If
@@ -500,7 +500,7 @@ End Function
         Dim strConditionBefore As String
         Dim strFilterCondition As String
         Dim strFilterType As String
-        Dim strTwoChar As String
+        Dim strConditionRest As String
 
 
         Try
@@ -530,7 +530,7 @@ End Function
             strFieldValue = Replace(strFieldName, "[", "")
             strFieldValue = Replace(strFieldValue, "]", "")
 
-            strTwoChar = Mid(strFilterString, intRightPos + 1)
+            strConditionRest = Mid(strFilterString, intRightPos + 1)
 
             Afilters = New String(11) {" > ", _
                                             " >= ", _
@@ -547,27 +547,27 @@ End Function
 
             For intFilterIndex = LBound(Afilters) To UBound(Afilters)
                 strFilterCondition = Afilters(intFilterIndex)
-                intPos = InStr(strTwoChar, strFilterCondition)
+                intPos = InStr(strConditionRest, strFilterCondition)
                 If intPos Then
                     Exit For
                 End If
             Next
 
             If intPos = 0 Then
-                strConditionChecker = Mid(strTwoChar, 1)
+                strConditionChecker = Mid(strConditionRest, 1)
             Else
-                strConditionChecker = Mid(strTwoChar, intPos + Len(strFilterCondition))
+                strConditionChecker = Mid(strConditionRest, intPos + Len(strFilterCondition))
             End If
 
 
-            strTwoChar = strConditionChecker
+            strConditionRest = strConditionChecker
 
             strFilterType = ""
 
             Select Case strFilterCondition
                 Case " starts with "
                     strFilterCondition = " LIKE "
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
                     strFieldValue = Left(Trim(strFilterType), 1)
 
                     If (strFieldValue = "%") Then
@@ -579,13 +579,13 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'" & strFilterType & "%'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strTwoChar
+                    strConditionRest = "'" & strFilterType & "%'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strConditionRest
 
                 Case " ends with "
                     strFilterCondition = " LIKE "
 
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
                     strFieldValue = Left(Trim(strFilterType), 1)
 
                     If (strFieldValue = "%") Then
@@ -597,12 +597,12 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'%" & strFilterType & "'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strTwoChar
+                    strConditionRest = "'%" & strFilterType & "'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strConditionRest
 
                 Case " does not start with "
                     strFilterCondition = " NOT LIKE "
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
                     strFieldValue = Left(Trim(strFilterType), 1)
 
                     If (strFieldValue = "%") Then
@@ -614,12 +614,12 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'" & strFilterType & "%'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strTwoChar
+                    strConditionRest = "'" & strFilterType & "%'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strConditionRest
 
                 Case " does not end with "
                     strFilterCondition = " NOT LIKE "
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
                     strFieldValue = Left(Trim(strFilterType), 1)
 
                     If (strFieldValue = "%") Then
@@ -631,11 +631,11 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'%" & strFilterType & "'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strTwoChar
+                    strConditionRest = "'%" & strFilterType & "'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strConditionRest
                 Case " contains "
                     strFilterCondition = " LIKE "
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
                     strFieldValue = Left(Trim(strFilterType), 1)
 
                     If (strFieldValue = "%") Then
@@ -647,11 +647,11 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'%" & strFilterType & "%'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strTwoChar
+                    strConditionRest = "'%" & strFilterType & "%'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & " " & strConditionRest
                 Case " does not contain "
                     strFilterCondition = " NOT LIKE "
-                    strFilterType = Mid(strTwoChar, 2, Len(strTwoChar) - 2)
+                    strFilterType = Mid(strConditionRest, 2, Len(strConditionRest) - 2)
 
                     strFieldValue = Left(Trim(strFilterType), 1)
 
@@ -664,8 +664,8 @@ End Function
                     End If
 
                     strFilterType = Replace(strFilterType, "'", "''")
-                    strTwoChar = "'%" & strFilterType & "%'"
-                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & "" & strTwoChar
+                    strConditionRest = "'%" & strFilterType & "%'"
+                    strResult = " " & strConditionBefore & strFieldName & " " & strFilterCondition & "" & strConditionRest
                 Case Else
                     strResult = " " & strFilterValue
             End Select
