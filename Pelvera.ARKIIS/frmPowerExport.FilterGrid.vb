@@ -22,7 +22,7 @@ Partial Public Class frmPowerExport
         Dim DatabasePath As String
         Dim databaseName As String
         Dim daPowerExport As New OleDbDataAdapter
-        Dim adocmdParentReport As OleDbConnection = Nothing
+        Dim connection As OleDbConnection = Nothing
         Dim DB As New DataBase
         Dim Querystring As String = String.Empty
         Try
@@ -31,7 +31,7 @@ Partial Public Class frmPowerExport
             ' TrimEnd prevents a doubled separator when the startup path already ends in "\". For
             ' example, "C:\App\" gives "C:\App\IISGlobalDatabase.mdb".
             DatabasePath = Product.GetApplicationStartupPath().TrimEnd("\") & "\" & databaseName
-            DB.OpenConnection(adocmdParentReport, DatabasePath)
+            DB.OpenConnection(connection, DatabasePath)
 
 
             If reportName <> String.Empty Then
@@ -59,7 +59,7 @@ Partial Public Class frmPowerExport
                 ' OleDb ignores parameter names and binds "?" placeholders by position, so each
                 ' Add must follow the order of the column list. The names only label the
                 ' parameters.
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedWebSitePowerReports]([Report Type],[Report Name],[Server Name],[Web Site Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedWebSitePowerReports]([Report Type],[Report Name],[Server Name],[Web Site Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -72,7 +72,7 @@ Partial Public Class frmPowerExport
                 Querystring = "Select * from tblSelectedWebSitePowerReports"
             ElseIf MainForm.IsVirtualDirectoryReports Then
                 strReportType = "Virtual Directories Standard Reports"
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedVirtualDirPowerReports]([Report Type],[Report Name],[Server Name],[Virtual Directory Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedVirtualDirPowerReports]([Report Type],[Report Name],[Server Name],[Virtual Directory Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -83,7 +83,7 @@ Partial Public Class frmPowerExport
                 Querystring = "Select * from tblSelectedVirtualDirPowerReports"
             ElseIf MainForm.IsApplicationsReports Then
                 strReportType = "Applications Standard Reports"
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedApplicationsPowerReports]([Report Type],[Report Name],[Server Name],[Application Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedApplicationsPowerReports]([Report Type],[Report Name],[Server Name],[Application Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -94,7 +94,7 @@ Partial Public Class frmPowerExport
                 Querystring = "Select * from tblSelectedApplicationsPowerReports"
             ElseIf MainForm.IsApplicationPoolReports Then
                 strReportType = "Application Pool Standard Reports"
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedApplicationPoolPowerReports]([Report Type],[Report Name],[Server Name],[Application Pool Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedApplicationPoolPowerReports]([Report Type],[Report Name],[Server Name],[Application Pool Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -105,7 +105,7 @@ Partial Public Class frmPowerExport
                 Querystring = "Select * from tblSelectedApplicationPoolPowerReports"
             ElseIf MainForm.IsBuiltinPowerExport Then
                 strReportType = "Built-in Reports"
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedBuiltinPowerReports]([Report Type],[Report Name],[Server Name],[Web Site Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedBuiltinPowerReports]([Report Type],[Report Name],[Server Name],[Web Site Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -116,7 +116,7 @@ Partial Public Class frmPowerExport
                 Querystring = "Select * from tblSelectedBuiltinPowerReports"
             ElseIf MainForm.IsCustomReports Then
                 strReportType = "Custom Reports"
-                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedCustomPowerReports]([Report Type],[Report Name],[Server Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?)", adocmdParentReport)
+                daPowerExport.InsertCommand = New OleDbCommand("INSERT INTO [tblSelectedCustomPowerReports]([Report Type],[Report Name],[Server Name],[Filter],[Filter Name]) VALUES (?,?,?,?,?)", connection)
                 daPowerExport.InsertCommand.Parameters.Add("@Report Type", OleDbType.VarChar, 1024, "Report Type").Value = strReportType
                 daPowerExport.InsertCommand.Parameters.Add("@Report Name", OleDbType.VarChar, 1024, "Report Name").Value = reportName
                 daPowerExport.InsertCommand.Parameters.Add("@Server Name", OleDbType.VarChar, 1024, "Server Name").Value = serverName
@@ -127,7 +127,7 @@ Partial Public Class frmPowerExport
             End If
             ' ReadRecord is given the database name rather than this connection, so the insert
             ' connection can be closed first.
-            DB.CloseConnection(adocmdParentReport)
+            DB.CloseConnection(connection)
             'Assigning the datatble values to grid
             DB.ReadRecord(Querystring, Filterdatagrid, databaseName, True, False)
 
@@ -182,7 +182,7 @@ Partial Public Class frmPowerExport
             ' failed.
             Cursor.Current = Cursors.Default
             daPowerExport.Dispose()
-            If adocmdParentReport IsNot Nothing Then DB.CloseConnection(adocmdParentReport)
+            If connection IsNot Nothing Then DB.CloseConnection(connection)
             DB = Nothing
             'Increment the Index value
             Index = Index + 1
