@@ -19,7 +19,7 @@ Partial Public Class frmPowerExport
     Private Sub ShowWebSitePowerExportTreeview()
 
         Dim LoopChoice, ColumnData, BottomTab, ColumnNames As Object
-        Dim VariableReportCategory As String, databasePath As String, databaseName As String
+        Dim query As String, databasePath As String, databaseName As String
         Dim connection As OleDbConnection = Nothing
         Dim CmdAddOnSettings As OleDbCommand
         Dim Adp As OleDbDataAdapter
@@ -40,8 +40,8 @@ Partial Public Class frmPowerExport
             tvwReports.ImageList = imgWebSiteReports
 
             'Binding Web Site Report Category
-            VariableReportCategory = "Select [Report Category] from tblPowerReports where [Report Category] = 'Web Sites Reports' AND [Report Type] = '0' Group By [Report Category] ORDER BY [Report Category] DESC"
-            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+            query = "Select [Report Category] from tblPowerReports where [Report Category] = 'Web Sites Reports' AND [Report Type] = '0' Group By [Report Category] ORDER BY [Report Category] DESC"
+            CmdAddOnSettings = New OleDbCommand(query, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             Adp.Fill(DatasetAddOnSettings)
             For Each LoopChoice In DatasetAddOnSettings.Tables(0).Rows
@@ -58,8 +58,8 @@ Partial Public Class frmPowerExport
             Adp.Dispose()
 
             'Binding Web Site Settings Category
-            VariableReportCategory = "Select [Report Subcategory] from tblPowerReports where [Report Subcategory] = 'Web Site Settings' AND [Report Type] = '0' GROUP BY [Report Subcategory] ORDER BY [Report Subcategory] DESC"
-            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+            query = "Select [Report Subcategory] from tblPowerReports where [Report Subcategory] = 'Web Site Settings' AND [Report Type] = '0' GROUP BY [Report Subcategory] ORDER BY [Report Subcategory] DESC"
+            CmdAddOnSettings = New OleDbCommand(query, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             Adp.Fill(DatasetAddOnSettings)
             For Each LoopChoice In DatasetAddOnSettings.Tables(0).Rows
@@ -74,8 +74,8 @@ Partial Public Class frmPowerExport
             Adp.Dispose()
 
             'Selecting Top Tab in report category web site settings
-            VariableReportCategory = "select [Report ID],[Report Top Tab],[Report Bottom Tab] from tblPowerReports where [Report Subcategory]= 'Web Site Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'"
-            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+            query = "select [Report ID],[Report Top Tab],[Report Bottom Tab] from tblPowerReports where [Report Subcategory]= 'Web Site Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'"
+            CmdAddOnSettings = New OleDbCommand(query, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             ' After the Reset, this named table is the only one, so it is still reached as
             ' Tables(0).
@@ -95,8 +95,8 @@ Partial Public Class frmPowerExport
                             Exit For
                         Else
                             'Selecting Bottom Tab for corrsp top Tab
-                            VariableReportCategory = "Select [Report ID],[Report Bottom Tab] from tblPowerReports where [Report SubCategory]= 'Web Site Settings'" + " AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'" + " AND [Report Top Tab]= " & dbconnect.Quotes(LoopChoice(1))
-                            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+                            query = "Select [Report ID],[Report Bottom Tab] from tblPowerReports where [Report SubCategory]= 'Web Site Settings'" + " AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'" + " AND [Report Top Tab]= " & dbconnect.Quotes(LoopChoice(1))
+                            CmdAddOnSettings = New OleDbCommand(query, connection)
                             Adp = New OleDbDataAdapter(CmdAddOnSettings)
                             ' Fills a second table named "Bottom Tab", so Tables(0) keeps the
                             ' top-tab rows being looped over.
@@ -124,8 +124,8 @@ Partial Public Class frmPowerExport
             Adp.Dispose()
 
             'Binding ASP.NET Settings Category
-            VariableReportCategory = "Select [Report Subcategory] from tblPowerReports where [Report Subcategory] = 'ASP.NET Settings' AND [Report Type] = '0' GROUP BY [Report Subcategory] ORDER BY [Report Subcategory] DESC"
-            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+            query = "Select [Report Subcategory] from tblPowerReports where [Report Subcategory] = 'ASP.NET Settings' AND [Report Type] = '0' GROUP BY [Report Subcategory] ORDER BY [Report Subcategory] DESC"
+            CmdAddOnSettings = New OleDbCommand(query, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             Adp.Fill(DatasetAddOnSettings)
             For Each LoopChoice In DatasetAddOnSettings.Tables(0).Rows
@@ -140,8 +140,8 @@ Partial Public Class frmPowerExport
 
             'Selecting Top Tab in report category ASP.NET settings
             CheckTopTabAdded = String.Empty
-            VariableReportCategory = "select [Report ID],[Report Top Tab],[Report Bottom Tab] from tblPowerReports where [Report Subcategory]= 'ASP.NET Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'"
-            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+            query = "select [Report ID],[Report Top Tab],[Report Bottom Tab] from tblPowerReports where [Report Subcategory]= 'ASP.NET Settings' AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'"
+            CmdAddOnSettings = New OleDbCommand(query, connection)
             Adp = New OleDbDataAdapter(CmdAddOnSettings)
             Adp.Fill(DatasetAddOnSettings, "Tables(0)")
             For Each LoopChoice In DatasetAddOnSettings.Tables(0).Rows
@@ -156,8 +156,8 @@ Partial Public Class frmPowerExport
                             Exit For
                         Else
                             'Selecting Bottom Tab for corrsp top Tab
-                            VariableReportCategory = "Select [Report ID],[Report Bottom Tab] from tblPowerReports where [Report SubCategory]= 'ASP.NET Settings'" + " AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'" + " AND [Report Top Tab]= " & dbconnect.Quotes(LoopChoice(1))
-                            CmdAddOnSettings = New OleDbCommand(VariableReportCategory, connection)
+                            query = "Select [Report ID],[Report Bottom Tab] from tblPowerReports where [Report SubCategory]= 'ASP.NET Settings'" + " AND [Report Category]= 'Web Sites Reports' AND [Report Type] = '0'" + " AND [Report Top Tab]= " & dbconnect.Quotes(LoopChoice(1))
+                            CmdAddOnSettings = New OleDbCommand(query, connection)
                             Adp = New OleDbDataAdapter(CmdAddOnSettings)
                             Adp.Fill(DatasetAddOnSettings, "Bottom Tab")
                             For Each ColumnNames In DatasetAddOnSettings.Tables("Bottom Tab").Rows
