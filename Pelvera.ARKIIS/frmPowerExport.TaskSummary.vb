@@ -344,17 +344,17 @@ Partial Public Class frmPowerExport
         Dim exportDirectory As String = String.Empty
         Try
             Dim strDbName As String
-            Dim strInsertQuery As String
+            Dim bracketedTable As String
             Dim strHistoryStatus As String
-            Dim strHistoryMessage As String
+            Dim taskName As String
             Dim strConfigStatus As String
             Dim strDbPath As String
 
             strDbName = "IISGlobalDatabase.mdb"
-            strInsertQuery = "[" & ScheduleTable & "]"
+            bracketedTable = "[" & ScheduleTable & "]"
             strDbPath = Product.GetApplicationStartupPath.TrimEnd("\") & "\" & strDbName
 
-            strHistoryMessage = txtTaskName.Text
+            taskName = txtTaskName.Text
 
             ' Only the exact text "Edit" stores True in the Boolean [Filter] column. "None" and
             ' any other value store False.
@@ -379,12 +379,12 @@ Partial Public Class frmPowerExport
             ' The table name is concatenated into the SQL rather than bound, so ScheduleTable must
             ' hold a valid table name before any row is inserted. The square brackets allow it to
             ' contain spaces.
-            adpDataAdapter.InsertCommand = New OleDb.OleDbCommand("INSERT INTO " & strInsertQuery & " ([Task Name],[Server Name],[Report Type],[Report Name],[Export Format],[Export Directory],[Printer],[Filter],[Filter Name],[Export],[Print],[Time-stamp],[Created Date],[Last Modified Date]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?)", DbConnection)
+            adpDataAdapter.InsertCommand = New OleDb.OleDbCommand("INSERT INTO " & bracketedTable & " ([Task Name],[Server Name],[Report Type],[Report Name],[Export Format],[Export Directory],[Printer],[Filter],[Filter Name],[Export],[Print],[Time-stamp],[Created Date],[Last Modified Date]) VALUES (?,?,?,?,?,?,?,?,?,?,?,?,?,?)", DbConnection)
 
             ' OLE DB binds "?" placeholders by position, not by name, so these Add calls must stay
             ' in the same order as the column list in the INSERT above. The "@..." names only
             ' label the parameters.
-            adpDataAdapter.InsertCommand.Parameters.Add("@Task Name", OleDb.OleDbType.VarChar, 1024, "Task Name").Value = strHistoryMessage
+            adpDataAdapter.InsertCommand.Parameters.Add("@Task Name", OleDb.OleDbType.VarChar, 1024, "Task Name").Value = taskName
             adpDataAdapter.InsertCommand.Parameters.Add("@Server Name", OleDb.OleDbType.VarChar, 1024, "Server Name").Value = serverName
             adpDataAdapter.InsertCommand.Parameters.Add("@Report Type", OleDb.OleDbType.VarChar, 1024, "Report Type").Value = reportType
             adpDataAdapter.InsertCommand.Parameters.Add("@Report Name", OleDb.OleDbType.VarChar, 1024, "Report Name").Value = reportName
@@ -413,7 +413,7 @@ Partial Public Class frmPowerExport
             adpDataAdapter.InsertCommand.ExecuteNonQuery()
             objDatabase.CloseConnection(DbConnection)
 
-            strGridQuery = "Select [Server Name],[Report Type],[Report Name],[Export Format],[Export Directory],[Printer] from " & strInsertQuery & " where [Task Name] = " & objDatabase.Quotes(strHistoryMessage)
+            strGridQuery = "Select [Server Name],[Report Type],[Report Name],[Export Format],[Export Directory],[Printer] from " & bracketedTable & " where [Task Name] = " & objDatabase.Quotes(taskName)
 
             ' The grid is filled from the schedule table only while IsAlreadyLoaded is False. It
             ' shows every row saved under this task name, not just the row inserted here.
