@@ -180,8 +180,8 @@ Partial Public Class frmPowerExport
 
     Private Sub tvwReports_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwReports.AfterSelect
 
-        Dim strDescription As String
-        Dim strFields As String
+        Dim reportFields As String
+        Dim selectedReportID As String
         Dim strSQL As String
         Dim Field() As String
         Dim Item As Integer
@@ -263,13 +263,13 @@ Partial Public Class frmPowerExport
                     If _isCustomReports = False Then
                         ' The node Tag holds the report ID. A node with no Tag queries with an
                         ' empty string.
-                        strFields = CStr(tvwReports.SelectedNode.Tag)
+                        selectedReportID = CStr(tvwReports.SelectedNode.Tag)
                         DataSetReports.Reset()
                         'Get the column names
                         strSQL = "Select [Report Fields] from tblPowerReportSettings where [Report ID]= ? AND [Report Type] = ?"
 
                         cmdCommand = New OleDb.OleDbCommand(strSQL, objOleDBConnection)
-                        cmdCommand.Parameters.AddWithValue("@ReportID", If(strFields, String.Empty))
+                        cmdCommand.Parameters.AddWithValue("@ReportID", If(selectedReportID, String.Empty))
                         cmdCommand.Parameters.AddWithValue("@ReportType", strReportType)
 
                         DataAdapterReports = New OleDb.OleDbDataAdapter(cmdCommand)
@@ -282,8 +282,8 @@ Partial Public Class frmPowerExport
                         ' append their fields in turn.
                         For Each rowItem In DataSetReports.Tables(0).Rows
                             For Each a In DataSetReports.Tables(0).Columns
-                                strDescription = rowItem(0).ToString
-                                Field = Split(strDescription, ",")
+                                reportFields = rowItem(0).ToString
+                                Field = Split(reportFields, ",")
                                 For Item = 0 To UBound(Field)
                                     lstFields.Items.Add(Field(Item))
                                 Next
@@ -301,7 +301,7 @@ Partial Public Class frmPowerExport
                         strSQL = "select [Report Description] from tblPowerReports where [Report ID]= ? AND [Report Type] = ?"
 
                         cmdCommand = New OleDb.OleDbCommand(strSQL, objOleDBConnection)
-                        cmdCommand.Parameters.AddWithValue("@ReportID", If(strFields, String.Empty))
+                        cmdCommand.Parameters.AddWithValue("@ReportID", If(selectedReportID, String.Empty))
                         cmdCommand.Parameters.AddWithValue("@ReportType", strReportType)
 
                         DataAdapterReports = New OleDb.OleDbDataAdapter(cmdCommand)
