@@ -218,7 +218,7 @@ Partial Public Class frmPowerExport
         ' Needs _Servername set and a root node whose key equals that name, because site nodes are
         ' added under Nodes(_Servername). Each site node keeps its id as a string in Tag.
         Dim localTreeViewSite As New TreeNode
-        Dim localTreeViewSiteImage As TreeNode
+        Dim siteNode As TreeNode
         Dim iisServerManager As ServerManager = Nothing
         Dim site As Site = Nothing
         Dim myDatabase = New DataBase
@@ -232,12 +232,12 @@ Partial Public Class frmPowerExport
                     site = iisServerManager.Sites(iCount)
                     Dim siteName As String = site.Name
                     Dim siteId As String = CStr(site.Id)
-                    localTreeViewSiteImage = tvwWebSiteCollection.Nodes(_Servername).Nodes.Add(siteName, siteName, "WebSite", "WebSite")
-                    localTreeViewSiteImage.Tag = siteId
+                    siteNode = tvwWebSiteCollection.Nodes(_Servername).Nodes.Add(siteName, siteName, "WebSite", "WebSite")
+                    siteNode.Tag = siteId
                     ' Only the virtual directory and application reports get a placeholder. In the
                     ' other modes, sites are leaf nodes that never expand.
                     If MainForm.IsVirtualDirectoryReports = True Or IsBuiltinVirtualDirectory = True Or MainForm.IsApplicationsReports = True Then
-                        localTreeViewSiteImage.Nodes.Add("Loading", "Loading", "WebSite", "WebSite")
+                        siteNode.Nodes.Add("Loading", "Loading", "WebSite", "WebSite")
                     End If
                     site = Nothing
                 Next
@@ -259,7 +259,7 @@ Partial Public Class frmPowerExport
         Finally
             If iisServerManager IsNot Nothing Then iisServerManager.Dispose()
             iisServerManager = Nothing
-            localTreeViewSiteImage = Nothing
+            siteNode = Nothing
             localTreeViewSite = Nothing
             myDatabase = Nothing
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
