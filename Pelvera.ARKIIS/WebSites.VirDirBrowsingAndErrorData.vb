@@ -30,7 +30,7 @@ Partial Public Class WebSites
         Dim appCount As Integer
         Dim sectionCount As Integer
         Dim virCountInWebsite As Integer
-        Dim vectionRowCount As Integer
+        Dim siteRowCount As Integer
         Dim section As ConfigurationSection = Nothing
         Dim data As Object = Nothing
         Dim websiteID As String = String.Empty
@@ -49,8 +49,8 @@ Partial Public Class WebSites
             ' nothing is written and no error is raised.
             appCount = serverManager.Sites.Count
 
-            For vectionRowCount = 0 To appCount - 1
-                Dim siteData As Site = serverManager.Sites(vectionRowCount)
+            For siteRowCount = 0 To appCount - 1
+                Dim siteData As Site = serverManager.Sites(siteRowCount)
                 websiteID = siteData.Id
                 Dim websiteName As String = siteData.Name
                 If selectedWebsiteID = websiteID Then
@@ -144,7 +144,7 @@ Partial Public Class WebSites
 
         Dim serverMgr As ServerManager = Nothing
         Dim database As DataBase = Nothing
-        Dim vectionRowCount As Integer
+        Dim directoryNumber As Integer
         Dim vectionRowCount1 As Integer
         Dim siteRowCount As Integer
         Dim virCountInWebsite As Integer
@@ -157,7 +157,7 @@ Partial Public Class WebSites
         serverMgr = serverMgr.OpenRemote(_serverName)
         database = New DataBase()
         Try
-            vectionRowCount = 1
+            directoryNumber = 1
             vectionRowCount1 = serverMgr.Sites.Count
 
             For siteRowCount = 0 To vectionRowCount1 - 1 Step 1
@@ -170,7 +170,7 @@ Partial Public Class WebSites
                         For Each vectionRow As Application In siteData.Applications
 
                             virCountInWebsite = vectionRow.VirtualDirectories.Count - 1
-                            vectionRowCount = 1
+                            directoryNumber = 1
                             For Each virRow As VirtualDirectory In vectionRow.VirtualDirectories
                                 virtualPath = virRow.Path
                                 If virtualPath <> "/" Then
@@ -183,8 +183,8 @@ Partial Public Class WebSites
                                     ' Same progress arithmetic as the browsing collector: the
                                     ' counter restarts at 1 for each application, like the
                                     ' divisor.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing '" & virtualPath & "'", CInt((vectionRowCount / virCountInWebsite) * 100))
-                                    vectionRowCount = vectionRowCount + 1
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing '" & virtualPath & "'", CInt((directoryNumber / virCountInWebsite) * 100))
+                                    directoryNumber = directoryNumber + 1
                                     info = Nothing
                                 End If
 
@@ -238,7 +238,7 @@ Partial Public Class WebSites
         Dim appCount As Integer
         Dim sectionCount As Integer
         Dim virCountInWebsite As Integer
-        Dim vectionRowCount As Integer
+        Dim siteRowCount As Integer
         Dim section As ConfigurationSection = Nothing
         Dim data As Object = Nothing
         Dim websiteId As String = String.Empty
@@ -254,8 +254,8 @@ Partial Public Class WebSites
             sectionCount = 1
             appCount = serverManager.Sites.Count
 
-            For vectionRowCount = 0 To appCount - 1
-                Dim siteData As Site = serverManager.Sites(vectionRowCount)
+            For siteRowCount = 0 To appCount - 1
+                Dim siteData As Site = serverManager.Sites(siteRowCount)
                 websiteId = siteData.Id
                 websiteName = siteData.Name
                 If selectedWebsiteID = websiteId Then
@@ -328,7 +328,7 @@ Partial Public Class WebSites
         Dim appCount As Integer
         Dim sectionCount As Integer
         Dim virCountInWebsite As Integer
-        Dim vectionRowCount As Integer
+        Dim siteRowCount As Integer
         Dim section As ConfigurationSection = Nothing
         Dim data As Object = Nothing
         Dim websiteId As String = String.Empty
@@ -344,8 +344,8 @@ Partial Public Class WebSites
             sectionCount = 1
             appCount = serverManager.Sites.Count
 
-            For vectionRowCount = 0 To appCount - 1
-                Dim siteData As Site = serverManager.Sites(vectionRowCount)
+            For siteRowCount = 0 To appCount - 1
+                Dim siteData As Site = serverManager.Sites(siteRowCount)
                 websiteId = siteData.Id
                 websiteName = siteData.Name
                 If selectedWebsiteID = websiteId Then
@@ -411,7 +411,7 @@ Partial Public Class WebSites
 
     ''' <summary>
     ''' Same flow as CollectVirDirBrowsingData, applied to the handlers section. Here
-    ''' subSiteFolderID is the progress divisor and vdsRowCount the running counter.
+    ''' virCountInWebsite is the progress divisor and vdsRowCount the running counter.
     ''' </summary>
     Private Sub CollectVirDirHandlerMappingData(ByVal selectedWebsiteID As String)
 
@@ -420,7 +420,7 @@ Partial Public Class WebSites
         Dim vdsRowCount As Integer
         Dim vdsRowCount1 As Integer
         Dim siteRowCount As Integer
-        Dim subSiteFolderID As Integer
+        Dim virCountInWebsite As Integer
         Dim sectionColl As ConfigurationSection = Nothing
         Dim info As Object = Nothing
         Dim websiteID As String = String.Empty
@@ -443,7 +443,7 @@ Partial Public Class WebSites
                 If selectedWebsiteID = websiteID Then
                     If database.OpenConnection(webConnection, _mdbPath) Then
                         For Each vectionRow As Application In siteData.Applications
-                            subSiteFolderID = vectionRow.VirtualDirectories.Count - 1
+                            virCountInWebsite = vectionRow.VirtualDirectories.Count - 1
                             vdsRowCount = 1
                             For Each virRow As VirtualDirectory In vectionRow.VirtualDirectories
                                 virtualPath = virRow.Path
@@ -455,8 +455,8 @@ Partial Public Class WebSites
                                     info = New dataCollector(sectionColl, _serverName, websiteName, websiteID, True, virtuallPath, virtualPath, False, False, False, False)
                                     info.getHandlerMappingProperties(webConnection)
                                     ' For an application with the root plus two directories,
-                                    ' subSiteFolderID is 2, so the reports read 50 and 100.
-                                    processStatusUpdater.OnProcessStatusUpdate("Processing '" & virtualPath & "'", CInt((vdsRowCount / subSiteFolderID) * 100))
+                                    ' virCountInWebsite is 2, so the reports read 50 and 100.
+                                    processStatusUpdater.OnProcessStatusUpdate("Processing '" & virtualPath & "'", CInt((vdsRowCount / virCountInWebsite) * 100))
                                     vdsRowCount = vdsRowCount + 1
                                     info = Nothing
                                 End If
