@@ -18,7 +18,7 @@ Partial Public Class frmPowerExport
 
     Private Sub ShowApplicationPoolPowerExportTreeview()
         Dim strSQLquery As String
-        Dim strExpandedText As String = String.Empty
+        Dim firstReportID As String = String.Empty
         Dim dsReports As New System.Data.DataSet
         Dim cmdReports As System.Data.OleDb.OleDbCommand
         Dim adpReports As System.Data.OleDb.OleDbDataAdapter
@@ -68,13 +68,13 @@ Partial Public Class frmPowerExport
                     ' Skips a row whose top tab is the last one that received bottom tabs, so
                     ' repeated top-tab rows add no second node.
                     If varRows(1).ToString() <> CheckTopTabAdded.ToString() Then
-                        If strExpandedText = String.Empty Then
-                            strExpandedText = varRows(0)
+                        If firstReportID = String.Empty Then
+                            firstReportID = varRows(0)
                         End If
                         ' The image index is the Report ID minus the first Report ID read, so
                         ' icons must sit in the image list in Report ID order; first ID 40 and row
                         ' ID 43 give image 3.
-                        tvwReports.Nodes("ApplicationPoolReports").Nodes.Add(varRows(1), varRows(1), CInt(varRows(0) - CInt(strExpandedText)), CInt(varRows(0) - CInt(strExpandedText))).Tag = varRows(0)
+                        tvwReports.Nodes("ApplicationPoolReports").Nodes.Add(varRows(1), varRows(1), CInt(varRows(0) - CInt(firstReportID)), CInt(varRows(0) - CInt(firstReportID))).Tag = varRows(0)
                         If varRows(2).ToString() = String.Empty Then
                             ' A top tab without a bottom tab gets no child query, and the jump
                             ' also skips recording it in CheckTopTabAdded.
@@ -92,7 +92,7 @@ Partial Public Class frmPowerExport
 
                         For Each varSubRows In dsReports.Tables("Bottom Tab").Rows
                             For Each varSubColumns In dsReports.Tables("Bottom Tab").Columns
-                                tvwReports.Nodes("ApplicationPoolReports").Nodes.Item(varRows(1)).Nodes.Add(varSubRows(1), varSubRows(1), CInt(varSubRows(0) - CInt(strExpandedText)), CInt(varSubRows(0) - CInt(strExpandedText))).Tag = varSubRows(0)
+                                tvwReports.Nodes("ApplicationPoolReports").Nodes.Item(varRows(1)).Nodes.Add(varSubRows(1), varSubRows(1), CInt(varSubRows(0) - CInt(firstReportID)), CInt(varSubRows(0) - CInt(firstReportID))).Tag = varSubRows(0)
                                 CheckTopTabAdded = varRows(1)
                                 ' Leaving after the first column adds one node per bottom-tab row,
                                 ' not one per column.

@@ -28,7 +28,7 @@ Partial Public Class frmPowerExport
         ' Holds the first Report ID read, which is the base for every image index. It is set only
         ' once per call, so the ASP.NET branch uses the Web Site Settings base too. For example,
         ' with a base of 120, ID 123 gets image 3.
-        Dim TagValue As String = String.Empty
+        Dim firstReportID As String = String.Empty
         Dim TopTagSame As Boolean = False
         Dim conPowerReports As Object = Nothing
 
@@ -154,14 +154,14 @@ Partial Public Class frmPowerExport
                     ' Get the values form the Database Table With the WebSiteSettings
                     ' Here the Columns are calculated storing the values
                     ' condition if all are same
-                    If TagValue = String.Empty Then
-                        TagValue = row(0)
+                    If firstReportID = String.Empty Then
+                        firstReportID = row(0)
                     End If
 
                     With tvwReports.Nodes("Applications Reports").Nodes("WebSiteSettings").Nodes
                         ' The top tab name is both the node key and the text, and the key is used
                         ' to find the node again below.
-                        .Add(row(1), row(1), CInt(row(0) - CInt(TagValue)), CInt(row(0) - CInt(TagValue))).Tag = row(0)
+                        .Add(row(1), row(1), CInt(row(0) - CInt(firstReportID)), CInt(row(0) - CInt(firstReportID))).Tag = row(0)
 
                     End With
 
@@ -193,7 +193,7 @@ Partial Public Class frmPowerExport
 
                             ' The parent is found by the top tab name used as its key. Image
                             ' indexes use the same base offset as the top tabs.
-                            tvwReports.Nodes("Applications Reports").Nodes("WebSiteSettings").Nodes.Item(row(1)).Nodes.Add(rowVirtualSetting(1), rowVirtualSetting(1), CInt(rowVirtualSetting(0) - CInt(TagValue)), CInt(rowVirtualSetting(0) - CInt(TagValue))).Tag = rowVirtualSetting(0)
+                            tvwReports.Nodes("Applications Reports").Nodes("WebSiteSettings").Nodes.Item(row(1)).Nodes.Add(rowVirtualSetting(1), rowVirtualSetting(1), CInt(rowVirtualSetting(0) - CInt(firstReportID)), CInt(rowVirtualSetting(0) - CInt(firstReportID))).Tag = rowVirtualSetting(0)
                             CheckTopTabAdded = row(1)
                             Exit For
 
@@ -271,9 +271,9 @@ Partial Public Class frmPowerExport
                     End If
 
                     With tvwReports.Nodes("Applications Reports").Nodes("ASPdotNetSettings").Nodes
-                        ' TagValue was set in the Web Site Settings pass, so these image indexes
+                        ' firstReportID was set in the Web Site Settings pass, so these image indexes
                         ' are measured from that first ID.
-                        .Add(row(1), row(1), CInt(row(0) - CInt(TagValue)), CInt(row(0) - CInt(TagValue))).Tag = row(0)
+                        .Add(row(1), row(1), CInt(row(0) - CInt(firstReportID)), CInt(row(0) - CInt(firstReportID))).Tag = row(0)
 
                     End With
                     If row(2) = String.Empty Then
@@ -293,7 +293,7 @@ Partial Public Class frmPowerExport
                     For Each rowVirtualDirectorySetting As Object In Ds.Tables("Bottom Tab").Rows
                         For Each colVirtualDirectorySetting As Object In Ds.Tables("Bottom Tab").Columns
 
-                            tvwReports.Nodes("Applications Reports").Nodes("ASPdotNetSettings").Nodes.Item(row(1)).Nodes.Add(rowVirtualDirectorySetting(1), rowVirtualDirectorySetting(1), CInt(rowVirtualDirectorySetting(0) - CInt(TagValue)), CInt(rowVirtualDirectorySetting(0) - CInt(TagValue))).Tag = rowVirtualDirectorySetting(0)
+                            tvwReports.Nodes("Applications Reports").Nodes("ASPdotNetSettings").Nodes.Item(row(1)).Nodes.Add(rowVirtualDirectorySetting(1), rowVirtualDirectorySetting(1), CInt(rowVirtualDirectorySetting(0) - CInt(firstReportID)), CInt(rowVirtualDirectorySetting(0) - CInt(firstReportID))).Tag = rowVirtualDirectorySetting(0)
                             CheckTopTabAdded = row(1)
                             Exit For
 

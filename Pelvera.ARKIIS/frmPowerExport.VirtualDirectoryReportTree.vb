@@ -23,7 +23,7 @@ Partial Public Class frmPowerExport
         Dim Fields As String
         Dim Condition As Boolean
         Dim objComm As OleDbCommand
-        Dim Category As String
+        Dim firstReportID As String
         Dim Database As Common.DataBase = New Common.DataBase
         Dim iCount As Integer
         Dim oDs As DataSet = New DataSet
@@ -48,7 +48,7 @@ Partial Public Class frmPowerExport
         Report_SubCategoryTypeArray(3) = "websitesettings"
         Report_SubCategoryTypeArray(4) = "ASP.NETSettings"
 
-        Category = String.Empty
+        firstReportID = String.Empty
         Condition = False
         Try
 
@@ -111,17 +111,17 @@ Partial Public Class frmPowerExport
                     If RowValue(1).ToString() = CheckTopTabAdded.ToString() Then
                         Exit For
                     End If
-                    ' Category keeps the first row's Report ID as the base for icon offsets. The
+                    ' firstReportID keeps the first row's Report ID as the base for icon offsets. The
                     ' ASP.NET section reuses it, so this section must run first and return at
                     ' least one row.
-                    If Category = String.Empty Then
-                        Category = RowValue(0)
+                    If firstReportID = String.Empty Then
+                        firstReportID = RowValue(0)
                     End If
                     ' The icon index is this report's id minus the first report id read. For
                     ' example, ids 120 and 125 give icons 0 and 5, so the image list order must
                     ' follow report ids. The top tab text is also the node key that the bottom-tab
                     ' step looks up.
-                    NewNode = tvwReports.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.Add(RowValue(1), RowValue(1), CInt(RowValue(0) - CInt(Category)), CInt(RowValue(0) - CInt(Category)))
+                    NewNode = tvwReports.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.Add(RowValue(1), RowValue(1), CInt(RowValue(0) - CInt(firstReportID)), CInt(RowValue(0) - CInt(firstReportID)))
                     NewNode.Tag = RowValue(0)
 
                     ' A top tab with an empty bottom tab gets no child nodes.
@@ -139,7 +139,7 @@ Partial Public Class frmPowerExport
 
                             ' Children come from every row sharing this top tab, including the
                             ' current row, and hang under the node found by the top tab text key.
-                            tvwReports.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.Item(RowValue(1)).Nodes.Add(RowValue1(1), RowValue1(1), CInt(RowValue1(0) - CInt(Category)), CInt(RowValue1(0) - CInt(Category))).Tag = RowValue1(0)
+                            tvwReports.Nodes("VirtualDirectoriesReports").Nodes("WebSiteSettings").Nodes.Item(RowValue(1)).Nodes.Add(RowValue1(1), RowValue1(1), CInt(RowValue1(0) - CInt(firstReportID)), CInt(RowValue1(0) - CInt(firstReportID))).Tag = RowValue1(0)
                             CheckTopTabAdded = RowValue(1)
                             Exit For
                         Next
@@ -188,7 +188,7 @@ Partial Public Class frmPowerExport
                         Exit For
                     End If
 
-                    NewNode = tvwReports.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Add(RowValue(1), RowValue(1), CInt(RowValue(0) - CInt(Category)), CInt(RowValue(0) - CInt(Category)))
+                    NewNode = tvwReports.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Add(RowValue(1), RowValue(1), CInt(RowValue(0) - CInt(firstReportID)), CInt(RowValue(0) - CInt(firstReportID)))
                     NewNode.Tag = RowValue(0)
 
                     If RowValue(2) = String.Empty Then
@@ -202,7 +202,7 @@ Partial Public Class frmPowerExport
                     For Each RowValue1 In oDs.Tables("Bottom Tab").Rows
                         For Each ColumnValue1 In oDs.Tables("Bottom Tab").Columns
 
-                            tvwReports.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Item(RowValue(1)).Nodes.Add(RowValue1(1), RowValue1(1), CInt(RowValue1(0) - CInt(Category)), CInt(RowValue1(0) - CInt(Category))).Tag = RowValue1(0)
+                            tvwReports.Nodes("VirtualDirectoriesReports").Nodes("ASPdotNetSettings").Nodes.Item(RowValue(1)).Nodes.Add(RowValue1(1), RowValue1(1), CInt(RowValue1(0) - CInt(firstReportID)), CInt(RowValue1(0) - CInt(firstReportID))).Tag = RowValue1(0)
                             CheckTopTabAdded = RowValue(1)
                             Exit For
                         Next
