@@ -132,10 +132,10 @@ Public Class frmSchedule
     ''' any error gives CommonApplicationData\ARKIIS7. This method never throws.
     ''' </summary>
     Private Shared Function RetrieveDataFromInstallState(ByVal propertyName As String) As String
-        Dim str1 As String = String.Empty
+        Dim errorMessage As String = String.Empty
         Dim installDir As String = String.Empty
         Try
-            Dim str As String = String.Empty
+            Dim installStateError As String = String.Empty
             installDir = Path.Combine(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
             Dim installState = Path.Combine(Application.StartupPath, "ARKIISInstaller.InstallState")
             If File.Exists(installState) Then
@@ -165,10 +165,10 @@ Public Class frmSchedule
 
                     If (Not bFound) Then
 
-                        str = String.Format("The INSTALLSTATE file '{0}' does not contain '{1}' information.", installState, propertyName)
+                        installStateError = String.Format("The INSTALLSTATE file '{0}' does not contain '{1}' information.", installState, propertyName)
                     End If
                 Catch ex As Exception
-                    str = ex.Message
+                    installStateError = ex.Message
                     installDir = Path.Combine(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
                 Finally
                     If Not (input Is Nothing) Then
@@ -179,11 +179,11 @@ Public Class frmSchedule
                     installStateTable = Nothing
                 End Try
             Else
-                str = String.Format("The INSTALLSTATE file '{0}' is not found in the installation folder.", installState)
+                installStateError = String.Format("The INSTALLSTATE file '{0}' is not found in the installation folder.", installState)
                 installDir = Path.Combine(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
             End If
         Catch ex As Exception
-            str1 = ex.Message
+            errorMessage = ex.Message
             installDir = Path.Combine(Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "ARKIIS7")
         End Try
         Return installDir
