@@ -374,7 +374,6 @@ Public Class frmSchedule
         Dim ds As DataSet = New DataSet
         objDataBase = New DataBase
         Dim strCreateQuery As String
-        Const ProgMinValue As Integer = 1
         Dim drScheduleTask As Object
         Dim reportType As String = String.Empty
         Dim reportName As String = String.Empty
