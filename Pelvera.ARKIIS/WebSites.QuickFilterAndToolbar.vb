@@ -179,7 +179,6 @@ Partial Public Class WebSites
                             quickFilterCondition = quickFilterCondition.Remove(0, tableName.Length)
                         End If
                     End If
-                    ' Report Service not found.
                     restCondition = objDB.ParseFilterQuery(Trim(quickFilterCondition))
 
                     ' Added to rectify the issue Lookup Category tab is reset to "--No Filter--" when change the the data type of one of the column And open the report Customer in Lookup.
