@@ -6,8 +6,8 @@
 '
 ' How a project joins it (System.Data.OleDb comes from OleDb.vb, compiled into the project, so VB
 ' takes it over the framework's classes; the engine is this assembly):
-'   <Compile Include="..\..\stubs\Jet\OleDb.vb" Link="OleDb.vb" />
-'   <ProjectReference Include="..\..\stubs\Jet\Jet.vbproj" />
+'   <Compile Include="..\stubs\Jet\OleDb.vb" Link="OleDb.vb" />
+'   <ProjectReference Include="..\stubs\Jet\Jet.vbproj" />
 Imports System.Data.Common
 Imports System.IO
 Imports Mono.Data.Sqlite

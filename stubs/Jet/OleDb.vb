@@ -5,8 +5,8 @@
 '
 ' How a project joins it: this file is compiled into the project, where VB takes its types over the
 ' framework's ones of the same name; the engine is referenced. Add to the project's .vbproj:
-'   <Compile Include="..\..\stubs\Jet\OleDb.vb" Link="OleDb.vb" />
-'   <ProjectReference Include="..\..\stubs\Jet\Jet.vbproj" />
+'   <Compile Include="..\stubs\Jet\OleDb.vb" Link="OleDb.vb" />
+'   <ProjectReference Include="..\stubs\Jet\Jet.vbproj" />
 ' Each project thus has its own OleDb types of the same names. A method that takes another
 ' project's connection ByRef takes it as a type parameter, e.g. Pelvera.ARKIIS.Common DataBase.OpenConnection(Of T As
 ' {Jet.JetConnection, New})(ByRef dbConnection As T, ...), so the caller's own type is kept.

@@ -1,7 +1,7 @@
 ' Stand-in for one member of Mono's Microsoft.VisualBasic run-time: its
 ' My.Computer.FileSystem.DeleteFile(file, showUI, recycle) looks for a folder of that name and
 ' throws DirectoryNotFoundException instead of deleting the file. A project that calls it compiles
-' this file in (<Compile Include="..\..\stubs\VisualBasic\MyComputerFileSystem.vb" Link="..." />);
+' this file in (<Compile Include="..\stubs\VisualBasic\MyComputerFileSystem.vb" Link="..." />);
 ' its My.Computer.FileSystem is then this class, which hands DeleteFile on to the run-time's
 ' FileIO.FileSystem.DeleteFile (which works) and the other members to the run-time's own object.
 Namespace My

@@ -7,7 +7,7 @@
 ' printer Mono does not list gets the pages through stubs/Printer's Spool.
 '
 ' How a project joins it (VB takes a type of the project's own sources over the framework's one of
-' the same name): <Compile Include="..\..\stubs\WebBrowser\WebBrowser.vb" Link="WebBrowser.vb" />
+' the same name): <Compile Include="..\stubs\WebBrowser\WebBrowser.vb" Link="WebBrowser.vb" />
 ' and a ProjectReference to stubs/Printer/Printer.vbproj.
 Imports System.Drawing
 Imports System.Drawing.Printing
