@@ -7,10 +7,10 @@ Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
 ''' <summary>
-''' Comparison reports (Pelvera.ARKIIS frmComparisonReports, frmComparisonReportsData) of the sample servers
-''' WEB01 and WEB02, started as the program starts them behind its licence check: the main
-''' window's menu handler opens the wizard, whose steps are driven while it is up. The servers are
-''' a copy of stubs/iis in the test's data folder, so a test may change one.
+''' Comparison reports (Pelvera.ARKIIS frmComparisonReports, frmComparisonReportsData) of the
+''' sample servers WEB01 and WEB02, started as the program starts them behind its licence check:
+''' the main window's menu handler opens the wizard, whose steps are driven while it is up. The
+''' servers are a copy of stubs/iis in the test's data folder, so a test may change one.
 ''' </summary>
 Public Class ComparisonTests
     Implements IDisposable

@@ -6,8 +6,8 @@ Imports Pelvera.ARKIIS.Common
 Imports Pelvera.Office.Application.Logging
 Imports Xunit
 
-' The report windows as a user runs them from the main window,
-' on the IIS stand-in's sample servers WEB01 and WEB02 (a copy of stubs/iis, which some tests change).
+' The report windows as a user runs them from the main window, on the IIS stand-in's sample
+' servers WEB01 and WEB02 (a copy of stubs/iis, which some tests change).
 ' The tests start behind the licence check: the main window is shown as it is once
 ' MainForm.OnShown has passed it, so OnShown (the check) is not run.
 Public Class ReportWindowTests

@@ -93,10 +93,10 @@ Public Class TaskRunnerTests
 End Class
 
 ''' <summary>
-''' A task run of the task runner (ARKIISTaskRunner) in an application domain of its own, as in a runner process
-''' before its licence check: the check that other tests of this process made is not seen there.
-''' Load's steps after the check (run folder and its scratch databases), then frmSchedule's Shown,
-''' which runs every tblSchedule row of the task.
+''' A task run of the task runner (ARKIISTaskRunner) in an application domain of its own, as in a
+''' runner process before its licence check: the check that other tests of this process made is
+''' not seen there. Load's steps after the check (run folder and its scratch databases), then
+''' frmSchedule's Shown, which runs every tblSchedule row of the task.
 ''' </summary>
 Public Class TaskRun
     Inherits MarshalByRefObject
