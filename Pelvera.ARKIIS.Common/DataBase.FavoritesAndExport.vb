@@ -29,22 +29,22 @@ Partial Public Class DataBase
                     ' becomes _.
                     strTempSearchCondition = Replace(strSearchCondition, "*", "%")
                     strTempSearchCondition = Replace(strTempSearchCondition, "?", "_")
-                    strResultCondition = strFieldName & Space(1) & strOperator & strTempSearchCondition
+                    strResultCondition = strFieldName & Space(1) & strOperator & Quotes(strTempSearchCondition)
                 Case FILTER_OPERATOR_STARTS_WITH
-                    ' For example, field Name, "starts with" and "ab" give "Name like ab%".
+                    ' For example, field Name, "starts with" and "ab" give "Name like 'ab%'".
                     strTempSearchCondition = strSearchCondition & "%"
-                    strResultCondition = strFieldName & " like " & strTempSearchCondition
+                    strResultCondition = strFieldName & " like " & Quotes(strTempSearchCondition)
                 Case FILTER_OPERATOR_DOES_NOT_START_WITH
                     strTempSearchCondition = strSearchCondition & "%"
-                    strResultCondition = strFieldName & " not like " & strTempSearchCondition
+                    strResultCondition = strFieldName & " not like " & Quotes(strTempSearchCondition)
                 Case FILTER_OPERATOR_ENDS_WITH
-                    strResultCondition = strFieldName & " like %" & strSearchCondition
+                    strResultCondition = strFieldName & " like " & Quotes("%" & strSearchCondition)
                 Case FILTER_OPERATOR_DOES_NOT_END_WITH
-                    strResultCondition = strFieldName & " not like %" & strSearchCondition
+                    strResultCondition = strFieldName & " not like " & Quotes("%" & strSearchCondition)
                 Case FILTER_OPERATOR_CONTAINS
-                    strResultCondition = strFieldName & " like %" & strSearchCondition & "%"
+                    strResultCondition = strFieldName & " like " & Quotes("%" & strSearchCondition & "%")
                 Case FILTER_OPERATOR_DOES_NOT_CONTAIN
-                    strResultCondition = strFieldName & " not like %" & strSearchCondition & "%"
+                    strResultCondition = strFieldName & " not like " & Quotes("%" & strSearchCondition & "%")
                 Case Else
                     ' Any other operator is joined directly to the condition, so the caller
                     ' controls spacing. For example, "Name", "=" and "5" give "Name =5".

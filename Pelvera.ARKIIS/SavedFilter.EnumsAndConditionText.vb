@@ -196,27 +196,27 @@ Partial Public Class SavedFilter
                 Case "like", "not like"
                     strRightPart = VB.Replace(strSearchCondition, "*", "%")
                     strRightPart = VB.Replace(strRightPart, "?", "_")
-                    strTemp = strFieldName & VB.Space(1) & strOperator & strRightPart
+                    strTemp = strFieldName & VB.Space(1) & strOperator & Quotes(strRightPart)
 
                 Case "starts with"
                     strRightPart = strSearchCondition & "%"
-                    strTemp = strFieldName & " like " & strRightPart
+                    strTemp = strFieldName & " like " & Quotes(strRightPart)
 
                 Case "does not start with"
                     strRightPart = strSearchCondition & "%"
-                    strTemp = strFieldName & " not like " & strRightPart
+                    strTemp = strFieldName & " not like " & Quotes(strRightPart)
 
                 Case "ends with"
-                    strTemp = strFieldName & " like " & "%" & strSearchCondition
+                    strTemp = strFieldName & " like " & Quotes("%" & strSearchCondition)
 
                 Case "does not end with"
-                    strTemp = strFieldName & " not like " & "%" & strSearchCondition
+                    strTemp = strFieldName & " not like " & Quotes("%" & strSearchCondition)
 
                 Case "contains"
-                    strTemp = strFieldName & " like " & "%" & strSearchCondition & "%"
+                    strTemp = strFieldName & " like " & Quotes("%" & strSearchCondition & "%")
 
                 Case "does not contain"
-                    strTemp = strFieldName & " not like " & "%" & strSearchCondition & "%"
+                    strTemp = strFieldName & " not like " & Quotes("%" & strSearchCondition & "%")
 
                 Case Else
                     strTemp = strFieldName & VB.Space(1) & strOperator & strSearchCondition

@@ -123,4 +123,31 @@ Public Class CommonDatabaseTests
         Assert.Equal(reportQuery, query)
     End Sub
 
+    <Fact>
+    Public Sub QuickFilterOnANumberFieldNarrowsTheReportQuery()
+        Dim db As New DataBase()
+        Assert.True(db.CheckandCreateDB(folder, False))
+        For Each length As String In {"100", "1000", "2000"}
+            Assert.True(db.DeleteRecordForTablesCommon("INSERT INTO tblASPLimitsSettings ([Site Index],[Queue Length]) VALUES ('R1'," & length & ")", folder & "\WebSiteData.mdb"))
+        Next
+        Dim reportQuery As String = "Select [Queue Length] from tblASPLimitsSettings where [Site Index] = 'R1'"
+
+        ' The quick filter is saved as its Go button saves it, then read back for the report.
+        Using form As New Form(), grid As New DataGridView()
+            form.Controls.Add(grid)
+            For Each saved As (Condition As String, Rows As Integer) In {("[Queue Length] = 1000", 1), ("[Queue Length] starts with '10'", 2), ("[Queue Length] does not contain '00'", 0)}
+                Assert.True(db.InsertFilterCondition("R1", "0", True, False, saved.Condition, ""))
+                Dim query As String = reportQuery
+                Assert.True(db.GetFilterConditionforQuickFilterORAdvancedfilter("R1", "0", reportQuery, query, False))
+                Dim executed As Boolean
+                db.ReadRecord(query, grid, "WebSiteData.mdb", False, executed)
+                Assert.True(executed, query)
+                Assert.Equal(saved.Rows, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not "No data available".Equals(r.Cells(0).Value)))
+                db.DeleteFilterCriteria("0", "R1")
+            Next
+        End Using
+        ' The report window's own copy of the condition text quotes its pattern alike.
+        Assert.Equal("[Queue Length] like '10%'", New Pelvera.ARKIIS.SavedFilter().PrepareFilterConditionforNumeric("[Queue Length]", "starts with", "10"))
+    End Sub
+
 End Class
