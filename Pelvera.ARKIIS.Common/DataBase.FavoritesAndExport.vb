@@ -46,9 +46,10 @@ Partial Public Class DataBase
                 Case FILTER_OPERATOR_DOES_NOT_CONTAIN
                     strResultCondition = strFieldName & " not like " & Quotes("%" & strSearchCondition & "%")
                 Case Else
-                    ' Any other operator is joined directly to the condition, so the caller
-                    ' controls spacing. For example, "Name", "=" and "5" give "Name =5".
-                    strResultCondition = strFieldName & Space(1) & strOperator & strSearchCondition
+                    ' Any other operator is joined directly to the value, written as a number, so the
+                    ' caller controls spacing. For example, "Name", "=" and "5" give "Name =5"; a
+                    ' value that is no number, such as "5 or 6", gives String.Empty.
+                    strResultCondition = strFieldName & Space(1) & strOperator & Double.Parse(strSearchCondition, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture)
             End Select
             PrepareFilterConditionforNumeric = strResultCondition
         Catch ex As Exception

@@ -219,7 +219,8 @@ Partial Public Class SavedFilter
                     strTemp = strFieldName & " not like " & Quotes("%" & strSearchCondition & "%")
 
                 Case Else
-                    strTemp = strFieldName & VB.Space(1) & strOperator & strSearchCondition
+                    ' The value is written as a number, so text that is none gives String.Empty.
+                    strTemp = strFieldName & VB.Space(1) & strOperator & Double.Parse(strSearchCondition, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture)
             End Select
 
             PrepareFilterConditionforNumeric = strTemp

@@ -148,6 +148,9 @@ Public Class CommonDatabaseTests
         End Using
         ' The report window's own copy of the condition text quotes its pattern alike.
         Assert.Equal("[Queue Length] like '10%'", New Pelvera.ARKIIS.SavedFilter().PrepareFilterConditionforNumeric("[Queue Length]", "starts with", "10"))
+        ' A value that is no number gives no condition rather than SQL text of its own.
+        Assert.Equal(String.Empty, db.PrepareFilterConditionforNumeric("[Queue Length]", "=", "1000 or 2000"))
+        Assert.Equal(String.Empty, New Pelvera.ARKIIS.SavedFilter().PrepareFilterConditionforNumeric("[Queue Length]", "=", "1000 or 2000"))
     End Sub
 
 End Class
