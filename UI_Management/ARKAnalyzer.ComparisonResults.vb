@@ -124,9 +124,9 @@ Partial Public Class ARKAnalyzer
             Dim strparent As String = String.Empty
             Dim strRootparent As String = String.Empty
             For Each item As ReportSelectionInfo In storedComparedResult
-                ' Only the first stored result opens a window. Every later result adds its tree
-                ' nodes to that same window, so the tree steps below depend on the first item
-                ' having created ChildWindow.
+                ' Only the first stored result with a reference file opens a window. Results
+                ' before it are skipped and leave ncounter at 0; every later result adds its tree
+                ' nodes to that same window.
                 If ncounter = 0 Then
                     For Each itemreference As String In objreportStorageInfo.Referencefile
                         If item.GetReferenceFile.Contains(itemreference) <> True Then
@@ -144,6 +144,7 @@ Partial Public Class ARKAnalyzer
                         ChildWindow.Show()
                     End If
                 End If
+                If ChildWindow Is Nothing Then Continue For
                 strparent = String.Empty
                 strparent = Getparent(item.AbsoluteReport)
                 strRootparent = String.Empty
@@ -216,6 +217,7 @@ Partial Public Class ARKAnalyzer
                         ChildWindow.Show()
                     End If
                 End If
+                If ChildWindow Is Nothing Then Continue For
                 ' These flags come from objreportSelectionInfo and not from item, so every pass
                 ' writes the same values to the one window.
                 ChildWindow.IsCustomView = objreportSelectionInfo.IsHorizontalView

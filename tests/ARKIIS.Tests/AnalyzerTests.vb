@@ -283,4 +283,20 @@ Public Class AnalyzerTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A direct comparison whose first report is missing from the reference folder still shows
+    ''' the analyzer window, with the report that both folders hold.
+    ''' </summary>
+    <Fact>
+    Public Sub DirectComparisonShowsTheWindowWhenTheFirstReportHasNoReferenceFile()
+        Dim folder As String = Prepare("CUSTOM")
+        File.WriteAllLines(Path.Combine(folder, "Compared", "AppPools.csv"), {"Application Pools,WEB02,12/14/2026", "Pool Name,Runtime", "DefaultAppPool,v4.0"})
+        host.Show()
+        Call New UI_Management.ARKAnalyzer(host).StartDirectcomparision(host, New List(Of String) From {"AppPools", "WebSites"}, Path.Combine(folder, "Reference"),
+            New List(Of String) From {Path.Combine(folder, "Compared")}, "CUSTOM")
+
+        Dim window = DirectCast(Assert.Single(host.MdiChildren), UI_Management.AnalyzerWindowfrm)
+        Assert.Equal("WebSites", window.tvwreports.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Single().Text)
+    End Sub
 End Class
