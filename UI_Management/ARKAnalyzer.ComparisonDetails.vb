@@ -144,7 +144,7 @@ Partial Public Class ARKAnalyzer
                     _totalReferenceFileRecordProcessed = 0
                     Dim objFile As StreamReader
                     Dim i As Integer
-                    File.OpenRead(referenceFile)
+                    File.OpenRead(referenceFile).Close()
                     Dim strRecord As String = Nothing
                     i = 0
                     Dim j As Integer
@@ -181,12 +181,13 @@ Partial Public Class ARKAnalyzer
                         End If
                         i += 1
                     Loop While Not strRecord Is Nothing
+                    objFile.Close()
                 End If
 
                 If File.Exists(targetFile) Then
                     Dim objFile1 As StreamReader
                     Dim i As Integer
-                    File.OpenRead(targetFile)
+                    File.OpenRead(targetFile).Close()
                     Dim strRecord As String = Nothing
                     i = 0
                     Dim j As Integer
@@ -214,6 +215,7 @@ Partial Public Class ARKAnalyzer
                         End If
                         i += 1
                     Loop While Not strRecord Is Nothing
+                    objFile1.Close()
                 End If
                 comp = New AnalyzerWindowfrm
                 ' The counts must be set before the form is built from objreportselectioninfo, so

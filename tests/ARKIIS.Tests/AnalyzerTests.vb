@@ -299,4 +299,18 @@ Public Class AnalyzerTests
         Dim window = DirectCast(Assert.Single(host.MdiChildren), UI_Management.AnalyzerWindowfrm)
         Assert.Equal("WebSites", window.tvwreports.Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode)().Single().Text)
     End Sub
+
+    ''' <summary>
+    ''' A direct comparison leaves the two report files closed, so a new report can be written over
+    ''' them (a file left open fails the write with a sharing violation).
+    ''' </summary>
+    <Fact>
+    Public Sub ComparedReportsCanBeWrittenAgainAfterADirectComparison()
+        Dim folder As String = Prepare("CUSTOM")
+        CompareDirectly(folder, "CUSTOM")
+
+        For Each side In {"Reference", "Compared"}
+            File.WriteAllLines(Path.Combine(folder, side, "WebSites.csv"), {"Web Sites,WEB01,12/15/2026", "Site Name,Port,Physical Path"})
+        Next
+    End Sub
 End Class
