@@ -197,6 +197,7 @@ Partial Public Class ARKAnalyzer
                         If Product = "ARKWE" Or Product = "ARKAD" Then
                             If Not strRecord Is Nothing AndAlso strRecord <> "" Then
                                 If i > ifile Then
+                                    _totalTargetFilesRecordProcessed += 1
                                 End If
                             End If
 
@@ -205,6 +206,7 @@ Partial Public Class ARKAnalyzer
                             If j = 2 Then j += 1
                             If strRecord = "" Then j += 1
                             If j > 3 AndAlso Not strRecord Is Nothing AndAlso strRecord <> "" Then
+                                _totalTargetFilesRecordProcessed += 1
                             End If
                         Else
                             If Not strRecord Is Nothing AndAlso strRecord <> "" Then
@@ -302,6 +304,7 @@ Partial Public Class ARKAnalyzer
                         If Product = "ARKWE" Or Product = "ARKAD" Then
                             If Not strRecord Is Nothing AndAlso strRecord <> "" Then
                                 If i > ifile Then
+                                    _totalTargetFilesRecordProcessed += 1
                                 End If
                             End If
 
@@ -310,6 +313,7 @@ Partial Public Class ARKAnalyzer
                             If j = 2 Then j += 1
                             If strRecord = "" Then j += 1
                             If j > 3 AndAlso Not strRecord Is Nothing AndAlso strRecord <> "" Then
+                                _totalTargetFilesRecordProcessed += 1
                             End If
                         Else
                             If Not strRecord Is Nothing AndAlso strRecord <> "" Then

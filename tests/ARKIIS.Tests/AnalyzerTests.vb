@@ -313,4 +313,25 @@ Public Class AnalyzerTests
             File.WriteAllLines(Path.Combine(folder, side, "WebSites.csv"), {"Web Sites,WEB01,12/15/2026", "Site Name,Port,Physical Path"})
         Next
     End Sub
+
+    ''' <summary>
+    ''' Both comparisons of ARKWE files store the compared file's record count as they store the
+    ''' reference file's. The report has no comparison settings, so no later step counts again.
+    ''' </summary>
+    <Fact>
+    Public Sub ComparisonsOfARKWEFilesStoreTheComparedRecordCount()
+        Dim folder As String = Prepare("ARKWE")
+        Dim reference As String = Path.Combine(folder, "Reference", "Other.csv"), compared As String = Path.Combine(folder, "Compared", "Other.csv")
+        File.Copy(Path.Combine(folder, "Reference", "WebSites.csv"), reference)
+        File.Copy(Path.Combine(folder, "Compared", "WebSites.csv"), compared)
+        UI_Management.ModFunction.Product = "ARKWE"
+        Dim analyzer As New UI_Management.ARKAnalyzer(host)
+        For Each compare As Func(Of String, String, ARK_Data_Management.ReportSelectionInfo, Boolean) In New Func(Of String, String, ARK_Data_Management.ReportSelectionInfo, Boolean)() {
+                AddressOf analyzer.GetComparisonDetails, AddressOf analyzer.GetComparisonDetails_CustomCompare}
+            Dim info As New ARK_Data_Management.ReportSelectionInfo With {.Productname = "ARKWE", .AbsoluteReport = "Other"}
+            info.GetTargetFolder.Add(Path.Combine(folder, "Compared"))
+            compare(reference, compared, info)
+            Assert.Equal({4L, 4L}, {info.TotalReferenceRecordProcessed, info.TotalTargetRecordProcessed})
+        Next
+    End Sub
 End Class
