@@ -80,6 +80,7 @@ Partial Public Class ARKAnalyzer
             ErrorLog.ActiveErrorLogWriter.WriteToLog(System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.FullName, _
                                                 System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description)
         End Try
+        Return count
     End Function
 
     ''' <summary>
