@@ -367,9 +367,9 @@ Partial Public Class AnalyzerWindowfrm
                                        ByVal e As System.EventArgs) Handles Export.Click
 
         Dim ExportPath As String = String.Empty
-        ExportPath = ExportWindowPath(True)
 
         If IsCustomCompare And IsCustomView Then
+            ExportPath = ExportWindowPath(True)
 
             ' ExportWindowPath returns Nothing on cancel, and in Visual Basic Nothing equals "",
             ' so a cancelled dialog skips the export.

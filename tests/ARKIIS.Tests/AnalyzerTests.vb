@@ -169,6 +169,43 @@ Public Class AnalyzerTests
         Assert.Contains("<b>Report Name:&nbsp</b>WebSites", File.ReadAllText(Path.Combine(export, "Sites.html")))
     End Sub
 
+    ''' <summary>
+    ''' Export of a comparison that is not custom asks in the report's own export dialog alone,
+    ''' and leaves in the folder given there only the file it wrote.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportOfAComparisonThatIsNotCustomWritesOnlyWhatItsDialogNames()
+        Dim folder As String = Prepare("ARKIIS")
+        Dim window = CompareDirectly(folder, "ARKIIS")
+        Dim export As String = Path.Combine(folder, "Export")
+        Directory.CreateDirectory(export)
+        ' Answers each export dialog with the export folder, and closes the message that tells of
+        ' the export.
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each open As Form In Application.OpenForms.OfType(Of Form)().ToList()
+                                        Dim view = TryCast(open, UI_Management.CustomView)
+                                        If view IsNot Nothing AndAlso view.Visible Then
+                                            view.txtexportpath.Text = export
+                                            view.cmdOk.PerformClick()
+                                        ElseIf open.GetType().Name = "ExportDialog" AndAlso open.Visible Then
+                                            open.Controls.OfType(Of TextBox)().First().Text = export
+                                            open.AcceptButton.PerformClick()
+                                        ElseIf open.GetType().Name = "MessageBoxForm" Then
+                                            open.Close()
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            window.Export.PerformClick()
+        Finally
+            answer.Dispose()
+        End Try
+
+        Assert.Equal({"WebSites.html"}, Directory.GetFileSystemEntries(export).Select(Function(f) Path.GetFileName(f)))
+    End Sub
+
     <Fact>
     Public Sub ClearingTheHistoryKeepsTheLast50RunsAndTheirResults()
         Prepare("ARKIIS")
