@@ -855,6 +855,7 @@ Err.Number, ex.Message)
                     ' Raised above the summary panel, which stays visible beneath it.
                     ResultCumExportPanel.BringToFront()
                     NextButton.Enabled = True
+                    FinishButton.Enabled = False
 
 
                     Me.AcceptButton = NextButton

@@ -206,6 +206,35 @@ Public Class AnalyzerTests
         Assert.Equal({"WebSites.html"}, Directory.GetFileSystemEntries(export).Select(Function(f) Path.GetFileName(f)))
     End Sub
 
+    ''' <summary>
+    ''' Back from the summary to the options turns Finish off until Next has checked the options
+    ''' again.
+    ''' </summary>
+    <Fact>
+    Public Sub BackFromTheSummaryTurnsFinishOffUntilNextChecksTheOptions()
+        Dim folder As String = Prepare("ARKIIS")
+        UI_Management.ModFunction.Product = "ARKIIS"
+        Dim wizard As New UI_Management.CompareWizard
+        wizard.Show()
+        Try
+            wizard.ReportTreeview.Nodes(0).Nodes(0).Nodes(0).Checked = True
+            wizard.NextButton.PerformClick()
+            wizard.objReportStorageInfo.ReferenceFolder.Add(Path.Combine(folder, "Reference"))
+            wizard.NextButton.PerformClick()
+            wizard.TargetFileListView.Items.Add("Compared").SubItems.Add(folder)
+            wizard.NextButton.PerformClick()
+            wizard.NextButton.PerformClick()
+            Assert.True(wizard.FinishButton.Enabled)
+
+            wizard.BackButton.PerformClick()
+            Assert.False(wizard.FinishButton.Enabled)
+            wizard.NextButton.PerformClick()
+            Assert.True(wizard.FinishButton.Enabled)
+        Finally
+            wizard.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ClearingTheHistoryKeepsTheLast50RunsAndTheirResults()
         Prepare("ARKIIS")
