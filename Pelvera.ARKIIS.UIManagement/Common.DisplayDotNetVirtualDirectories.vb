@@ -614,11 +614,10 @@ Partial Public Class Common
                                     End If
                                 End If
                             End If
-                        ' DotNet Users always lists the whole site, whatever node is selected, and
-                        ' sets isVirDir True. No report number is assigned. reportNumber keeps its
-                        ' initial String.Empty, and both the filter lookup and the reportID output
-                        ' receive that value.
+                        ' DotNet Users is report "84". It always lists the whole site, whatever node
+                        ' is selected, and sets isVirDir True.
                         Case "DotNet Users"
+                            reportNumber = "84"
                             _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex)
                             If db.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & db.Quotes(reportNumber) & " AND [Report Type] = " & db.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
                                 db.ReadRecord("Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex), datagrid, MDBName, False, False)
@@ -634,7 +633,7 @@ Partial Public Class Common
                                 End If
                             End If
                         ' Any other bottom tab is limited to the selected directory and sets
-                        ' isVirDir False. No report number is assigned here either.
+                        ' isVirDir False. No report number is assigned here.
                         Case Else
                             _currentQuery = "Select distinct " & strField & " from " & tableName & " where [Server name] = " & db.Quotes(_serverName) & " AND [Site Index] = " & db.Quotes(selectedWebsiteIndex) & " AND [Directory Name] = " & db.Quotes(dirname1)
                             If db.NumberOfRecords("Select Count(*) from tblQuickAndAdvancedFilter where [Report ID] = " & db.Quotes(reportNumber) & " AND [Report Type] = " & db.Quotes("0"), "IISGlobalDatabase.mdb") = 0 Then
@@ -717,8 +716,8 @@ Partial Public Class Common
             currentDBName = _currentDBName
             ' The table name is passed through unchanged.
             tableNameforSelectedField = tableName
-            ' This is empty when the bottom tab matched DotNet Users or Case Else under Providers,
-            ' or when no case matched.
+            ' This is empty when the bottom tab matched Case Else under Providers, or when no case
+            ' matched.
             reportID = reportNumber
             refreshServerName = _serverName
             ' The where clause is cut from the base query, not from resultQuery. An advanced

@@ -504,4 +504,22 @@ Public Class ReportWindowTests
         Tab(sites, "TopTab", "General")
         Assert.Equal({"WEB02|Intranet|8080"}, Rows(sites, "Server name", "Web Site Name", "TCP Port"))
     End Sub
+
+    ' A saved filter made on the DotNet Users tab of the virtual directories' Providers report is
+    ' found, applied, and applied again when the tab comes back.
+    <Fact>
+    Public Sub SavedFilterOfVirtualDirectoriesDotNetUsersIsApplied()
+        Click(Menu("DotNetSettingsToolStripMenuItem"))
+        Dim dotNet As Form = Report()
+        SelectNode(Part(dotNet, "websiteTree"), "WEB01|Default Web Site|Virtual Directories")
+        Tab(dotNet, "TopTab", "Providers")
+        Tab(dotNet, "bottomTab", "DotNet Users")
+        Click(Part(dotNet, "cmdCreateNewFilter"), FilterSteps("Sql users", {"Server name", "Directory Path", "Directory Name", "Site Index", "Provider Name"}, ("Provider Name", "=", "AspNetSqlMembershipProvider")))
+        Assert.Empty(messages)
+        Assert.Equal("Filter: Sql users (Advanced Filter)", Part(dotNet, "mnuFilterStatus").Text)
+        Tab(dotNet, "bottomTab", "DotNet Roles")
+        Tab(dotNet, "bottomTab", "DotNet Users")
+        Assert.Equal({"images|AspNetSqlMembershipProvider"}, Rows(dotNet, "Directory Name", "Provider Name"))
+        Assert.Equal(5, DirectCast(Part(dotNet, "DataGrid"), DataGridView).Columns.Count)
+    End Sub
 End Class
