@@ -14,8 +14,8 @@ Partial Public Class CleanupUninstallWizard
 
     Private _cleanupSettings As New CleanupSettings()
     ''' <summary>
-    ''' True lets the form close normally; the Finish click clears it, and only a successful finish
-    ''' sets it back.
+    ''' True lets the form close normally; the Finish click clears it, and a successful finish or
+    ''' a cleanup that fails to start sets it back.
     ''' </summary>
     Private _closeWizard As Boolean = True
 
@@ -65,6 +65,7 @@ Partial Public Class CleanupUninstallWizard
             _closeWizard = False
             DirectCast(Navigator, DefaultNavigator).DoCleanup()
         Catch ex As Exception
+            _closeWizard = True
             ErrorLog.ActiveErrorLogWriter.WriteToLog("CleanupUninstallWizard", "FinishButton_Click", ex.Message)
             MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End Try

@@ -66,4 +66,22 @@ Public Class CleanupWizardTests
         End Try
     End Sub
 
+    ' Cleanup asked for before the Cleanup Process view exists fails to the wizard's Finish, which
+    ' shows the error and lets the wizard close again, rather than being only logged.
+    <Fact>
+    Public Sub CleanupThatCannotStartFailsToTheWizard()
+        Dim dataFolder As String = NewDataFolder("cleanup")
+        Dim writer As IErrorLogWriter = ErrorLog.CreateErrorLogWriter(LogFileType.TextFile)
+        writer.ErrorLogPath = dataFolder
+        Try
+            Dim navigator As New DefaultNavigator(New Panel(), New CleanupSettings(), Me)
+            navigator.StartNavigation()
+            Assert.Throws(Of NullReferenceException)(Sub() navigator.DoCleanup())
+        Finally
+            ErrorLog.CloseErrorLogWriter(writer)
+            File.Delete(InstallStateFile)
+            Directory.Delete(dataFolder, True)
+        End Try
+    End Sub
+
 End Class

@@ -62,12 +62,13 @@ Class DefaultNavigator
     End Function
 
     Public Sub DoCleanup()
-        ' Any error, including this view not having been created yet, is only logged, so the
-        ' caller never sees an exception.
+        ' Any error, including this view not having been created yet, is logged and passed on
+        ' to the caller, the wizard's Finish, which shows it.
         Try
             _cleanupProcessView.Start()
         Catch ex As Exception
             Logging.ErrorLog.ActiveErrorLogWriter.WriteToLog("DefaultNavigator", "DoCleanup", ex.Message)
+            Throw
         End Try
     End Sub
 
