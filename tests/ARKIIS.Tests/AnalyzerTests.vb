@@ -55,6 +55,35 @@ Public Class AnalyzerTests
         Return window
     End Function
 
+    ''' <summary>
+    ''' Clicks Export, answers each export dialog with the export folder (the custom one after
+    ''' fill), and closes the message that tells of the export.
+    ''' </summary>
+    Private Shared Sub ExportAnswering(ByVal window As UI_Management.AnalyzerWindowfrm, ByVal export As String, ByVal fill As Action(Of UI_Management.CustomView))
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each open As Form In Application.OpenForms.OfType(Of Form)().ToList()
+                                        Dim view = TryCast(open, UI_Management.CustomView)
+                                        If view IsNot Nothing AndAlso view.Visible Then
+                                            view.txtexportpath.Text = export
+                                            fill(view)
+                                            view.cmdOk.PerformClick()
+                                        ElseIf open.GetType().Name = "ExportDialog" AndAlso open.Visible Then
+                                            open.Controls.OfType(Of TextBox)().First().Text = export
+                                            open.AcceptButton.PerformClick()
+                                        ElseIf open.GetType().Name = "MessageBoxForm" Then
+                                            open.Close()
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            window.Export.PerformClick()
+        Finally
+            answer.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CompareReportsOnlyReturnsTheAddedDeletedAndModifiedRecords()
         Dim folder As String = Prepare("CUSTOM")
@@ -143,27 +172,10 @@ Public Class AnalyzerTests
         Dim window = CompareDirectly(folder, "CUSTOM")
         Dim export As String = Path.Combine(folder, "Export")
         Directory.CreateDirectory(export)
-        ' Fills in the export dialog, and closes the message that tells of the export.
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each open As Form In Application.OpenForms.OfType(Of Form)().ToList()
-                                        Dim view = TryCast(open, UI_Management.CustomView)
-                                        If view IsNot Nothing AndAlso view.Visible Then
-                                            view.txtexportpath.Text = export
+        ExportAnswering(window, export, Sub(view)
                                             view.txtfilename.Text = "Sites"
                                             view.chkTimestampedexport.Checked = False
-                                            view.cmdOk.PerformClick()
-                                        ElseIf open.GetType().Name = "MessageBoxForm" Then
-                                            open.Close()
-                                        End If
-                                    Next
-                                End Sub
-        answer.Start()
-        Try
-            window.Export.PerformClick()
-        Finally
-            answer.Dispose()
-        End Try
+                                        End Sub)
 
         Assert.Equal({"Sites.html"}, Directory.GetFiles(export).Select(Function(f) Path.GetFileName(f)))
         Assert.Contains("<b>Report Name:&nbsp</b>WebSites", File.ReadAllText(Path.Combine(export, "Sites.html")))
@@ -179,29 +191,8 @@ Public Class AnalyzerTests
         Dim window = CompareDirectly(folder, "ARKIIS")
         Dim export As String = Path.Combine(folder, "Export")
         Directory.CreateDirectory(export)
-        ' Answers each export dialog with the export folder, and closes the message that tells of
-        ' the export.
-        Dim answer As New Timer With {.Interval = 200}
-        AddHandler answer.Tick, Sub()
-                                    For Each open As Form In Application.OpenForms.OfType(Of Form)().ToList()
-                                        Dim view = TryCast(open, UI_Management.CustomView)
-                                        If view IsNot Nothing AndAlso view.Visible Then
-                                            view.txtexportpath.Text = export
-                                            view.cmdOk.PerformClick()
-                                        ElseIf open.GetType().Name = "ExportDialog" AndAlso open.Visible Then
-                                            open.Controls.OfType(Of TextBox)().First().Text = export
-                                            open.AcceptButton.PerformClick()
-                                        ElseIf open.GetType().Name = "MessageBoxForm" Then
-                                            open.Close()
-                                        End If
-                                    Next
-                                End Sub
-        answer.Start()
-        Try
-            window.Export.PerformClick()
-        Finally
-            answer.Dispose()
-        End Try
+        ExportAnswering(window, export, Sub(view)
+                                        End Sub)
 
         Assert.Equal({"WebSites.html"}, Directory.GetFileSystemEntries(export).Select(Function(f) Path.GetFileName(f)))
     End Sub
